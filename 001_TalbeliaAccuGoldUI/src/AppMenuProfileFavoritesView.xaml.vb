@@ -1,0 +1,6 @@
+''' <summary>
+''' Code-behind holds no logic; the layout is declared entirely in the XAML.
+''' </summary>
+Public Class AppMenuProfileFavoritesView
+
+End Class

@@ -1,0 +1,3 @@
+Partial Public Class DeviceDashboardAGDMView
+
+End Class

@@ -1,0 +1,3 @@
+Partial Public Class DeviceDashboardTouch3View
+
+End Class

@@ -1,0 +1,5 @@
+Imports System.Windows.Controls
+
+Public Class JournalPageControl
+    Inherits UserControl
+End Class

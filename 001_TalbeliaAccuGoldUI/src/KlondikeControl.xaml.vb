@@ -1,0 +1,6 @@
+Imports System.Windows.Controls
+
+Partial Public Class KlondikeControl
+    Inherits UserControl
+
+End Class

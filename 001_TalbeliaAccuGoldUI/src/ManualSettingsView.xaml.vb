@@ -1,0 +1,6 @@
+Imports Talbelia.AccuGold.UI.Controls
+
+Partial Public Class ManualSettingsView
+    Inherits TrackingUserControl
+
+End Class

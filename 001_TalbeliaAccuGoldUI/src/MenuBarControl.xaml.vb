@@ -1,0 +1,5 @@
+Imports System.Windows.Controls
+
+Public Class MenuBarControl
+    Inherits UserControl
+End Class

@@ -1,0 +1,6 @@
+''' <summary>
+''' No code-behind logic; the XAML alone defines this view.
+''' </summary>
+Public Class ProcessingStepView
+
+End Class

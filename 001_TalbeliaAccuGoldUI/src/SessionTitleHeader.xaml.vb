@@ -1,0 +1,5 @@
+''' <summary>
+''' The code adds no logic; the layout is in the XAML.
+''' </summary>
+Public Class SessionTitleHeader
+End Class

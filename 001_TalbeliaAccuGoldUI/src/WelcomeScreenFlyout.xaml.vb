@@ -1,0 +1,6 @@
+''' <summary>
+''' CLSCompliant(False) exempts this type from CLS compliance checks.
+''' </summary>
+<CLSCompliant(False)>
+Public Class WelcomeScreenFlyout
+End Class

@@ -1,0 +1,5 @@
+''' <summary>
+''' No code here; the XAML lays the Delete and Undo buttons over the content.
+''' </summary>
+Public Class MeasurementViewBaseUserControl
+End Class

@@ -1,0 +1,7 @@
+''' <summary>
+''' No code-behind; the layout lives in the XAML.
+''' </summary>
+Public Class ToastControl
+
+
+End Class

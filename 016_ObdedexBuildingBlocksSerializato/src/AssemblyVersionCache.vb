@@ -1,0 +1,47 @@
+Imports System.Collections.Concurrent
+
+Public Class AssemblyVersionCache
+    Inherits ConcurrentDictionary(Of String, AssemblyNameParts)
+
+    ''' <summary>
+    ''' Throws KeyNotFoundException when no entry has this name.
+    ''' </summary>
+    Default Overloads ReadOnly Property Item(ByVal i As AssemblyNameParts) As AssemblyNameParts
+        Get
+            Return MyBase.Item(GetKeyForItem(i))
+        End Get
+    End Property
+
+    Public Sub New()
+    End Sub
+
+    ''' <summary>
+    ''' Keyed on name alone, so different versions of one library share a single entry.
+    ''' </summary>
+    Protected Function GetKeyForItem(ByVal i As AssemblyNameParts) As String
+        Dim key As String = i.Name
+        Return key
+    End Function
+
+    Public Overloads Function Contains(ByVal i As AssemblyNameParts) As Boolean
+        Dim key As String = GetKeyForItem(i)
+        Return Me.ContainsKey(key)
+    End Function
+
+    Public Overloads Function TryAdd(ByVal i As AssemblyNameParts) As Boolean
+        Dim res As Boolean = True
+        Dim key As String = GetKeyForItem(i)
+        If Me.ContainsKey(key) Then
+            res = False
+        Else
+            ' The update delegate keeps the stored value, so if another thread adds the key
+            ' after the check, its entry stays and True is still returned.
+            Me.AddOrUpdate(key, i,
+                         Function(ByVal existingKey As String, ByVal oldValue As AssemblyNameParts)
+                             Return oldValue
+                         End Function)
+        End If
+        Return res
+    End Function
+
+End Class

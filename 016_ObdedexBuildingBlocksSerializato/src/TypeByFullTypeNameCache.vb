@@ -1,0 +1,5 @@
+Imports System.Collections.Concurrent
+
+Public Class TypeByFullTypeNameCache
+    Inherits ConcurrentDictionary(Of String, Type)
+End Class

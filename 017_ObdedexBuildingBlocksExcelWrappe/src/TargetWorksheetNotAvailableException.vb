@@ -1,0 +1,22 @@
+''' <summary>
+''' Marks a target sheet that cannot be used. The protected constructor supports serialization.
+''' </summary>
+<Serializable>
+Public Class TargetWorksheetNotAvailableException
+    Inherits ExcelWrapperException
+
+    Public Sub New()
+    End Sub
+
+    Public Sub New(message As String)
+        MyBase.New(message)
+    End Sub
+
+    Public Sub New(message As String, innerException As Exception)
+        MyBase.New(message, innerException)
+    End Sub
+
+    Protected Sub New(info As System.Runtime.Serialization.SerializationInfo, context As System.Runtime.Serialization.StreamingContext)
+        MyBase.New(info, context)
+    End Sub
+End Class

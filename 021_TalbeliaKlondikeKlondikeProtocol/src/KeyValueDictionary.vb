@@ -1,0 +1,6 @@
+''' <summary>
+''' Represents a dictionary of a key value pair.
+''' </summary>
+Public Class KeyValueDictionary
+   Inherits Dictionary(Of String, Object)
+End Class

@@ -1,0 +1,8 @@
+Public Enum ConnectionMeasurementStack
+    ''' <summary>
+    ''' Undefined comes first, so it is the default value.
+    ''' </summary>
+    Undefined
+    ManualMode
+    PresetMode
+End Enum

@@ -1,0 +1,4 @@
+Partial Public Class CustomizeMatrixLayoutUICommand
+    Inherits UICommandWithIcon
+
+End Class

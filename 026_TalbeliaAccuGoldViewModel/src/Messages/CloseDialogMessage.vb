@@ -1,0 +1,11 @@
+Imports GalaSoft.MvvmLight.Messaging
+
+Namespace Messages
+    ''' <summary>
+    ''' This message carries no payload. Receivers act on the message type alone.
+    ''' </summary>
+    Public Class CloseDialogMessage
+        Inherits MessageBase
+
+    End Class
+End Namespace

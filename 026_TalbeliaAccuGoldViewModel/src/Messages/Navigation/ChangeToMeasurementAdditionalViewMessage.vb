@@ -1,0 +1,12 @@
+Imports GalaSoft.MvvmLight.Messaging
+
+Namespace Messages.Navigation
+
+    ''' <summary>
+    ''' Not derived from MessageBase, so no Sender travels with it; the type alone switches the
+    ''' view.
+    ''' </summary>
+    Public Class ChangeToMeasurementAdditionalViewMessage
+
+    End Class
+End Namespace

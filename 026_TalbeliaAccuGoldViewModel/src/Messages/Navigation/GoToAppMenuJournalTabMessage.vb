@@ -1,0 +1,12 @@
+Imports GalaSoft.MvvmLight.Messaging
+
+Namespace Messages.Navigation
+
+    ''' <summary>
+    ''' No payload; each app menu tab has its own message type to register for.
+    ''' </summary>
+    Public Class GoToAppMenuJournalTabMessage
+        Inherits MessageBase
+
+    End Class
+End Namespace

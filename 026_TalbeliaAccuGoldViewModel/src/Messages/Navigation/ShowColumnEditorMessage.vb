@@ -1,0 +1,12 @@
+Imports GalaSoft.MvvmLight.Messaging
+
+Namespace Messages.Navigation
+
+  ''' <summary>
+  ''' Carries no data; the message type alone is the request.
+  ''' </summary>
+  Public Class ShowColumnEditorMessage
+    Inherits MessageBase
+
+  End Class
+End Namespace

@@ -1,0 +1,9 @@
+Imports GalaSoft.MvvmLight.Messaging
+
+Namespace Messages
+''' <summary>
+''' No payload; receiving it is the whole request.
+''' </summary>
+Public Class RefreshTableMessage : Inherits MessageBase
+End Class
+End Namespace

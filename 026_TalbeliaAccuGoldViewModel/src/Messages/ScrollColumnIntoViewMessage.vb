@@ -1,0 +1,13 @@
+Imports GalaSoft.MvvmLight.Messaging
+Imports Talbelia.AccuGold.ViewModel.ViewModels.Session
+
+Namespace Messages
+''' <summary>
+''' Content is the column header the receiver should bring into view.
+''' </summary>
+Public Class ScrollColumnIntoViewMessage : Inherits GenericMessage(Of ListViewColumnHeader)
+    Sub New(content As ListViewColumnHeader)
+        MyBase.New(content)
+    End Sub
+End Class
+End Namespace

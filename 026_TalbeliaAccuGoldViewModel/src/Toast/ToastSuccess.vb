@@ -1,0 +1,37 @@
+Namespace Toast
+''' <summary>
+''' Success toast. It has the same constructor set as the other toast types, so it differs from them
+''' only by type.
+''' </summary>
+Public Class ToastSuccess
+    Inherits ToastBase
+
+    ''' <summary>
+    ''' Empty text makes HasText False, so only the title is shown.
+    ''' </summary>
+    Public Sub New(title As String, closingMode As ToastClosingMode)
+        MyBase.New(title, "", closingMode)
+    End Sub
+
+    Public Sub New(title As String, text As String, closingMode As ToastClosingMode)
+        MyBase.New(title, text, closingMode)
+    End Sub
+
+    Public Sub New(title As String, text As String, primaryActionCallback As Action, primaryActionName As String)
+        MyBase.New(title, text, primaryActionCallback, primaryActionName, Nothing, Nothing)
+    End Sub
+
+    Public Sub New(title As String, text As String, primaryActionCallback As Action, primaryActionName As String, secondaryActionCallback As Action, secondaryActionName As String)
+        MyBase.New(title, text, primaryActionCallback, primaryActionName, secondaryActionCallback, secondaryActionName)
+    End Sub
+
+    ''' <summary>
+    ''' An empty text box content is passed explicitly, so HasTextBoxContent is always False for
+    ''' this overload.
+    ''' </summary>
+    Public Sub New(title As String, text As String, primaryActionCallback As Action, primaryActionName As String, secondaryActionCallback As Action, secondaryActionName As String, cancelDialogActionCallback As Action, cancelDialogActionName As String)
+        MyBase.New(title, text, primaryActionCallback, primaryActionName, secondaryActionCallback, secondaryActionName, cancelDialogActionCallback, cancelDialogActionName, "")
+    End Sub
+
+End Class
+End Namespace

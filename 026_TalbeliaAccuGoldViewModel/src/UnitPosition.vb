@@ -1,0 +1,7 @@
+''' <summary>
+''' It sets where the unit text is shown, at the header or at the value.
+''' </summary>
+Public Enum UnitPosition
+    AtHeader
+    AtValue
+End Enum

@@ -1,0 +1,22 @@
+Imports Obdedex.MeasurementFramework.Values
+Imports Obdedex.MeasurementFramework.Measurement
+Imports Obdedex.MeasurementFramework.Units
+
+Public Class MeasurementPreviewWaveResultTranslator
+    Inherits MeasurementWaveResultTranslatorBase
+
+    Sub New(currentMeasurement As SingleMeasurement)
+        MyBase.New(currentMeasurement)
+    End Sub
+
+    ''' <summary>
+    ''' Keeps the raw wave data and attaches a NuggetPreviewWave built from the same data as the
+    ''' altered wave.
+    ''' </summary>
+    Protected Overrides Function CreateValueOfWave(waveData As WaveData, unit As AtomUnit) As ValueOfWave
+        Dim valueOfWave As New ValueOfWave(waveData,
+                                           5,
+                                           unit) With {.AlteredWave = New NuggetPreviewWave(waveData)}
+        Return valueOfWave
+    End Function
+End Class

@@ -1,0 +1,7 @@
+''' <summary>
+''' Automatic is 0, so an unset trigger mode means Automatic.
+''' </summary>
+Public Enum YukonTriggerMode
+    Automatic
+    Manual
+End Enum

@@ -1,0 +1,7 @@
+Imports Obdedex.Base
+Imports Talbelia.Devices.Digitizer.Exceptions
+Imports Talbelia.Devices.AccuGold.Definitions.Exceptions
+
+Namespace Digitizer
+
+End Namespace
