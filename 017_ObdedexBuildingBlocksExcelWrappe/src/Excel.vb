@@ -47,7 +47,7 @@ Public Class Excel
 
   Public Function GetExcelIsInstalled() As Boolean Implements IWrapExcel.GetExcelIsInstalled
     ' Looks up the ProgID only and does not start Excel.
-    Dim excelType = Type.GetTypeFromProgID(RegistryKeyExcel)
+    Dim excelType = ProgIdLookup.GetTypeFromProgID(RegistryKeyExcel)
     Return Not (excelType Is Nothing)
   End Function
 
@@ -102,9 +102,9 @@ Public Class Excel
 
   Public Function GetCurrentSelectedCell() As String Implements IWrapExcel.GetCurrentSelectedCell
     GetCurrentExcelIfNotAlreadDone()
-    Dim cell As Range
+    Dim cell As Microsoft.Office.Interop.Excel.Range
     ' A selection that is not a range, such as a shape, yields an empty string.
-    cell = TryCast(_excelInstance.Selection, Range)
+    cell = TryCast(_excelInstance.Selection, Microsoft.Office.Interop.Excel.Range)
     Dim address As String = ""
     If Not cell Is Nothing Then
       address = cell.Address(, , XlReferenceStyle.xlA1)

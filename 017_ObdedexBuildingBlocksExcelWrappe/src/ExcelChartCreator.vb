@@ -50,8 +50,8 @@ Public NotInheritable Class ExcelChartCreator
             .Add("Multi-Sensor kV", RGB(202, 53, 179))
             ' Blue is also GetColor's fallback, so unknown waves look the same as ion chamber
             ' dose rate.
-            .Add("Ion Chamber Dose Rate", RGB(Colors.Blue.R, Colors.Blue.G, Colors.Blue.B))
-            .Add("Dose Diode Dose Rate", RGB(Colors.DarkOrange.R, Colors.DarkOrange.G, Colors.DarkOrange.B))
+            .Add("Ion Chamber Dose Rate", RGB(0, 0, 255))
+            .Add("Dose Diode Dose Rate", RGB(255, 140, 0))
             .Add("mA Sensor Current", RGB(0, 0, 0))
             .Add("DAPCheck+ DAP Rate", RGB(51, 153, 102))
         End With
@@ -227,7 +227,7 @@ Public NotInheritable Class ExcelChartCreator
         If _waveColors.ContainsKey(title) Then
             Return _waveColors(title)
         End If
-        Return RGB(Colors.Blue.R, Colors.Blue.G, Colors.Blue.B)
+        Return RGB(0, 0, 255)
     End Function
 
 End Class

@@ -338,6 +338,90 @@ Namespace My
                 Me("UseDlpAsIcForQuickStart") = value
             End Set
         End Property
+        
+        <Global.System.Configuration.UserScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Profile")>  _
+        Public Property ExportSubset() As String
+            Get
+                Return CType(Me("ExportSubset"),String)
+            End Get
+            Set
+                Me("ExportSubset") = value
+            End Set
+        End Property
+        
+        <Global.System.Configuration.UserScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("CurrentSystemSetting")>  _
+        Public Property ExportFormatting() As String
+            Get
+                Return CType(Me("ExportFormatting"),String)
+            End Get
+            Set
+                Me("ExportFormatting") = value
+            End Set
+        End Property
+        
+        <Global.System.Configuration.UserScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("False")>  _
+        Public Property ExportIncludeHeader() As Boolean
+            Get
+                Return CType(Me("ExportIncludeHeader"),Boolean)
+            End Get
+            Set
+                Me("ExportIncludeHeader") = value
+            End Set
+        End Property
+        
+        <Global.System.Configuration.UserScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("")>  _
+        Public Property ExportStandardPath() As String
+            Get
+                Return CType(Me("ExportStandardPath"),String)
+            End Get
+            Set
+                Me("ExportStandardPath") = value
+            End Set
+        End Property
+        
+        <Global.System.Configuration.UserScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("False")>  _
+        Public Property IsSimpleModeEnabled() As Boolean
+            Get
+                Return CType(Me("IsSimpleModeEnabled"),Boolean)
+            End Get
+            Set
+                Me("IsSimpleModeEnabled") = value
+            End Set
+        End Property
+        
+        <Global.System.Configuration.UserScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("True")>  _
+        Public Property IsUnitSelectionSetToGray() As Boolean
+            Get
+                Return CType(Me("IsUnitSelectionSetToGray"),Boolean)
+            End Get
+            Set
+                Me("IsUnitSelectionSetToGray") = value
+            End Set
+        End Property
+        
+        <Global.System.Configuration.UserScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("False")>  _
+        Public Property IsUpdated() As Boolean
+            Get
+                Return CType(Me("IsUpdated"),Boolean)
+            End Get
+            Set
+                Me("IsUpdated") = value
+            End Set
+        End Property
     End Class
 End Namespace
 

@@ -45,5 +45,23 @@ Namespace My.Resources
                 resourceCulture = value
             End Set
         End Property
+        
+        Friend ReadOnly Property MainWindow_Dialog_Touch_Library_Line1() As String
+            Get
+                Return ResourceManager.GetString("MainWindow_Dialog_Touch_Library_Line1", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property MainWindow_Dialog_Touch_Library_Line2() As String
+            Get
+                Return ResourceManager.GetString("MainWindow_Dialog_Touch_Library_Line2", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property MainWindow_Dialog_Touch_Library_Title() As String
+            Get
+                Return ResourceManager.GetString("MainWindow_Dialog_Touch_Library_Title", resourceCulture)
+            End Get
+        End Property
     End Module
 End Namespace

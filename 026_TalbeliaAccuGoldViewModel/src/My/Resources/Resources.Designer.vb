@@ -46,5 +46,11 @@ Namespace My.Resources
                 Return ResourceManager.GetString("PubKey", resourceCulture)
             End Get
         End Property
+        
+        Friend ReadOnly Property Download() As String
+            Get
+                Return ResourceManager.GetString("Download", resourceCulture)
+            End Get
+        End Property
     End Module
 End Namespace

@@ -2143,5 +2143,287 @@ Namespace My.Resources
                 Return ResourceManager.GetString("WaveSuppressionRestoreButtonTooltip", resourceCulture)
             End Get
         End Property
+        
+        Public Shared ReadOnly Property Activation_TrialModeSuspended() As String
+            Get
+                Return ResourceManager.GetString("Activation_TrialModeSuspended", resourceCulture)
+            End Get
+        End Property
+        
+        Public Shared ReadOnly Property CommandLabelListProfileOnly() As String
+            Get
+                Return ResourceManager.GetString("CommandLabelListProfileOnly", resourceCulture)
+            End Get
+        End Property
+        
+        Public Shared ReadOnly Property CommandLabelListShowAllValues() As String
+            Get
+                Return ResourceManager.GetString("CommandLabelListShowAllValues", resourceCulture)
+            End Get
+        End Property
+        
+        Public Shared ReadOnly Property CommandTooltipAppendSnippetToComment() As String
+            Get
+                Return ResourceManager.GetString("CommandTooltipAppendSnippetToComment", resourceCulture)
+            End Get
+        End Property
+        
+        Public Shared ReadOnly Property CommandTooltipListProfileOnly() As String
+            Get
+                Return ResourceManager.GetString("CommandTooltipListProfileOnly", resourceCulture)
+            End Get
+        End Property
+        
+        Public Shared ReadOnly Property CommandTooltipListShowAll() As String
+            Get
+                Return ResourceManager.GetString("CommandTooltipListShowAll", resourceCulture)
+            End Get
+        End Property
+        
+        Public Shared ReadOnly Property CommandTooltipSetAutoRoi() As String
+            Get
+                Return ResourceManager.GetString("CommandTooltipSetAutoRoi", resourceCulture)
+            End Get
+        End Property
+        
+        Public Shared ReadOnly Property CommandTooltipWaveZoomIn() As String
+            Get
+                Return ResourceManager.GetString("CommandTooltipWaveZoomIn", resourceCulture)
+            End Get
+        End Property
+        
+        Public Shared ReadOnly Property CommandTooltipWaveZoomOut() As String
+            Get
+                Return ResourceManager.GetString("CommandTooltipWaveZoomOut", resourceCulture)
+            End Get
+        End Property
+        
+        Public Shared ReadOnly Property CommandTooltipWaveZoomReset() As String
+            Get
+                Return ResourceManager.GetString("CommandTooltipWaveZoomReset", resourceCulture)
+            End Get
+        End Property
+        
+        Public Shared ReadOnly Property ConnectionType_RemoteKlondike_Legend() As String
+            Get
+                Return ResourceManager.GetString("ConnectionType_RemoteKlondike_Legend", resourceCulture)
+            End Get
+        End Property
+        
+        Public Shared ReadOnly Property ConnectionType_RemoteKlondike_Title() As String
+            Get
+                Return ResourceManager.GetString("ConnectionType_RemoteKlondike_Title", resourceCulture)
+            End Get
+        End Property
+        
+        Public Shared ReadOnly Property ConnectionType_UsbKlondike_Legend() As String
+            Get
+                Return ResourceManager.GetString("ConnectionType_UsbKlondike_Legend", resourceCulture)
+            End Get
+        End Property
+        
+        Public Shared ReadOnly Property ConnectionType_UsbKlondike_Title() As String
+            Get
+                Return ResourceManager.GetString("ConnectionType_UsbKlondike_Title", resourceCulture)
+            End Get
+        End Property
+        
+        Public Shared ReadOnly Property EndOfExposureDelayOneLabel() As String
+            Get
+                Return ResourceManager.GetString("EndOfExposureDelayOneLabel", resourceCulture)
+            End Get
+        End Property
+        
+        Public Shared ReadOnly Property EndOfExposureDelayOneTooltip() As String
+            Get
+                Return ResourceManager.GetString("EndOfExposureDelayOneTooltip", resourceCulture)
+            End Get
+        End Property
+        
+        Public Shared ReadOnly Property ImportLicenseFileFilter() As String
+            Get
+                Return ResourceManager.GetString("ImportLicenseFileFilter", resourceCulture)
+            End Get
+        End Property
+        
+        Public Shared ReadOnly Property ImportLicensesDialogTitle() As String
+            Get
+                Return ResourceManager.GetString("ImportLicensesDialogTitle", resourceCulture)
+            End Get
+        End Property
+        
+        Public Shared ReadOnly Property LicenseImportFailedDialogBody() As String
+            Get
+                Return ResourceManager.GetString("LicenseImportFailedDialogBody", resourceCulture)
+            End Get
+        End Property
+        
+        Public Shared ReadOnly Property LicenseImportFailedDialogTitle() As String
+            Get
+                Return ResourceManager.GetString("LicenseImportFailedDialogTitle", resourceCulture)
+            End Get
+        End Property
+        
+        Public Shared ReadOnly Property LicenseImportSuccessDialogBody() As String
+            Get
+                Return ResourceManager.GetString("LicenseImportSuccessDialogBody", resourceCulture)
+            End Get
+        End Property
+        
+        Public Shared ReadOnly Property LicenseImportSuccessDialogTitle() As String
+            Get
+                Return ResourceManager.GetString("LicenseImportSuccessDialogTitle", resourceCulture)
+            End Get
+        End Property
+        
+        Public Shared ReadOnly Property Model_AddProfiles_CouldNotBeLoaded() As String
+            Get
+                Return ResourceManager.GetString("Model_AddProfiles_CouldNotBeLoaded", resourceCulture)
+            End Get
+        End Property
+        
+        Public Shared ReadOnly Property Model_AddProfiles_ProfilesLoadingError() As String
+            Get
+                Return ResourceManager.GetString("Model_AddProfiles_ProfilesLoadingError", resourceCulture)
+            End Get
+        End Property
+        
+        Public Shared ReadOnly Property PrePulseModeOnDialogBody() As String
+            Get
+                Return ResourceManager.GetString("PrePulseModeOnDialogBody", resourceCulture)
+            End Get
+        End Property
+        
+        Public Shared ReadOnly Property PrePulseWaveMessageWarning() As String
+            Get
+                Return ResourceManager.GetString("PrePulseWaveMessageWarning", resourceCulture)
+            End Get
+        End Property
+        
+        Public Shared ReadOnly Property SettingsMenu_SelectMeasurementProfile_DefaultValue() As String
+            Get
+                Return ResourceManager.GetString("SettingsMenu_SelectMeasurementProfile_DefaultValue", resourceCulture)
+            End Get
+        End Property
+        
+        Public Shared ReadOnly Property TalbeliaFeedbackLink() As String
+            Get
+                Return ResourceManager.GetString("TalbeliaFeedbackLink", resourceCulture)
+            End Get
+        End Property
+        
+        Public Shared ReadOnly Property TriggerLevelFreeRunLabel() As String
+            Get
+                Return ResourceManager.GetString("TriggerLevelFreeRunLabel", resourceCulture)
+            End Get
+        End Property
+        
+        Public Shared ReadOnly Property TriggerLevelFreeRunTooltip() As String
+            Get
+                Return ResourceManager.GetString("TriggerLevelFreeRunTooltip", resourceCulture)
+            End Get
+        End Property
+        
+        Public Shared ReadOnly Property TriggerLevelHighLabel() As String
+            Get
+                Return ResourceManager.GetString("TriggerLevelHighLabel", resourceCulture)
+            End Get
+        End Property
+        
+        Public Shared ReadOnly Property TriggerLevelHighTooltip() As String
+            Get
+                Return ResourceManager.GetString("TriggerLevelHighTooltip", resourceCulture)
+            End Get
+        End Property
+        
+        Public Shared ReadOnly Property TriggerLevelLowDialogBody() As String
+            Get
+                Return ResourceManager.GetString("TriggerLevelLowDialogBody", resourceCulture)
+            End Get
+        End Property
+        
+        Public Shared ReadOnly Property TriggerLevelLowLabel() As String
+            Get
+                Return ResourceManager.GetString("TriggerLevelLowLabel", resourceCulture)
+            End Get
+        End Property
+        
+        Public Shared ReadOnly Property TriggerLevelLowTooltip() As String
+            Get
+                Return ResourceManager.GetString("TriggerLevelLowTooltip", resourceCulture)
+            End Get
+        End Property
+        
+        Public Shared ReadOnly Property TriggerLevelStandardLabel() As String
+            Get
+                Return ResourceManager.GetString("TriggerLevelStandardLabel", resourceCulture)
+            End Get
+        End Property
+        
+        Public Shared ReadOnly Property TriggerLevelStandardTooltip() As String
+            Get
+                Return ResourceManager.GetString("TriggerLevelStandardTooltip", resourceCulture)
+            End Get
+        End Property
+        
+        Public Shared ReadOnly Property TriggerSourceDoseDiodeLabel() As String
+            Get
+                Return ResourceManager.GetString("TriggerSourceDoseDiodeLabel", resourceCulture)
+            End Get
+        End Property
+        
+        Public Shared ReadOnly Property TriggerSourceDoseDiodeTooltip() As String
+            Get
+                Return ResourceManager.GetString("TriggerSourceDoseDiodeTooltip", resourceCulture)
+            End Get
+        End Property
+        
+        Public Shared ReadOnly Property TriggerSourceIonChamberLabel() As String
+            Get
+                Return ResourceManager.GetString("TriggerSourceIonChamberLabel", resourceCulture)
+            End Get
+        End Property
+        
+        Public Shared ReadOnly Property TriggerSourceIonChamberTooltip() As String
+            Get
+                Return ResourceManager.GetString("TriggerSourceIonChamberTooltip", resourceCulture)
+            End Get
+        End Property
+        
+        Public Shared ReadOnly Property TriggerSourceMultiSensorLabel() As String
+            Get
+                Return ResourceManager.GetString("TriggerSourceMultiSensorLabel", resourceCulture)
+            End Get
+        End Property
+        
+        Public Shared ReadOnly Property TriggerSourceMultiSensorTooltip() As String
+            Get
+                Return ResourceManager.GetString("TriggerSourceMultiSensorTooltip", resourceCulture)
+            End Get
+        End Property
+        
+        Public Shared ReadOnly Property UpdateAvailable_Body() As String
+            Get
+                Return ResourceManager.GetString("UpdateAvailable_Body", resourceCulture)
+            End Get
+        End Property
+        
+        Public Shared ReadOnly Property UpdateAvailable_Title() As String
+            Get
+                Return ResourceManager.GetString("UpdateAvailable_Title", resourceCulture)
+            End Get
+        End Property
+        
+        Public Shared ReadOnly Property WaveModeOnDialogBody() As String
+            Get
+                Return ResourceManager.GetString("WaveModeOnDialogBody", resourceCulture)
+            End Get
+        End Property
+        
+        Public Shared ReadOnly Property WaveModeOnDialogTitle() As String
+            Get
+                Return ResourceManager.GetString("WaveModeOnDialogTitle", resourceCulture)
+            End Get
+        End Property
     End Class
 End Namespace
