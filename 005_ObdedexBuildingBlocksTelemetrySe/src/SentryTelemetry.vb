@@ -8,7 +8,7 @@ Public Class SentryTelemetry
         ' enabled.
         SentryWrapper.Initialize(appSecret)
     End Sub
-    Public Sub TrackEvent(name As String)
+    Public Sub TrackEvent(name As String) Implements ITelemetryServiceApi.TrackEvent
         ' Sent at Info, so these are dropped under None and ErrorOnly.
         SentrySdk.CaptureMessage(name,
             Sub(scope)
@@ -17,7 +17,7 @@ Public Class SentryTelemetry
             SentryLevel.Info)
     End Sub
 
-    Public Sub TrackEvent(name As String, payload As Dictionary(Of String, String))
+    Public Sub TrackEvent(name As String, payload As Dictionary(Of String, String)) Implements ITelemetryServiceApi.TrackEvent
         SentrySdk.CaptureMessage(name,
             Sub(scope)
                 scope.SetTag("event.name", name)

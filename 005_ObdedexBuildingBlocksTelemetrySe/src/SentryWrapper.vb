@@ -61,6 +61,7 @@ Public Class SentryWrapper
                                               End Function)  ' honor runtime off-switch
 
                         options.SendDefaultPii = False  ' avoid PII unless you *want* it
+                        options.SendClientReports = False  ' counts of dropped events would reach the server at the off level
                         options.Debug = False
                         options.DiagnosticLevel = SentryLevel.Info
                         options.Environment = "windows-production"

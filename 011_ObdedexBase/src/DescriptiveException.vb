@@ -1,6 +1,7 @@
 Imports System.Diagnostics.CodeAnalysis
 Imports System.Runtime.Serialization
 
+<Serializable()>
 Public Structure ShortLabel
 
     Private ReadOnly _text As String

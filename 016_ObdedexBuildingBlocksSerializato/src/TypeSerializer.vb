@@ -2,6 +2,7 @@ Imports System.Xml
 Imports System.Runtime.Serialization
 Imports Obdedex.BuildingBlocks.Serializator.Serializator
 
+Namespace Serializator
 Public Class TypeSerializer
 
     Private ReadOnly _name As String
@@ -63,3 +64,4 @@ Public Class TypeSerializer
         Return serz.ReadObject(reader)
     End Function
 End Class
+End Namespace

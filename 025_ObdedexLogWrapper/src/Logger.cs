@@ -22,5 +22,13 @@ namespace Obdedex.LogWrapper
         public Logger(Type type) : base(type.FullName)
         {
         }
+
+        /// <summary>
+        /// Marks entering a method, at the Enter level.
+        /// </summary>
+        public void Enter()
+        {
+            Log(LogLevel.Enter, "Enter");
+        }
     }
 }

@@ -12,5 +12,10 @@ Namespace Contract
         Registered = 6
         NotForResale = 7
         TemporaryActivation = 8
+        TrialMode = 9
+        TrialModeOffline = 10
+        TrialExpired = 11
+        PostponedOnline = 12
+        Unlocked = 13
     End Enum
 End Namespace

@@ -1,0 +1,1 @@
+<Assembly: System.Runtime.CompilerServices.InternalsVisibleTo("013_ObdedexBuildingBlocksTracking.Tests")>
