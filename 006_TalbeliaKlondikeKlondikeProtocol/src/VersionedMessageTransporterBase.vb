@@ -4,7 +4,7 @@ Imports Talbelia.Klondike.KlondikeProtocol.Contracts
 ''' Base class for versioned message transporters
 ''' </summary>
 Public MustInherit Class VersionedMessageTransporterBase
-    Implements ITransportCommands
+    Implements ITransportCommands, IDisposable
 
     Protected Sub New(transporter As ITransportSizedPackets)
         _Transporter = transporter
@@ -36,7 +36,7 @@ Public MustInherit Class VersionedMessageTransporterBase
     ''' <summary>
     ''' Closes the connections and releases the transport resources
     ''' </summary>
-    Public Sub Close() Implements IDisposable.Dispose
+    Public Sub Close() Implements IDisposable.Dispose, ITransportCommands.Close
         ' Does nothing when the socket is already closed. The close command must be sent
         ' before Transporter.Close, since it cannot go out once the socket is released.
         If Transporter.IsSocketOpen Then
@@ -67,7 +67,7 @@ Public MustInherit Class VersionedMessageTransporterBase
     ''' <summary>
     ''' Triggered when the percent of the progress changes
     ''' </summary>
-    Public Event ProgressChanged As EventHandler(Of ProgressChangedEventArgs)
+    Public Event ProgressChanged As EventHandler(Of ProgressChangedEventArgs) Implements IReportProgress.ProgressChanged
 
     ''' <summary>
     ''' Adds the event handler for the transporter progress change event
@@ -102,17 +102,17 @@ Public MustInherit Class VersionedMessageTransporterBase
     ''' Sends a command to a server and waits for its reply
     ''' </summary>
     ''' <returns>the response from the server</returns>
-    Public MustOverride Function SendAndReceive(command As String) As String
+    Public MustOverride Function SendAndReceive(command As String) As String Implements ITransportCommands.SendAndReceive
 
     ''' <summary>
     ''' Sends a command to a server without waiting for its reply
     ''' </summary>
-    Public MustOverride Sub Send(command As String)
+    Public MustOverride Sub Send(command As String) Implements ITransportCommands.Send
 
     ''' <summary>
     ''' Cancel a pending transfer of data, if none are taking place then ignore
     ''' </summary>
-    Public MustOverride Sub Cancel()
+    Public MustOverride Sub Cancel() Implements ICanBeCanceled.Cancel
 
 #End Region
 

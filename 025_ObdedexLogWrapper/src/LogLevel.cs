@@ -22,6 +22,7 @@ namespace Obdedex.LogWrapper
         InfoMinor = 4500,
         Gmt = 4600,
         Advanced = 45000,
+        DEBUG1 = 49998,
         Debugging = 49999,
         Debug = 50000,
         Method = 55000,

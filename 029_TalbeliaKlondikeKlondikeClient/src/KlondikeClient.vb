@@ -21,7 +21,7 @@ Public Class KlondikeClient : Implements IControlAKlondikeSession, IReportAKlond
     ''' Every assignment raises StateChanged synchronously on the assigning thread, even when
     ''' the new state has the same type as the old one.
     ''' </summary>
-    Property State As KlondikeStateBase Implements IReportAKlondikeState.State, IAmAKlondikeClient.State
+    Property State As KlondikeStateBase Implements IAmAKlondikeClient.State
         Get
             Return _state
         End Get
@@ -383,7 +383,7 @@ Public Class KlondikeClient : Implements IControlAKlondikeSession, IReportAKlond
         ' later on the thread blocked in Start, once the loop sequence returns.
         ' DisconnectingState is set first, so listeners see it before the loop winds down.
         State = New DisconnectingState
-        CType(_loopSequence, ICanBeCanceled).Cancel()
+        CType(_loopSequence, Contracts.ICanBeCanceled).Cancel()
     End Sub
 
 #End Region 'Operation

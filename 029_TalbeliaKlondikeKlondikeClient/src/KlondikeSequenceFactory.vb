@@ -14,7 +14,7 @@ Public Class KlondikeSequenceFactory
    Public Property SetSettingsSequence As ICanBeExecutedWithParameter(Of KlondikeDataDictionary)
    Public Property SkipZeroStabilizingSequence As ICanBeExecuted
    Public Property GetCachedFullResolutionWaveSequence As ICanBeExecutedWithParameterAndResult(Of Long, IdTupleDictionary)
-   Public Property CancelGetCachedFullResolutionWaveSequence As ICanBeCanceled
+   Public Property CancelGetCachedFullResolutionWaveSequence As Contracts.ICanBeCanceled
    Public Property CachedFullResolutionWaveDownloadProgressChangedSequence As IReportProgress
    ''' <summary>
    ''' The constructors always overwrite this -1 with 500. CreateKlondikeSequence rejects a

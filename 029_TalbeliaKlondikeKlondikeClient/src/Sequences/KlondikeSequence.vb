@@ -55,7 +55,7 @@ Public Class KlondikeSequence
     Private ReadOnly _setSettingsSequence As ICanBeExecutedWithParameter(Of KlondikeDataDictionary)
     Private ReadOnly _skipZeroStabilizingSequence As ICanBeExecuted
     Private ReadOnly _getCachedFullResolutionWaveSequence As ICanBeExecutedWithParameterAndResult(Of Long, IdTupleDictionary)
-    Private ReadOnly _cancelGetCachedFullResolutionWaveSequence As ICanBeCanceled
+    Private ReadOnly _cancelGetCachedFullResolutionWaveSequence As Contracts.ICanBeCanceled
     Private ReadOnly _cachedFullResolutionWaveDownloadProgressChangedSequence As IReportProgress
     Private ReadOnly _startSequence As ICanBeExecuted
     Private ReadOnly _cancelPendingSleepSequence As ICanBeExecuted
@@ -83,7 +83,7 @@ Public Class KlondikeSequence
                    skipZeroStabilizingSequence As ICanBeExecuted,
                    cancelPendingSleepSequence As ICanBeExecuted,
                    getCachedFullResolutionWaveSequence As ICanBeExecutedWithParameterAndResult(Of Long, IdTupleDictionary),
-                   cancelGetCachedFullResolutionWaveSequence As ICanBeCanceled,
+                   cancelGetCachedFullResolutionWaveSequence As Contracts.ICanBeCanceled,
                    cachedFullResolutionWaveDownloadProgressChangedSequence As IReportProgress,
                    startSequence As ICanBeExecuted,
                    manualStartSequence As ICanBeExecuted,
@@ -112,7 +112,7 @@ Public Class KlondikeSequence
     ''' _getSettingsIsPending set to True, settings are read on the first ZeroInitializing,
     ''' ZeroStabilizing or Ready state. An id of -1 means no download is requested.
     ''' </summary>
-    Public Sub Reset()
+    Public Sub Reset() Implements IAmAKlondikeSequence.Reset
         _lastRealTimeResults = Nothing
         _lastState = Nothing
         _skipZeroStabilizingIsPending = False
@@ -126,7 +126,7 @@ Public Class KlondikeSequence
         _stopRecordingIsPending = False
     End Sub
 
-    Public Sub Cancel()
+    Public Sub Cancel() Implements IAmAKlondikeSequence.Cancel
     End Sub
 
     ''' <summary>

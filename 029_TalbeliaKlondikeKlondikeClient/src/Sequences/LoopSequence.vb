@@ -37,7 +37,7 @@ Public Class LoopSequence
     ''' runs to its end, and the loop stops before the next cycle. The caller is then held for one
     ''' cycle time.
     ''' </summary>
-    Public Sub Cancel() Implements ICanBeCanceled.Cancel
+    Public Sub Cancel() Implements Contracts.ICanBeCanceled.Cancel
         _cancelationPending = True
         _threadSleeper.Sleep(_cycleTime)
     End Sub
