@@ -22,4 +22,16 @@ Public Enum OnlineStates
     ''' Exceptioin occured while the Onlinestate is processing.
     ''' </summary>
     ExceptionOccurred = 4
+    ''' <summary>
+    ''' The update server answered with an error.
+    ''' </summary>
+    ServerError = 5
+    ''' <summary>
+    ''' Older name of Offline
+    ''' </summary>
+    NoInternet = Offline
+    ''' <summary>
+    ''' Older name of UpdateServerOffline
+    ''' </summary>
+    NoUpdateServer = UpdateServerOffline
 End Enum

@@ -1,0 +1,5 @@
+Imports Obdedex.BuildingBlocks.Licensing.Licenses
+
+Public Class LicenseCollection
+    Inherits List(Of License)
+End Class

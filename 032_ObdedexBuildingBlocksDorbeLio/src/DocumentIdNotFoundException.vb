@@ -1,0 +1,24 @@
+Imports System.Runtime.Serialization
+
+''' <summary>
+''' The update server knows no document with the id asked for.
+''' </summary>
+<Serializable>
+Public Class DocumentIdNotFoundException
+    Inherits Exception
+
+    Public Sub New()
+    End Sub
+
+    Public Sub New(message As String)
+        MyBase.New(message)
+    End Sub
+
+    Public Sub New(message As String, innerException As Exception)
+        MyBase.New(message, innerException)
+    End Sub
+
+    Protected Sub New(info As SerializationInfo, context As StreamingContext)
+        MyBase.New(info, context)
+    End Sub
+End Class
