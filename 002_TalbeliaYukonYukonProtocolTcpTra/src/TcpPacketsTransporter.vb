@@ -86,7 +86,7 @@ Public NotInheritable Class TcpPacketsTransporter
 
 	Private Function ReadPrefix() As String
 		Dim prefixBytes As Byte() = TryReadNumberOfBytes(PrefixSize)
-		Return Portable.Text.Encoding.ASCII.GetString(prefixBytes)
+		Return System.Text.Encoding.ASCII.GetString(prefixBytes)
 	End Function
 
 	Private Function TryReadNumberOfBytes(count As Integer) As Byte()
@@ -143,7 +143,7 @@ Public NotInheritable Class TcpPacketsTransporter
 			' detaches even on failure, so handlers do not pile up across packets.
 			AttachToProgressChangedEvent()
 			Dim payloadBytes As Byte() = TryReadNumberOfBytes(payloadLength)
-			payloadText = Portable.Text.Encoding.ASCII.GetString(payloadBytes)
+			payloadText = System.Text.Encoding.ASCII.GetString(payloadBytes)
 		Finally
 			DettachFromProgressChangedEvent()
 		End Try
@@ -176,8 +176,8 @@ Public NotInheritable Class TcpPacketsTransporter
 		Dim convertedPrefix As String = payloadLength.ToString("X6", Globalization.CultureInfo.InvariantCulture)
 
 		'copy bytes to the new array.
-		Array.Copy(Portable.Text.Encoding.ASCII.GetBytes(convertedPrefix), 0, textToSend, 0, PrefixSize)
-		Array.Copy(Portable.Text.Encoding.ASCII.GetBytes(text), 0, textToSend, PrefixSize, payloadLength)
+		Array.Copy(System.Text.Encoding.ASCII.GetBytes(convertedPrefix), 0, textToSend, 0, PrefixSize)
+		Array.Copy(System.Text.Encoding.ASCII.GetBytes(text), 0, textToSend, PrefixSize, payloadLength)
 
 		' Prefix and payload go out in a single Write.
 		_stream.Write(textToSend, 0, totalTextLength)

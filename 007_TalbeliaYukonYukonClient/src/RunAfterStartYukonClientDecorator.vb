@@ -30,7 +30,7 @@ Public Class RunAfterStartYukonClientDecorator : Implements IControlAYukonSessio
 
     End Sub
 
-    Public Sub [Stop]() Implements IControlAYukonSession.Stop
+    Public Sub [Stop]() Implements IControlAYukonSessionWithActionAfterStart.Stop
 
         _client.Stop()
 

@@ -18,9 +18,9 @@ Public Class YukonClient
 
 #Region "Logging"
     ''' <summary>
-    ''' Holds the <see cref="ILogger"/> implementation.
+    ''' Holds the <see cref="Logger"/> of this class.
     ''' </summary>
-    Private Shared ReadOnly _log As ILogger = New Logger(GetType(YukonClient).FullName)
+    Private Shared ReadOnly _log As Logger = New Logger(GetType(YukonClient).FullName)
 #End Region
 
 #Region "Events"

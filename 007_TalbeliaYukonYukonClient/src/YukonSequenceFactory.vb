@@ -16,7 +16,7 @@ Public Class YukonSequenceFactory
     Public Property StartManualRecordingSequence As ICanBeExecuted
     Public Property StopManualRecordingSequence As ICanBeExecuted
     Public Property GetCachedFullResolutionWaveSequence As ICanBeExecutedWithParameterAndResult(Of Long, IdTupleDictionary)
-    Public Property CancelGetCachedFullResolutionWaveSequence As ICanBeCanceled
+    Public Property CancelGetCachedFullResolutionWaveSequence As Contracts.ICanBeCanceled
     Public Property CachedFullResolutionWaveDownloadProgressChangedSequence As IReportProgress
     ''' <summary>
     ''' The -1 is overwritten with 500 by the protected constructor, which every constructor runs

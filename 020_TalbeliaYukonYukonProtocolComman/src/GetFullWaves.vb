@@ -21,9 +21,9 @@ Public Class GetFullWaves
     End Sub
 
     ''' <summary>
-    ''' This overload is outside the interface and always asks for chunk 0.
+    ''' This overload always asks for chunk 0.
     ''' </summary>
-    Public Function Execute(ByVal measurementId As Integer) As IdTupleDictionary
+    Public Function Execute(ByVal measurementId As Integer) As IdTupleDictionary Implements IGetTheFullWavesOfAMeasurement.Execute
         Return Execute(measurementId, 0)
     End Function
 

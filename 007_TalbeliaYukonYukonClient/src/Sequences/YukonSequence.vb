@@ -36,7 +36,7 @@ Namespace Sequences
         Public Event SettingsChanged As EventHandler(Of YukonSettingsChangedEventArgs) Implements IHaveYukonState.SettingsChanged
         Public Event FullResolutionWaveAvailable As EventHandler(Of FullResolutionWaveAvailableEventArgs) Implements IHaveYukonState.FullResolutionWaveAvailable
         Public Event FullResolutionWaveMissing As EventHandler(Of FullResolutionWaveMissingEventArgs) Implements IHaveYukonState.FullResolutionWaveMissing
-        Public Event FullResolutionWaveDownloadProgressChanged As EventHandler(Of FullResolutionWaveDownloadProgressChangedEventArgs)
+        Public Event FullResolutionWaveDownloadProgressChanged As EventHandler(Of FullResolutionWaveDownloadProgressChangedEventArgs) Implements IHaveYukonState.FullResolutionWaveDownloadProgressChanged
         Public Event BatteryDataChanged As EventHandler(Of YukonDataEventArgs) Implements IHaveYukonState.BatteryDataChanged
         Public Event PendingSleepTimeDataChanged As EventHandler(Of YukonDataEventArgs) Implements IHaveYukonState.PendingSleepTimeDataChanged
         Public Event TriggerModeDataChanged As EventHandler(Of YukonDataEventArgs) Implements IHaveYukonState.TriggerModeDataChanged
@@ -55,7 +55,7 @@ Namespace Sequences
         Private ReadOnly _getCachedMeasurementSequence As ICanBeExecutedWithResult(Of IdTupleDictionary)
         Private ReadOnly _getCachedFullResolutionWaveSequence As ICanBeExecutedWithParameterAndResult(Of Long, IdTupleDictionary)
         Private ReadOnly _cachedFullResolutionWaveDownloadProgressChangedSequence As IReportProgress
-        Private ReadOnly _cancelGetCachedFullResolutionWaveSequence As ICanBeCanceled
+        Private ReadOnly _cancelGetCachedFullResolutionWaveSequence As Contracts.ICanBeCanceled
         Private ReadOnly _skipZeroStabilizingSequence As ICanBeExecuted
         Private ReadOnly _cancelPendingSleepSequence As ICanBeExecuted
         Private ReadOnly _startManualRecordingSequence As ICanBeExecuted
@@ -106,7 +106,7 @@ Namespace Sequences
                        skipZeroStabilizingSequence As ICanBeExecuted,
                        cancelPendingSleepSequence As ICanBeExecuted,
                        ByVal getCachedFullResolutionWaveSequence As ICanBeExecutedWithParameterAndResult(Of Long, IdTupleDictionary),
-                       ByVal cancelGetCachedFullResolutionWaveSequence As ICanBeCanceled,
+                       ByVal cancelGetCachedFullResolutionWaveSequence As Contracts.ICanBeCanceled,
                        ByVal cachedFullResolutionWaveDownloadProgressChangedSequence As IReportProgress,
                        startManualRecordingSequence As ICanBeExecuted,
                        stopManualRecordingSequence As ICanBeExecuted,
