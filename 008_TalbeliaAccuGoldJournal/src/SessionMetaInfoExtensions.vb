@@ -7,6 +7,7 @@ Public Module SessionMetaInfoExtensions
     ''' <summary>
     ''' Builds a summary record; Source is always Local for records built here.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension>
     Public Function ToSessionMetaInfo(session As JournalSession, fileSystem As IFileSystem) As SessionMetaInfo
         Return New SessionMetaInfo() With {
             .Id = session.Id,

@@ -2,7 +2,7 @@ Imports System.IO
 Imports System.IO.Abstractions
 Imports Talbelia.Yukon.YukonClient.Contracts.Dto.Settings
 Imports Talbelia.AccuGold.MeasuringSettings.Exceptions
-Imports Talbelia.AccuGold.Persistence
+Imports Talbelia.AccuGold.Journal.Persistence
 Imports Formatting = Newtonsoft.Json.Formatting
 Imports JsonSerializer = Newtonsoft.Json.JsonSerializer
 Imports Talbelia.Astatine.Yukon

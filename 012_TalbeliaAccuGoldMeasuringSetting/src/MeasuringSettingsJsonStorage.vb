@@ -4,7 +4,7 @@ Option Infer Off
 
 Imports System.IO.Abstractions
 Imports Talbelia.AccuGold.MeasuringSettings.Persistence
-Imports Talbelia.AccuGold.Persistence
+Imports Talbelia.AccuGold.Journal.Persistence
 
 Public Class MeasuringSettingsJsonStorage
     Implements IEntityRepository(Of MeasuringSettingsSet)
@@ -99,6 +99,10 @@ Public Class MeasuringSettingsJsonStorage
         ' The repository receives the full JSON form of the item, not just its Id.
         Dim x As MeasuringSettingsJsonSchema = Me.Convert(item)
         Await Me._repository.DeleteItemAsync(x)
+    End Function
+
+    Public Function DeleteAll() As Task Implements IEntityRepository(Of MeasuringSettingsSet).DeleteAll
+        Throw New NotImplementedException()
     End Function
 
 End Class

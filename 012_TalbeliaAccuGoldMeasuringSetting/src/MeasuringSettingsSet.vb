@@ -1,5 +1,5 @@
 Imports Talbelia.Yukon.YukonClient.Contracts
-Imports Talbelia.AccuGold.Persistence
+Imports Talbelia.AccuGold.Journal.Persistence
 
 ''' <summary>
 ''' Domain form of a settings set. Id is a Guid here, while the stored JSON form keeps it as a

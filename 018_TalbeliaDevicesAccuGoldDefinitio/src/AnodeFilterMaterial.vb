@@ -12,5 +12,17 @@ Public Enum AnodeFilterMaterial
     Pd = 6
     Cu = 7
     Ti = 8
+    ' Further materials callers name, after the others so their values stay.
+    Zr = 9
+    Glidcop = 10
+    APC = 11
+    W1K06 = 12
+    ' Other names callers use for the materials above.
+    NotSet = Unknown
+    MoK = Mo
+    RhK = Rh
+    WK = W
+    AgK = Ag
+    ZrK = Zr
 
 End Enum

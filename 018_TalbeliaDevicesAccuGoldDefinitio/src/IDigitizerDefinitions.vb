@@ -22,6 +22,23 @@ Public Enum DigitizerInput
     Chamber
     Spare
     mA
+    ' Other names callers use for the same inputs.
+    Power = kVD1
+    LuminoCoverage = kVD2
+    Hrd = kVD3
+    MultiSensor = kVD1
+    Channel4 = kVD1
+    IonChamber = Chamber
+    DAPChamber = Chamber
+    Trig = Chamber
+    Channel2 = Chamber
+    DoseDiode = Diode
+    Channel5 = Diode
+    DAPCheckPlus = Aux
+    DapCheckPlusSensor = Aux
+    Light = Aux
+    Clamp = mA
+    Irradiation = Spare
 End Enum
 
 ''' <summary>
@@ -38,6 +55,9 @@ Public Enum DigitizerState
     ZeroStabilize = 6
     RadiationMeasurement = 7
     [Error] = 8
+    ' Other names callers use for the measuring state.
+    Measurement_VariableExposure = 7
+    Measurement_StableExposure = 7
 
 End Enum
 

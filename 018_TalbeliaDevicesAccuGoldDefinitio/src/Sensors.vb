@@ -26,12 +26,14 @@ Public NotInheritable Class Sensors
     Private Shared _dynalyzer As SensorType
     Private Shared _system As SensorType
     Private Shared _null As SensorType
+    Private Shared _aux As SensorType
     ''' <summary>
     ''' AllSensors holds every entry of RealSensors plus the sensor kinds that are not in
     ''' RealSensors.
     ''' </summary>
     Private Shared _sensors As ReadOnlyCollection(Of SensorType)
     Private Shared _realSensors As ReadOnlyCollection(Of SensorType)
+    Private Shared _accuGoldSensors As ReadOnlyCollection(Of SensorType)
 
 #Region "Individual Sensor Declarations"
 
@@ -113,6 +115,16 @@ Public NotInheritable Class Sensors
         End Get
     End Property
 
+    ''' <summary>
+    ''' The auxiliary input (taken from 028's copy of this class); like System and Null it is in
+    ''' none of the sensor lists.
+    ''' </summary>
+    Public Shared ReadOnly Property Aux() As SensorType
+        Get
+            Return _aux
+        End Get
+    End Property
+
 #End Region
 
 #Region "Combining Sensor Declarations"
@@ -126,6 +138,16 @@ Public NotInheritable Class Sensors
     Public Shared ReadOnly Property RealSensors As ReadOnlyCollection(Of SensorType)
         Get
             Return _realSensors
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The sensors that carry the standard sensor items (calibration, serial, presence): every
+    ''' sensor of AllSensors but the System and Null pseudo sensors.
+    ''' </summary>
+    Public Shared ReadOnly Property AccuGoldSensors As ReadOnlyCollection(Of SensorType)
+        Get
+            Return _accuGoldSensors
         End Get
     End Property
 
@@ -187,6 +209,8 @@ Public NotInheritable Class Sensors
                                     _labelsResourceManager.LabelResource("SensorTypeSystem"))
         _null = New SensorType(New Guid("23DB83E0-9B8D-4A1E-9202-08356F21F0C2"), _
                                 _labelsResourceManager.LabelResource("SensorTypeNull"))
+        _aux = New SensorType(New Guid("B4D5C077-A755-4130-B59F-CFF2827B3BB5"), _
+                                _labelsResourceManager.LabelResource("SensorTypeAux"))
 
     End Sub
 
@@ -197,6 +221,7 @@ Public NotInheritable Class Sensors
     Private Shared Sub CreateSensorList()
         CreateRealSensorList()
         CreateAllSensorList()
+        _accuGoldSensors = New ReadOnlyCollection(Of SensorType)(AllSensors.Where(Function(s) s IsNot _system AndAlso s IsNot _null).ToList())
     End Sub
 
     ''' <summary>

@@ -26,6 +26,7 @@ Public NotInheritable Class UnitDefinitions
     Private Shared _grayMeter As AtomUnit
     Private Shared _grayMeterPerSecond As AtomUnit
     Private Shared _grayMeterPermAs As AtomUnit
+    Private Shared _grayCentimeter As ConversionUnit
 
 #Region "Derived systematic units"
 
@@ -363,6 +364,25 @@ Public NotInheritable Class UnitDefinitions
                 )
             End If
             Return _grayMeterPermAs
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Dose-length unit Gy·cm: factor 100 relative to GrayMeter, so 1.5 Gy·m corresponds to 150 Gy·cm.
+    ''' </summary>
+    Public Shared ReadOnly Property GrayCentimeter As ConversionUnit
+        Get
+            If _grayCentimeter Is Nothing Then
+                _grayCentimeter = New ConversionUnit(
+                    "Gray Centimeter",
+                    "Gy·cm",
+                    100,
+                    0.0,
+                    New SIMetricPrefix(0),
+                    GrayMeter
+                    )
+            End If
+            Return _grayCentimeter
         End Get
     End Property
 

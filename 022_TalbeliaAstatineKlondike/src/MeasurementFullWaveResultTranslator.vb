@@ -3,7 +3,7 @@ Imports Obdedex.MeasurementFramework.Values
 Imports Obdedex.MeasurementFramework.Units
 
 ''' <summary>
-''' Wave translator whose values carry the full-resolution key instead of an aggregated wave.
+''' Wave translator whose values carry the full-resolution wave instead of an aggregated wave.
 ''' </summary>
 Public Class MeasurementFullWaveResultTranslator
     Inherits MeasurementWaveResultTranslatorBase
@@ -16,6 +16,6 @@ Public Class MeasurementFullWaveResultTranslator
     ''' </summary>
     Protected Overrides Function CreateValueOfWave(waveData As Obdedex.MeasurementFramework.Values.WaveData, unit As AtomUnit) As ValueOfWave
         ' 04.12.2014 Wellenformen müssen nicht median aggregiert werden.
-        Return New ValueOfWave(waveData, KeyId.FullResolution, unit)
+        Return New ValueOfWave(waveData, SignificantDigits.Five, unit)
     End Function
 End Class

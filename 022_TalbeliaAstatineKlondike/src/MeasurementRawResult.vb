@@ -49,7 +49,7 @@ Public Class MeasurementRawResultCollection
     ''' <summary>
     ''' KeyedCollection throws ArgumentException when the key is already present.
     ''' </summary>
-    Public Sub Add(Of TValue)(key As String, value As TValue)
+    Public Overloads Sub Add(Of TValue)(key As String, value As TValue)
         Dim rr As New MeasurementRawResult(Of TValue)(key, value)
         MyBase.Add(rr)
     End Sub

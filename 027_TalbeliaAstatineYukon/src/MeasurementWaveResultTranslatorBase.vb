@@ -173,10 +173,10 @@ Public MustInherit Class MeasurementWaveResultTranslatorBase
     End Sub
 
     Private Function GetMainSignalDuration(rawWaveData As IDictionary(Of String, MeasurementRawResult)) As Double
-        Dim triggerStartIndex As Integer = CInt(rawWaveData(TriggerStartIndex).Result)
-        Dim triggerStopIndex As Integer = CInt(rawWaveData(TriggerStopIndex).Result)
+        Dim triggerStartIndex As Integer = CInt(rawWaveData(MeasurementWaveResultTranslatorBase.TriggerStartIndex).Result)
+        Dim triggerStopIndex As Integer = CInt(rawWaveData(MeasurementWaveResultTranslatorBase.TriggerStopIndex).Result)
         Dim sampleDuration As Double = 1 / CDbl(rawWaveData(SamplesPerSecond).Result)
-        Dim sampleCountOffset As Integer = If(rawWaveData.ContainsKey(SampleCountOffset), CInt(rawWaveData(SampleCountOffset).Result), 0)
+        Dim sampleCountOffset As Integer = If(rawWaveData.ContainsKey(MeasurementWaveResultTranslatorBase.SampleCountOffset), CInt(rawWaveData(MeasurementWaveResultTranslatorBase.SampleCountOffset).Result), 0)
 
         ' Both indices are shifted by the offset and clamped at 0. Example: start 100, stop 400,
         ' offset 150, 1000 samples/s gives 0 and 250, so 0.25 s.

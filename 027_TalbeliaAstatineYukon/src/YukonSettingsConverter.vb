@@ -5,6 +5,7 @@ Imports Talbelia.Devices.AccuGold.Definitions
 Imports Talbelia.Yukon.YukonClient.Contracts
 
 Public Class YukonSettingsConverter
+    Implements IYukonSettingsConverterToTalbeliaSettings
 
     ''' <summary>
     ''' One shared ValueOfSensorType instance per sensor. FilterConnectedSensors hands out these
@@ -152,7 +153,7 @@ Public Class YukonSettingsConverter
     ''' Builds the single key/value pair for one setting. The key is the sensor key followed by
     ''' the item type key. An identifier not listed here yields an empty dictionary.
     ''' </summary>
-    Public Function Convert(identifier As ItemType, value As ValueBase) As YukonDataDictionary
+    Public Function Convert(identifier As ItemType, value As ValueBase) As YukonDataDictionary Implements IYukonSettingsConverterToTalbeliaSettings.Convert
         Dim ret = New YukonDataDictionary
         If identifier Is ItemTypes.MeasurementMode Then
             Dim key As String = SensorDictionary.Default.GetSensorKey(Talbelia.Devices.AccuGold.Definitions.Sensors.Digitizer) & TypeAndUnitDictionary.Default.GetItemTypeKey(identifier)

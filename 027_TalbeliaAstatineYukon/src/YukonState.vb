@@ -67,4 +67,93 @@ Public Enum YukonState
     ErrorLegacyAgmsNotSupported
     ErrorOriginalAgmsRequired
     ErrorFileTransferFailed
+    ''' <summary>
+    ''' From here on: names that view models of this and other versions use and that YukonStateMap
+    ''' never produces.
+    ''' </summary>
+    ActivationTerminated
+    ActivityRunning
+    ActivityRunningCancelling
+    ActivityRunningError
+    ActivityRunningStep
+    BusyChangeSelectedInterface
+    BusyChangeSelectedInterfaceApplyingSettings
+    BusyChangeSelectedInterfaceCheckingConnection
+    BusyChangeSelectedInterfaceConnecting
+    BusyChangeSelectedInterfaceDisconnecting
+    BusyChangeSelectedInterfaceFailed
+    BusyResetDevice
+    BusyResetDeviceErrorCritical
+    BusyResetDeviceIsChecking
+    BusyResetDeviceSuccessful
+    BusyResettingHardware
+    BusySelectAccessPoint
+    BusySelectAccessPointCheckingConnection
+    BusySelectAccessPointSendingRequest
+    BusySelectInternalAccessPointError
+    BusySelectInternalAccessPointSuccessful
+    BusySwitchAccessPoint
+    BusySwitchAccessPointConfiguring
+    BusySwitchAccessPointDetecting
+    BusySwitchAccessPointDisconnecting
+    BusySwitchAccessPointError
+    BusySwitchAccessPointToWifiDirectError
+    BusySwitchAccessPointToWifiDirectInProgress
+    CableCalibrationLiveView
+    CalibrationReady
+    ChargerConnected
+    Charging
+    ConnectCriticalError
+    ConnectCriticalErrorBootLoaderStuck
+    ConnectCriticalErrorBootLoaderUpdateFailed
+    ConnectCriticalErrorCheckReconnectError
+    ConnectCriticalErrorConnectionUnstable
+    ConnectCriticalErrorDeviceNotSupported
+    ConnectErrorCheckCompatibility
+    ConnectErrorIdentify
+    ConnectErrorInitConnection
+    ConnectErrorSoftwareUpdateError
+    DialogShown
+    DischargeTerminated
+    DisconnectCriticalError
+    DisconnectCriticalErrorAttemptToReconnect
+    DisconnectCriticalErrorFindingAttempt
+    DisconnectError
+    DisconnectSuccessful
+    ErrorDeviceDisconnected
+    ErrorProfileNotFound
+    Finished
+    Initializing
+    LiveView
+    MeasurementInterval
+    MeasurementIntervalLiveView
+    MeasurementIntervalStoppingLiveView
+    NoDevice
+    NotInitialized
+    Off
+    Prepared
+    Preparing4Measurement
+    Recording
+    RecordingTerminated
+    Standby
+    Timeout
+    Undefined
+    Unknown
+    UnknownError
+    WaitingForStartLiveView
+    ''' <summary>
+    ''' Other names that view models use for states the map produces; each has that state's value.
+    ''' </summary>
+    Online = Connected
+    Disconnected = Offline
+    MeasurementRunning = Measuring
+    DownloadingFullResolutionWave = DownloadingWave
+    HostNotFound = ErrorHostNotFound
+    HostNotIdleOnConnect = ErrorHostNotIdleOnConnect
+    CommunicationError = ErrorCommunicationError
+    ConnectionAborted = ErrorConnectionAborted
+    ConnectionAbortedError = ErrorConnectionAborted
+    DisconnectingFailed = ErrorDisconnectingFailed
+    DownloadingWaveFailed = ErrorDownloadingWaveFailed
+    ApplyingSettingsFailed = ErrorApplyingSettingsFailed
 End Enum

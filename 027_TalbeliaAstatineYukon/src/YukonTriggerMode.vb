@@ -4,4 +4,5 @@
 Public Enum YukonTriggerMode
     Automatic
     Manual
+    Unknown
 End Enum

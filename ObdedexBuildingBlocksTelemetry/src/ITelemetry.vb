@@ -3,6 +3,6 @@
 ''' </summary>
 Public Interface ITelemetry
     Inherits ITelemetryServiceApi
-    Sub TrackEvent(category As String, name As String, action As String)
+    Overloads Sub TrackEvent(category As String, name As String, action As String)
     Function IsFirstLaunchAfterUpdate() As Boolean
 End Interface

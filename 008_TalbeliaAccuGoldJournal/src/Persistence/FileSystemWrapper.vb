@@ -47,6 +47,10 @@ Public Class FileSystemWrapper
     Return _fileSystem.File.ReadAllText(path)
   End Function
 
+  Public Function FileExists(path As String) As Boolean Implements IFileSystemWrapper.FileExists
+    Return _fileSystem.File.Exists(path)
+  End Function
+
 #End Region
 
 End Class

@@ -10,5 +10,6 @@ Namespace Persistence
         Sub CreateAndCloseFile(path As String)
         Function ReadAllTextFromFile(path As String) As String
         Sub WriteAllTextToFile(path As String, content As String)
+        Function FileExists(path As String) As Boolean
     End Interface
 End Namespace

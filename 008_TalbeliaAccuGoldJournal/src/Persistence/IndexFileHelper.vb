@@ -21,7 +21,7 @@ Public Class IndexFileHelper
   ''' </summary>
   Public Shared Function GetLastUpdatedIndexFilePath(fileSystem As IFileSystemWrapper, directory As String) As String
     Dim directoryInfo As DirectoryInfoBase = fileSystem.GetDirectoryInfoFromName(directory)
-    Dim files As List(Of FileInfoBase) = directoryInfo.GetFiles("*.json", System.IO.SearchOption.TopDirectoryOnly).ToList
+    Dim files As List(Of FileInfoBase) = directoryInfo.GetFiles("*.json", System.IO.SearchOption.TopDirectoryOnly).Cast(Of FileInfoBase).ToList
 
     If Not files.Any Then
       Dim newIndexFilePath = IO.Path.Combine(directory, GetNewIndexFileName)

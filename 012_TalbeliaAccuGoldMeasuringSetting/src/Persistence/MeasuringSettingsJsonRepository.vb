@@ -1,4 +1,4 @@
-Imports Talbelia.AccuGold.Persistence
+Imports Talbelia.AccuGold.Journal.Persistence
 Imports Talbelia.AccuGold.MeasuringSettings.Exceptions
 Imports Newtonsoft.Json
 Imports Obdedex.LogWrapper
@@ -135,6 +135,14 @@ Public Class MeasuringSettingsJsonRepository
             _log.Log(LogLevel.Error, $"Error while saving MeasuringSettingsSet (id: {item.Id}) to MeasuringSettings index", ex)
             Throw New MeasuringSettingsException($"Error while saving MeasuringSettingsSet (id: {item.Id}) to MeasuringSettings index.", ex)
         End Try
+    End Function
+
+    Public Function GetItemAsync(key As Integer) As Task(Of MeasuringSettingsJsonSchema) Implements IRepository(Of MeasuringSettingsJsonSchema).GetItemAsync
+        Throw New NotImplementedException()
+    End Function
+
+    Public Function DeleteAllAsync() As Task Implements IRepository(Of MeasuringSettingsJsonSchema).DeleteAllAsync
+        Throw New NotImplementedException()
     End Function
 
 End Class

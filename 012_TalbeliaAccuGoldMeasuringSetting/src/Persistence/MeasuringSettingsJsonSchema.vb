@@ -1,5 +1,5 @@
 Imports Talbelia.Yukon.YukonClient.Contracts
-Imports Talbelia.AccuGold.Persistence
+Imports Talbelia.AccuGold.Journal.Persistence
 
 Namespace Persistence
 

@@ -6,6 +6,7 @@ Namespace Units
     ''' </summary>
     <DataContract(Namespace:="http://ns.obdedex.de/MMF/")>
     Public Class SIMetricPrefix
+        Inherits Prefix
 
         Private Shared ReadOnly _siPrefixes As New Dictionary(Of Integer, String()) From {
             {-24, {"y", "yocto"}}, {-21, {"z", "zepto"}}, {-18, {"a", "atto"}}, {-15, {"f", "femto"}},

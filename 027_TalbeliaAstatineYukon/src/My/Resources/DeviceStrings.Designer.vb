@@ -269,5 +269,65 @@ Namespace My.Resources
                 Return ResourceManager.GetString("T3BatteryState_VeryLow", resourceCulture)
             End Get
         End Property
+        Friend Shared ReadOnly Property MeasurementErrorAveragekVIsOutOfRange() As String
+            Get
+                Return ResourceManager.GetString("MeasurementErrorAveragekVIsOutOfRange", resourceCulture)
+            End Get
+        End Property
+        
+        Friend Shared ReadOnly Property MeasurementErrorFiltrationIsOutOfRange() As String
+            Get
+                Return ResourceManager.GetString("MeasurementErrorFiltrationIsOutOfRange", resourceCulture)
+            End Get
+        End Property
+        
+        Friend Shared ReadOnly Property MeasurementErrorOutOfRange() As String
+            Get
+                Return ResourceManager.GetString("MeasurementErrorOutOfRange", resourceCulture)
+            End Get
+        End Property
+        
+        Friend Shared ReadOnly Property MeasurementErrorPartialMeasurement() As String
+            Get
+                Return ResourceManager.GetString("MeasurementErrorPartialMeasurement", resourceCulture)
+            End Get
+        End Property
+        
+        Friend Shared ReadOnly Property MeasurementErrorRoiTooNarrow() As String
+            Get
+                Return ResourceManager.GetString("MeasurementErrorRoiTooNarrow", resourceCulture)
+            End Get
+        End Property
+        
+        Friend Shared ReadOnly Property MeasurementErrorSignalIsTooLow() As String
+            Get
+                Return ResourceManager.GetString("MeasurementErrorSignalIsTooLow", resourceCulture)
+            End Get
+        End Property
+        
+        Friend Shared ReadOnly Property MeasurementErrorTooNoisyForPulseDetection() As String
+            Get
+                Return ResourceManager.GetString("MeasurementErrorTooNoisyForPulseDetection", resourceCulture)
+            End Get
+        End Property
+        
+        Friend Shared ReadOnly Property MeasurementErrorTooShort() As String
+            Get
+                Return ResourceManager.GetString("MeasurementErrorTooShort", resourceCulture)
+            End Get
+        End Property
+        
+        Friend Shared ReadOnly Property MeasurementErrorWasLowDoseModeUsed() As String
+            Get
+                Return ResourceManager.GetString("MeasurementErrorWasLowDoseModeUsed", resourceCulture)
+            End Get
+        End Property
+        
+        Friend Shared ReadOnly Property MeasurementWaveErrorIsLongerThanWaveBuffer() As String
+            Get
+                Return ResourceManager.GetString("MeasurementWaveErrorIsLongerThanWaveBuffer", resourceCulture)
+            End Get
+        End Property
+        
     End Class
 End Namespace
