@@ -7,7 +7,7 @@ Imports Obdedex.BuildingBlocks.Telemetry.Sentry
 ''' Sentry.
 ''' </summary>
 Public Class AutoCrashReporting
-    Private _application As Application
+    Private _application As System.Windows.Application
     Private _handlersAttached As Boolean
 
     Private Shared _instance As AutoCrashReporting
@@ -21,7 +21,7 @@ Public Class AutoCrashReporting
     ''' Only the first call creates the instance, so Current stays bound to the first application
     ''' even if Init is called again with another.
     ''' </summary>
-    Public Shared Sub Init(application As Application)
+    Public Shared Sub Init(application As System.Windows.Application)
         If _instance Is Nothing Then
             _instance = New AutoCrashReporting(application)
         End If
@@ -30,12 +30,12 @@ Public Class AutoCrashReporting
     ''' <summary>
     ''' Constructing directly does not set Current.
     ''' </summary>
-    Public Sub New(application As Application)
+    Public Sub New(application As System.Windows.Application)
         _application = application
         _handlersAttached = False
 
         'Set default options of sentry
-        SentryWrapper.Initialize("<SENTRY_DSN>")
+        SentryWrapper.Initialize(My.Settings.SentryDsn)
 
         AttachHandlers()
     End Sub

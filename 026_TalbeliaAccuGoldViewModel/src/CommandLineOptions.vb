@@ -7,7 +7,7 @@ Public Class CommandLineOptions
     ''' <summary>
     ''' Positional arguments that are not options are collected here.
     ''' </summary>
-    <ValueList(GetType(List(Of String)))>
+    <Value(0)>
     Public Property SessionFileNames As IList(Of String)
 
     ''' <summary>
@@ -24,14 +24,14 @@ Public Class CommandLineOptions
         End Get
     End Property
 
-    <[Option]("i"c, "interface", DefaultValue:=ConnectionInterfaceType.Undefined, HelpText := "Select connection interface:
+    <[Option]("i"c, "interface", Default:=ConnectionInterfaceType.Undefined, HelpText := "Select connection interface:
 'USB': First connected USB device, 
 'WifiAccessPoint': First device in AccessPoint Mode via WiFi, 
 'API': Connect to the specified IP-Address or Hostname (see -a and --address), 
 'Simulator': Replay raw data via USB")>
     Public Property ConnectionInterface As ConnectionInterfaceType
 
-    <[Option]("s"c, "stack", DefaultValue:=ConnectionMeasurementStack.Undefined, HelpText := "Select connection stack:
+    <[Option]("s"c, "stack", Default:=ConnectionMeasurementStack.Undefined, HelpText := "Select connection stack:
 'ManualMode': Measure with manual settings,
 'PresetMode': Measure with preset file")>
     Public Property ConnectionStack As ConnectionMeasurementStack
@@ -39,7 +39,7 @@ Public Class CommandLineOptions
     ''' <summary>
     ''' Defaults to empty, which IpAddress turns into loopback.
     ''' </summary>
-    <[Option]("a"c, "address", DefaultValue:="", HelpText := "The IP-Address or hostname that should be used if -i is set to 'API'.")>
+    <[Option]("a"c, "address", Default:="", HelpText := "The IP-Address or hostname that should be used if -i is set to 'API'.")>
     Public Property HostOrIP As String
 
 
@@ -67,16 +67,15 @@ Public Class CommandLineOptions
     End Property
 
 
-    <[Option]("c"c, "startupCommand", DefaultValue:="", HelpText := "Command in URI format, which is executed after startup is finished.
+    <[Option]("c"c, "startupCommand", Default:="", HelpText := "Command in URI format, which is executed after startup is finished.
 Format:  'accu-gold3:<resourcePath>/<command>?<parameters>'
 Example: 'accu-gold3:settings/measuring/profile/view?profileId=p-40'")>
     Public Property StartupCommand As String
 
     ''' <summary>
-    ''' The parser calls this for help output. The returned HelpText reaches the String result
-    ''' through its conversion to String.
+    ''' Builds the help text: the usage lines, then the option list. The returned HelpText reaches
+    ''' the String result through its conversion to String.
     ''' </summary>
-    <HelpOption(HelpText := "Displays this help screen.")>
     Public Function GetUsage() As String
         Dim help = New HelpText With {
             .Heading = New HeadingInfo("Accu-Gold 3", My.Application.Info.Version.ToString()),
@@ -89,7 +88,7 @@ Example: 'accu-gold3:settings/measuring/profile/view?profileId=p-40'")>
         help.AddPreOptionsLine("AccuGold.exe -d USB c:\temp\sessionToOpen.agold")
         ' Options are listed after the pre-option lines, so usage text added later would
         ' follow the option list.
-        help.AddOptions(Me)
+        help.AddOptions(New Parser().ParseArguments(Of CommandLineOptions)(New String() {}))
         Return help
     End Function
 End Class

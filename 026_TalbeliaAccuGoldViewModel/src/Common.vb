@@ -11,18 +11,6 @@ Imports Talbelia.AccuGold.ViewModel.YukonAdapters
 Imports Talbelia.Devices.AccuGold.Definitions
 Imports Talbelia.Yukon.YukonClient.Common
 
-''' <summary>
-''' Thrown by ThrowExIfNotInitialized when a guarded member is read before the first SetDevice,
-''' or while SetDevice is between CleanUpModels and UpdateModels.
-''' </summary>
-Public NotInheritable Class NotInitializedException
-    Inherits Exception
-
-    Public Sub New(message As String)
-        MyBase.New(message)
-    End Sub
-End Class
-
 Partial Public Class ViewModelLocator
     Inherits GalaSoft.MvvmLight.ViewModelBase
     Implements IDisposable
@@ -62,7 +50,7 @@ Partial Public Class ViewModelLocator
     Private _localizationViewModel As ViewModels.LocalizationViewModel
     Private _measurementAnalytics As MeasurementAnalytics
     Private _yukonStateAnalytics As YukonStateAnalytics
-    Private _currentConnectionInterface As Talbelia.Yukon.YukonClient.Common.ConnectionInterfaceType
+    Private _currentConnectionInterface As ConnectionInterfaceType
     Private _isConnectedDigitizerAvailable As Boolean
     Private ReadOnly _mainWindowViewModel As ViewModels.MainWindowViewModel
     Private _deviceDashboardViewModel As ViewModels.AppMenu.DeviceDashboardViewModel
@@ -380,7 +368,7 @@ Partial Public Class ViewModelLocator
         If _settingsWrapper.IsFirstStartup Then
             _isFirstStartup = True
             _settingsWrapper.IsFirstStartup = False
-            _settingsWrapper.PreferredVoltageType = Talbelia.AccuGold.JournalV02.VoltageType.AverageVoltage
+            _settingsWrapper.PreferredVoltageType = VoltageType.AverageVoltage
         ElseIf _telemetry.IsFirstLaunchAfterUpdate() Then
             _isFirstStartupAfterUpdate = True
         End If
@@ -455,7 +443,7 @@ Partial Public Class ViewModelLocator
     Private Shared Function ParseCommandLineOptions(options As String()) As CommandLineOptions
         Dim result = New CommandLineOptions()
         Using parser = New CommandLine.Parser()
-            If Not parser.ParseArguments(options, result) Then result = New CommandLineOptions()
+            CommandLine.ParserResultExtensions.WithParsed(parser.ParseArguments(Of CommandLineOptions)(options), Sub(parsed) result = parsed)
         End Using
         Return result
     End Function
@@ -500,7 +488,7 @@ Partial Public Class ViewModelLocator
         MenuBarViewModel.SelectedConnectionInterface = connectionType.ConnectionInterface
     End Sub
 
-    Private Shared Function HandleUnsupportedConnectionInterface(connectionInterface As Talbelia.Yukon.YukonClient.Common.ConnectionInterfaceType) As Talbelia.Yukon.YukonClient.Common.ConnectionInterfaceType
+    Private Shared Function HandleUnsupportedConnectionInterface(connectionInterface As ConnectionInterfaceType) As ConnectionInterfaceType
         If connectionInterface = ConnectionInterfaceType.Undefined Then
             _log.Warn("Undefined connection interface - switching to USB instead.")
             connectionInterface = ConnectionInterfaceType.USB
@@ -593,7 +581,7 @@ Partial Public Class ViewModelLocator
         End If
 
         _log.Info("No device found. Using standard ip")
-        Return System.Net.IPAddress.Parse("192.168.100.76")
+        Return System.Net.IPAddress.Parse(My.Settings.YukonWifiFallbackAddress)
     End Function
 
     Private Function ScanForYukonDevice() As IPAddress

@@ -37,9 +37,9 @@ Public Class DownloadFullResolutionWaveViewModel
     Public Sub New(appSettings As SettingsWrapper)
         _appSettings = appSettings
         Dim cmdDownload As New TrackingRelayCommand(AddressOf OnDownloadWave, AddressOf CanDownloadWave, NameOf(DownloadFullResolutionWaveViewModel), "Download")
-        _DownloadUICommand = New UICommand(cmdDownload, NameOf(My.Resources.Download))
+        _DownloadUICommand = New UICommand(cmdDownload, NameOf(My.Resources.Download), Nothing, True)
         Dim cmdCancelDownload As New TrackingRelayCommand(AddressOf OnCancelWaveDownload, NameOf(DownloadFullResolutionWaveViewModel), "CancelDownload")
-        _CancelDownloadUICommand = New UICommand(cmdCancelDownload)
+        _CancelDownloadUICommand = New UICommand(cmdCancelDownload, Nothing, Nothing, True)
 
         MessengerInstance.Register(Of YukonStateChangedMessage)(Me, AddressOf OnKlondikeStateChangedMessage)
         MessengerInstance.Register(Of FullResolutionWaveAvailableMessage)(Me, AddressOf OnFullResolutionWaveAvailableMessage)

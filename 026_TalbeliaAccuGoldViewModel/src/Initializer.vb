@@ -92,7 +92,7 @@ Public Class Initializer
     SetStandardFormats()
     SetExportFormats()
     ' Each call assigns a new parametrization, replacing any earlier one.
-    ROI.RoiValuesCalculator.RoiAlgorithmCalculatorBuilderStandardParametrization.Parametrization = New MeasurementCreatorConfiguration()
+    ROI.RoiValuesCalculator.RoiAlgorithmCalculatorBuilderStandardParametrization.Parametrization = New CommonTypes.MeasurementCreatorConfiguration()
   End Sub
 
 

@@ -29,6 +29,17 @@ Public MustInherit Class MenuAction
         End Set
     End Property
 
+    ''' <summary>
+    ''' Without an exception handler, an exception from the action is logged.
+    ''' </summary>
+    Public Sub New(ByVal callBefore As Action, ByVal actionName As String)
+        Me.New(callBefore, actionName, Messenger.Default)
+    End Sub
+
+    Public Sub New(ByVal callBefore As Action, ByVal actionName As String, ByVal messenger As IMessenger)
+        Me.New(callBefore, Sub(ex) Log.Log(LogLevel.Error, ex.ToString()), actionName, messenger)
+    End Sub
+
     Public Sub New(ByVal callBefore As Action, ByVal exceptionHandler As Action(Of Exception), ByVal actionName As String)
         Me.New(callBefore, exceptionHandler, actionName, Messenger.Default)
     End Sub

@@ -417,7 +417,7 @@ Public Class Model
 
         Dim smallestIndex As Integer = -1
 
-        For Each measurement In deleteAll
+        For Each measurement As SingleMeasurement In deleteAll
             ' Index is read before removal. After the loop this holds the Index of the last
             ' measurement removed, or -1 when nothing was removed.
             smallestIndex = measurement.Index
@@ -442,7 +442,7 @@ Public Class Model
         ' Removals go to this copy, so the loop over the original sequence is not disturbed.
         Dim selectionWithoutChildren As List(Of SingleMeasurement) = measurements.ToList()
 
-        For Each measurement In measurements
+        For Each measurement As SingleMeasurement In measurements
             Dim parent As MeasurementItem = GetParentLinkItem(measurement)
             ' The parent-link check must come first. SelectionContainsParent reads Result from the
             ' link item without a null check.

@@ -37,7 +37,7 @@ Public Class RelayCommand(Of T)
     Protected Function ParameterCanBeCasted(ByVal parameter As Object) As Boolean
         Return TypeOf parameter Is T
     End Function
-    Public Sub Execute(ByVal parameter As Object) Implements ICommand.Execute
+    Public Overridable Sub Execute(ByVal parameter As Object) Implements ICommand.Execute
         ' Nothing and parameters of mismatched types fail the TypeOf test, so _execute is
         ' never called with them.
         If ParameterCanBeCasted(parameter) Then _execute(DirectCast(parameter, T))

@@ -9,6 +9,14 @@ Imports GalaSoft.MvvmLight
 Public Class SendMessageMenuAction(Of T As {MessageBase, New})
     Inherits MenuAction
 
+    Public Sub New(callBefore As Action, actionName As String)
+        MyBase.New(callBefore, actionName)
+    End Sub
+
+    Public Sub New(callBefore As Action, actionName As String, messenger As IMessenger)
+        MyBase.New(callBefore, actionName, messenger)
+    End Sub
+
     Protected Overrides Sub InternalExecute(parameter As Object)
         Messenger.Default.Send(Of T)(New T())
     End Sub

@@ -29,6 +29,16 @@ Partial Public MustInherit Class SessionMenuAction
         Me.New(callBefore, actionName, Messenger.Default)
     End Sub
 
+    Public Sub New(callBefore As Action, actionName As String, messenger As IMessenger)
+        MyBase.New(callBefore, actionName, messenger)
+        messenger.Register(Of YukonStateChangedMessage)(Me, AddressOf OnStateChangedMessage)
+        messenger.Register(Of SessionChangedMessage)(Me, AddressOf OnSessionChanged)
+        messenger.Register(Of MeasurementAddedToSessionMessage)(Me, AddressOf OnMeasurementAdded)
+        messenger.Register(Of MeasurementRemovedFromSessionMessage)(Me, AddressOf OnMeasurementRemoved)
+        messenger.Register(Of SessionTitleChangedMessage)(Me, AddressOf OnSessionTitleChanged)
+        messenger.Register(Of CurrentMeasurementRenewed)(Me, AddressOf OnCurrentMeasurementRenewed)
+    End Sub
+
     ' Everyone needs refreshed of UI state once yukon state has changed
     Private Sub OnStateChangedMessage(msg As YukonStateChangedMessage)
         _lastYukonState = msg.Content

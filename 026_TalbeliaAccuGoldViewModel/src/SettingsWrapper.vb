@@ -281,6 +281,10 @@ Partial Public Class SettingsWrapper
         SetAndSave(setNewValue)
     End Sub
 
+    Private Shared Function ValueIsEqualToOld(Of T)(ByVal oldValue As T, ByVal newValue As T) As Boolean
+        Return EqualityComparer(Of T).Default.Equals(oldValue, newValue)
+    End Function
+
     ''' <summary>
     ''' The order is write, then Save, then the event, so listeners see the value already
     ''' stored. If Save throws, the event is not raised, but the new value stays in _settings in

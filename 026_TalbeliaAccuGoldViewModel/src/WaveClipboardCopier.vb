@@ -62,7 +62,7 @@ Public Class WaveClipboardCopier
         ' itself.
         Dim toast = New Toast.ToastFail(My.Resources.ViewModelResources.Toast_WaveExportFailed_Title,
                                         My.Resources.ViewModelResources.Toast_WaveExportFailed_Message,
-                                        Toast.ToastClosingMode.WithUserConfirmation())
+                                        ViewModel.Toast.ToastClosingMode.WithUserConfirmation())
         Dim message As New Messages.ShowToastMessage(toast)
         Messenger.Default.Send(message)
     End Sub
@@ -70,7 +70,7 @@ Public Class WaveClipboardCopier
     Private Shared Sub ShowClipboardPasteSucceededMessage()
         Dim toast = New Toast.ToastSuccess(My.Resources.ViewModelResources.Toast_WaveExportSucceeded_Title,
                                            My.Resources.ViewModelResources.Toast_WaveExportSucceeded_Message,
-                                           Toast.ToastClosingMode.AutoHide())
+                                           ViewModel.Toast.ToastClosingMode.AutoHide())
         Dim message As New Messages.ShowToastMessage(toast)
         Messenger.Default.Send(message)
     End Sub

@@ -36,7 +36,7 @@ Public Class YukonSerialPacketsTransporter
     ''' </summary>
     Private Const PrefixSize As Integer = 6
 
-    Private Shared ReadOnly _log As Logger = New Logger(GetType(YukonSerialPacketsTransporter).FullName)
+    Private Shared ReadOnly _log As Obdedex.LogWrapper.Logger = New Obdedex.LogWrapper.Logger(GetType(YukonSerialPacketsTransporter).FullName)
     Private ReadOnly _chunkReader As IReadChunks
     Private ReadOnly _provider As ISerialPortProvider
     Private _serialPort As ISerialPort
@@ -106,8 +106,8 @@ Public Class YukonSerialPacketsTransporter
         Dim data As Byte() = New Byte(totalLength - 1) {}
         Dim prefix As String = length.ToString("X6", CultureInfo.InvariantCulture)
         'put prefix, than payload into array
-        Array.Copy(Portable.Text.Encoding.ASCII.GetBytes(prefix), 0, data, 0, 6)
-        Array.Copy(Portable.Text.Encoding.ASCII.GetBytes(text), 0, data, 6, length)
+        Array.Copy(System.Text.Encoding.ASCII.GetBytes(prefix), 0, data, 0, 6)
+        Array.Copy(System.Text.Encoding.ASCII.GetBytes(text), 0, data, 6, length)
         _stream.Write(data, 0, totalLength)
         ' Each send keeps the caller waiting 500 ms after the write.
         Thread.Sleep(500)
@@ -128,7 +128,7 @@ Public Class YukonSerialPacketsTransporter
 
     Private Function ReadPrefix() As String
         Dim readBuffer = TryReadNumberOfBytes(6)
-        Return Portable.Text.Encoding.ASCII.GetString(readBuffer)
+        Return System.Text.Encoding.ASCII.GetString(readBuffer)
     End Function
 
     Private Function TryReadNumberOfBytes(ByVal count As Integer) As Byte()
@@ -179,7 +179,7 @@ Public Class YukonSerialPacketsTransporter
             ' even when the read throws.
             AttachToProgressChangedEvent()
             Dim payloadBytes = TryReadNumberOfBytes(payloadLength)
-            payload = Portable.Text.Encoding.ASCII.GetString(payloadBytes)
+            payload = System.Text.Encoding.ASCII.GetString(payloadBytes)
         Finally
             DettachFromProgressChangedEvent()
         End Try

@@ -99,7 +99,7 @@ Public MustInherit Class AccuGoldDeviceBase
     ''' device was reset to, so listeners need not read TriggerSource back.
     ''' </summary>
     Protected Sub RaiseTriggerSourceWasReset(trigSource As TriggerSource)
-        RaiseEvent TriggerSourceWasReset(Me, New TriggerSourceEventArgs() With {.TriggerSource = trigSource})
+        RaiseEvent TriggerSourceWasReset(Me, New TriggerSourceEventArgs(trigSource))
     End Sub
     Public Event WaveModeWasReset As EventHandler(Of WaveModeEventArgs) Implements ICanActivateWaveMode.WaveModeWasReset
     ''' <summary>
@@ -107,7 +107,7 @@ Public MustInherit Class AccuGoldDeviceBase
     ''' reset.
     ''' </summary>
     Protected Sub RaiseWaveModeWasReset(isWaveModeEnabled As Boolean)
-        RaiseEvent WaveModeWasReset(Me, New WaveModeEventArgs() With {.IsWaveModeEnabled = isWaveModeEnabled})
+        RaiseEvent WaveModeWasReset(Me, New WaveModeEventArgs(isWaveModeEnabled))
     End Sub
 
     Protected Sub New()

@@ -1,6 +1,7 @@
 Imports System.Collections.ObjectModel
 Imports FTD2XX_NET
 
+Namespace Digitizer
 Public Class AccuGoldEnumerator
     Implements IDeviceEnumerator
 
@@ -61,3 +62,4 @@ Public Class AccuGoldEnumerator
 
     End Function
 End Class
+End Namespace

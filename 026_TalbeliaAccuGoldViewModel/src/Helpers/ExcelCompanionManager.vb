@@ -148,7 +148,7 @@ Namespace Helpers
                 End Set
             End Property
 
-            Public Sub ReleaseInstance()
+            Public Sub ReleaseInstance() Implements IAmAWindow.ReleaseInstance
                 ' The handler is removed before release so no size events arrive from a released
                 ' instance.
                 RemoveHandler _excelWindow.WindowSizeChanged, AddressOf OnWindowSizeChanged

@@ -41,7 +41,7 @@ Public Class JournalAdapter
         Dim currentSessionId = GetCurrentSessionId()
         ' When the current session is exported, a silent save runs first and the save dialog is
         ' requested only from its callback, so the file reflects the latest state of that session.
-        If message.Session.SessionId = currentSessionId Then
+        If message.Session.Id = currentSessionId Then
             _messenger.Send(New Messages.Session.ForceSaveCurrentJournalSessionSilentlyMessage(Sub() RequestSaveFileLocationFromUser(message.Session)))
         Else
             RequestSaveFileLocationFromUser(message.Session)
@@ -51,7 +51,7 @@ Public Class JournalAdapter
     Private Sub RequestSaveFileLocationFromUser(session As Journal.SessionMetaInfo)
         Dim proposedFileName = SessionFileNameProposer.GetNewFileName(session)
         Dim proposedFileNameWithExtension = FileExtensionConverter.ConvertWhenYukonOrLegacySession(proposedFileName)
-        _messenger.Send(New Messages.GetSaveFileLocationFromUserMessage(proposedFileNameWithExtension, Sub(outputFileName) ExportSessionWithFileName(session.SessionId, outputFileName)))
+        _messenger.Send(New Messages.GetSaveFileLocationFromUserMessage(proposedFileNameWithExtension, Sub(outputFileName) ExportSessionWithFileName(session.Id, outputFileName)))
     End Sub
 
     Private Sub ExportSessionWithFileName(sessionId As Guid, fileName As String)

@@ -46,7 +46,7 @@ Namespace Helpers
 				Await UpdateMeasuringSettingsSets()
 
 			Catch ex As Exception
-				Dim toast As New Toast.ToastWarning(My.Resources.ViewModelResources.Toast_DeleteSettingsProfileFailed_Title, My.Resources.ViewModelResources.Toast_DeleteSettingsProfileFailed_Text, Toast.ToastClosingMode.WithUserConfirmation())
+				Dim toast As New Toast.ToastWarning(My.Resources.ViewModelResources.Toast_DeleteSettingsProfileFailed_Title, My.Resources.ViewModelResources.Toast_DeleteSettingsProfileFailed_Text, ViewModel.Toast.ToastClosingMode.WithUserConfirmation())
 				Me._messenger.Send(New ShowToastMessage(toast))
 			End Try
 		End Sub
@@ -89,10 +89,10 @@ Namespace Helpers
 				Await UpdateMeasuringSettingsSets()
 
 				' Shown only after both the store and the refresh completed.
-				Dim toast As New Toast.ToastSuccess(My.Resources.ViewModelResources.Toast_AddSettingsProfileSuccess_Title, Toast.ToastClosingMode.AutoHide())
+				Dim toast As New Toast.ToastSuccess(My.Resources.ViewModelResources.Toast_AddSettingsProfileSuccess_Title, ViewModel.Toast.ToastClosingMode.AutoHide())
 				Me._messenger.Send(New ShowToastMessage(toast))
 			Catch ex As Exception
-				Dim toast As New Toast.ToastWarning(My.Resources.ViewModelResources.Toast_AddSettingsProfileFailed_Title, My.Resources.ViewModelResources.Toast_AddSettingsProfileFailed_Text, Toast.ToastClosingMode.WithUserConfirmation())
+				Dim toast As New Toast.ToastWarning(My.Resources.ViewModelResources.Toast_AddSettingsProfileFailed_Title, My.Resources.ViewModelResources.Toast_AddSettingsProfileFailed_Text, ViewModel.Toast.ToastClosingMode.WithUserConfirmation())
 				Me._messenger.Send(New ShowToastMessage(toast))
 			End Try
 		End Sub

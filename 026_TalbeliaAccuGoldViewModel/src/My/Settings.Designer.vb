@@ -422,6 +422,48 @@ Namespace My
                 Me("IsUpdated") = value
             End Set
         End Property
+        
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("")>  _
+        Public ReadOnly Property SentryDsn() As String
+            Get
+                Return CType(Me("SentryDsn"),String)
+            End Get
+        End Property
+        
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("127.0.0.1")>  _
+        Public ReadOnly Property YukonWifiFallbackAddress() As String
+            Get
+                Return CType(Me("YukonWifiFallbackAddress"),String)
+            End Get
+        End Property
+        
+        <Global.System.Configuration.UserScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("2000-01-01")>  _
+        Public Property LastUpdateCheckDate() As Date
+            Get
+                Return CType(Me("LastUpdateCheckDate"),Date)
+            End Get
+            Set
+                Me("LastUpdateCheckDate") = value
+            End Set
+        End Property
+        
+        <Global.System.Configuration.UserScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("")>  _
+        Public Property DismissedUpdateVersions() As String
+            Get
+                Return CType(Me("DismissedUpdateVersions"),String)
+            End Get
+            Set
+                Me("DismissedUpdateVersions") = value
+            End Set
+        End Property
     End Class
 End Namespace
 

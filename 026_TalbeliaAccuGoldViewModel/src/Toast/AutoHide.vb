@@ -4,6 +4,10 @@ Namespace Toast
 ''' </summary>
 Public Class AutoHide
     Inherits ToastClosingMode
+
+    Public Sub New()
+        MyBase.New(True)
+    End Sub
 End Class
 
 End Namespace

@@ -4,6 +4,10 @@ Namespace Toast
 ''' </summary>
 Public Class NoAutoHide
     Inherits ToastClosingMode
+
+    Public Sub New()
+        MyBase.New(False)
+    End Sub
 End Class
 
 End Namespace

@@ -222,10 +222,10 @@ Public Class MainWindowViewModel
             Dim confirmToast = New ToastHelp(
                                     ViewModelResources.Toast_MeasuringIntoOlderSessionWarning_Title,
                                     ViewModelResources.Toast_MeasuringIntoOlderSessionWarning_Text,
-                                    Sub() message.Content(True),
+                                    Sub() message.Content.Invoke(True),
                                     ViewModelResources.Toast_DefaultPrimaryActionName_Text,
                                     Nothing, Nothing,
-                                    Sub() message.Content(False),
+                                    Sub() message.Content.Invoke(False),
                                     ViewModelResources.Toast_DefaultCancelActionName_Text
                                 )
             MessengerInstance.Send(New ShowToastMessage(confirmToast))
@@ -266,7 +266,7 @@ Public Class MainWindowViewModel
         Log.Debug("Main Window View Model Received Close Application Message")
         Task.Run(
             Sub()
-                Threading.Thread.Sleep(1500)
+                System.Threading.Thread.Sleep(1500)
                 Dim helper = New DispatcherHelper()
                 helper.CheckBeginInvokeOnUI(
                     Sub() Application.Current.Shutdown())

@@ -35,7 +35,7 @@ Namespace ViewModels
         Public ReadOnly Property OpenCustomTriggerSettingsFolderCommand As RelayCommand
 #End Region
 
-        Private ReadOnly _processStarter As Helpers.IStartAProcess '** to be able to mock the process start
+        Private ReadOnly _processStarter As ViewModel.Helpers.IStartAProcess '** to be able to mock the process start
 
 #Region "Properties"
 
@@ -144,7 +144,7 @@ Namespace ViewModels
             ' If no recipient answers, the unlocked trial is returned. Messenger Send is
             ' synchronous, so the callback has already run when the next line returns. If several
             ' recipients answer, the last one wins.
-            Dim trialMode As IAmATrialMode = Helpers.TrialMode.CreateUnlockedTrial
+            Dim trialMode As IAmATrialMode = ViewModel.Helpers.TrialMode.CreateUnlockedTrial
             MessengerInstance.Send(New GetTrialModeMessage(Sub(mode) trialMode = mode))
             Return trialMode
         End Function

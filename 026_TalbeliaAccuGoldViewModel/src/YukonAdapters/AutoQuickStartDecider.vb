@@ -8,7 +8,7 @@ Namespace YukonAdapters
     ''' <summary>
     ''' Allows auto quick start only when every rule returns True.
     ''' </summary>
-    Public Class AutoQuickStartDecider
+    Partial Public Class AutoQuickStartDecider
         Implements IAutoQuickStartDecider
         Private ReadOnly _rules As ReadOnlyCollection(Of Func(Of Boolean))
 

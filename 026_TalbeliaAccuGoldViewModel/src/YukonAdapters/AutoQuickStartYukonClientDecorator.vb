@@ -98,7 +98,7 @@ Namespace YukonAdapters
             _log.Trace("Exit")
         End Sub
 
-        Public Sub [Stop]() Implements IMeasurementStartYukonClientDecorator.Stop, ISingleDeviceSession.Stop
+        Public Sub [Stop]() Implements IMeasurementStartYukonClientDecorator.Stop
             _log.Trace("Enter")
 
             ' Only the session is stopped; StopRecording is not called.
@@ -107,7 +107,7 @@ Namespace YukonAdapters
             _log.Trace("Exit")
         End Sub
 
-        Public Sub StartRecording() Implements IStartAMeasurement.StartRecording
+        Public Sub StartRecording() Implements IRecordMeasurements.StartRecording
             _log.Trace("Enter")
             ' Settings are sent before recording starts so the recording uses the current
             ' UseDapAsIcForQuickStart and UseDlpAsIcForQuickStart values.
@@ -133,7 +133,7 @@ Namespace YukonAdapters
             _log.Trace("Exit")
         End Sub
 
-        Public Sub StopRecording() Implements IStartAMeasurement.StopRecording
+        Public Sub StopRecording() Implements IRecordMeasurements.StopRecording
             _log.Trace("Enter")
             _measurementRecorder.StopRecording()
             _log.Trace("Exit")

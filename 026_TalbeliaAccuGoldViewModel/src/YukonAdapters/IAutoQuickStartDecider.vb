@@ -1,5 +1,5 @@
 Namespace YukonAdapters
-  Public Interface IAutoQuickStartDecider
+  Partial Public Interface IAutoQuickStartDecider
 
     ''' <summary>
     ''' Takes no arguments, so the decision rests on the implementation's own state.

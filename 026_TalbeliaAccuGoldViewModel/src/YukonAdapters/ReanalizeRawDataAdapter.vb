@@ -94,7 +94,7 @@ Public Class ReanalizeRawDataAdapter
     ''' type falls back to its direct base type only, which must itself be mapped.
     ''' </summary>
     Private Shared Function ExtractYukonState(results As YukonDataDictionary) As YukonState
-        Dim yukonState = YukonState.Finished
+        Dim yukonState As YukonState = YukonState.Finished
         Dim yukonStateBase As YukonStateBase = New DigitizerErrorState()
         Dim digitizerState = CStr(results(DigitizerErrorIdentifier))
 
@@ -232,7 +232,6 @@ Public Class ReanalizeRawDataAdapter
                 Dim measurementWrapper As New MeasurementWrapper(measurement)
                 measurementWrapper.SetMeasurementResult(ItemTypes.TotalDuration,
                                                         Sensors.Digitizer,
-                                                        DeviceTypes.AccuGoldUsbDevice,
                                                         StandardUnits.Second,
                                                         (CType(mi.Result, ValueOfDouble)).Data)
             End If

@@ -42,13 +42,13 @@ Namespace YukonAdapters
 
 #Region "Public Interface"
 
-        Public ReadOnly Property Connected As Boolean Implements ICanWriteData.Connected
+        Public ReadOnly Property Connected As Boolean Implements ISpeakTcp.Connected
             Get
                 Return _tcpClient.Connected
             End Get
         End Property
 
-        Public Property ReceiveTimeout As Integer Implements IMightTimeout.ReceiveTimeout
+        Public Property ReceiveTimeout As Integer Implements ISpeakTcp.ReceiveTimeout
             Get
                 Return _tcpClient.ReceiveTimeout
             End Get
@@ -57,7 +57,7 @@ Namespace YukonAdapters
             End Set
         End Property
 
-        Public Property SendTimeout As Integer Implements IMightTimeout.SendTimeout
+        Public Property SendTimeout As Integer Implements ISpeakTcp.SendTimeout
             Get
                 Return _tcpClient.SendTimeout
             End Get
@@ -82,7 +82,7 @@ Namespace YukonAdapters
             End Try
         End Sub
 
-        Public Sub Close() Implements ICanCloseConnection.Close
+        Public Sub Close() Implements ISpeakTcp.Close
             Try
                 _tcpClient.Close()
             Catch e As SocketException
@@ -107,7 +107,7 @@ Namespace YukonAdapters
         Public Function BeginConnect(host As String,
                                      port As Integer,
                                      requestCallback As AsyncCallback,
-                                     tcpClient As ISpeakTcp) As IAsyncResult Implements ICanConnect.BeginConnect
+                                     tcpClient As ISpeakTcp) As IAsyncResult Implements ISpeakTcp.BeginConnect
             Try
                 ' The caller's ISpeakTcp is passed as the async state, so the callback can recover
                 ' it from AsyncState.
@@ -120,7 +120,7 @@ Namespace YukonAdapters
             End Try
         End Function
 
-        Public Sub EndConnect(connectRequest As IAsyncResult) Implements ICanConnect.EndConnect
+        Public Sub EndConnect(connectRequest As IAsyncResult) Implements ISpeakTcp.EndConnect
             Try
                 _tcpClient.EndConnect(connectRequest)
 

@@ -171,7 +171,7 @@ Public Class InitialProfileYukonClientDecorator
 		Return mergedDataDictionary
 	End Function
 
-	Public Sub [Stop]() Implements IControlAYukonSession.Stop
+	Public Sub [Stop]() Implements IControlAYukonSessionWithActionAfterStart.Stop
 		_log.Trace("Enter")
 		_sessionController.Stop()
 		_log.Trace("Exit")

@@ -83,7 +83,7 @@ Friend Class YukonSessionLoader
 		UpdateWavesIfAny(yukonMeasurement, measurement)
 		Dim manipulator As New MeasurementManipulator(measurement)
 		' The state is set to Measured only after results and waves are applied.
-		manipulator.SetState(MeasurementState.Measured)
+		manipulator.SetState(Obdedex.MeasurementFramework.Measurement.MeasurementState.Measured)
 		Return measurement
 	End Function
 
@@ -101,7 +101,7 @@ Friend Class YukonSessionLoader
 		Dim justWavelessYukonDataDictionary = converter.Convert(results)
 
 		If justWaveDictionary.Count > 0 Then
-			Dim waveTranslator = New MeasurementWaveResultTranslatorFactory(Of MeasurementFullWaveResultTranslator).Create(measurement)
+			Dim waveTranslator = (New MeasurementWaveResultTranslatorFactory(Of MeasurementFullWaveResultTranslator)()).Create(measurement)
 			waveTranslator.UpdateWaveResults(justWavelessYukonDataDictionary, justWaveDictionary)
 		End If
 	End Sub

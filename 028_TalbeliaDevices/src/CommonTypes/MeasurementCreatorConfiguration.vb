@@ -219,7 +219,7 @@ Namespace CommonTypes
             ByVal sensorNominator As SensorType, _
             ByVal itemDenominator As ItemType, _
             ByVal sensorDenominator As SensorType, _
-            ByVal prefixForDenominator As Prefix) _
+            ByVal prefixForDenominator As SIMetricPrefix) _
             As TwoWavesAlgorithmInputFactory
             Dim nominatorFilter As New FilterInputForItemTypeAndSensorType(itemNominator, sensorNominator)
             Dim denominatorFilter As New FilterInputForItemTypeAndSensorType(itemDenominator, sensorDenominator)

@@ -25,7 +25,7 @@ Namespace Digitizer
         ''' <summary>
         ''' Copies both values over the current ones without validation; a Nothing argument throws.
         ''' </summary>
-        Public Sub MergeFrom(ByVal chamberSettings As IChamberSettings)
+        Public Sub MergeFrom(ByVal chamberSettings As IChamberSettings) Implements IChamberSettings.MergeFrom
             AveragesInPeaks = chamberSettings.AveragesInPeaks
             RiseTimeMicroseconds = chamberSettings.RiseTimeMicroseconds
         End Sub

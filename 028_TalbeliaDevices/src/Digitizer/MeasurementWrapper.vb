@@ -126,6 +126,19 @@ Public Class MeasurementWrapper
         _manipulator.GetOrCreateItemWithValue(itemType, sensorType, _deviceType, value)
     End Sub
 
+    Public Sub SetMeasurementResult(ByVal itemType As ItemType, ByVal sensorType As SensorType, ByVal value As DateTime) Implements IMeasurementWrapper.SetMeasurementResult
+        Dim itemTriple = New MeasurementItemIdentifierTriple(itemType, sensorType, _deviceType)
+        Dim itemResult As ValueOfDateTime = DirectCast(_manipulator.GetOrCreateItemWithValueType(itemTriple, GetType(ValueOfDateTime)).Result, ValueOfDateTime)
+        itemResult.SetData(value)
+    End Sub
+
+    Public Sub SetTimeInterval(ByVal itemType As ItemType, ByVal sensorType As SensorType, ByVal value As TimeIntervalData,
+                               ByVal significantDigits As Integer, ByVal unitOfCorrespondingWave As AtomUnit) Implements IMeasurementWrapper.SetTimeInterval
+        Dim itemTriple = New MeasurementItemIdentifierTriple(itemType, sensorType, _deviceType)
+        Dim itemResult As ValueOfTimeInterval = DirectCast(_manipulator.GetOrCreateItemWithValueType(itemTriple, GetType(ValueOfTimeInterval), significantDigits, unitOfCorrespondingWave).Result, ValueOfTimeInterval)
+        itemResult.SetData(value)
+    End Sub
+
     Public Sub SetMeasurementResult(ByVal itemType As ItemType, ByVal sensorType As SensorType, ByVal value As String) Implements IMeasurementWrapper.SetMeasurementResult
         Dim itemTriple = New MeasurementItemIdentifierTriple(itemType, sensorType, _deviceType)
         Dim itemResult As ValueOfString = DirectCast(_manipulator.GetOrCreateItemWithValueType(itemTriple, GetType(ValueOfString)).Result, ValueOfString)

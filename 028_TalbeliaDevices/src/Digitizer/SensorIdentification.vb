@@ -47,11 +47,11 @@ Public Class SensorIdentification
     ' Only the first character of CalReport selects the rule, in either case. An empty CalReport
     ' throws from First. Any letter other than these three rejects the combination.
     Select Case Me.DigitizerInfo.CalReport.ToUpper().First
-      Case "D"
+      Case "D"c
         Return IsAgmsDiagnosticSensor()
-      Case "M"
+      Case "M"c
         Return Not IsAgmsDiagnosticSensor()
-      Case "B"
+      Case "B"c
         Return True
       Case Else
         Return False

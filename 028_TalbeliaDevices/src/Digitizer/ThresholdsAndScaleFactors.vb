@@ -153,8 +153,8 @@ Namespace Digitizer
       _isPinned = False
     End Sub
 
-    Public Sub ClearTriggers()
-      For Each input In Inputs
+    Public Sub ClearTriggers() Implements IThresholdsAndScaleFactors.ClearTriggers
+      For Each input As DigitizerInput In Inputs
         ' This is the same start value CreateStandard gives inputs without a start trigger.
         StartThreshold(input) = 20000000
         StopThreshold(input) = 0
@@ -165,8 +165,8 @@ Namespace Digitizer
       Next
     End Sub
 
-    Public Sub MakeAllSensorsIrrelevant()
-      For Each input In Inputs
+    Public Sub MakeAllSensorsIrrelevant() Implements IThresholdsAndScaleFactors.MakeAllSensorsIrrelevant
+      For Each input As DigitizerInput In Inputs
         RelativeStopThreshold(input) = 0
       Next
     End Sub

@@ -70,6 +70,13 @@ Namespace Measurement
         End Function
 
         ''' <summary>
+        ''' Whether an item of the item type holds a value whose data is a T.
+        ''' </summary>
+        Public Function Contains(Of T)(itemType As ItemType) As Boolean
+            Return _items.Any(Function(i) i.IdentifierTriple.ItemType.Equals(itemType) AndAlso TypeOf i.Result Is Values.ValueBase(Of T))
+        End Function
+
+        ''' <summary>
         ''' The distinct item types of the items, in item order.
         ''' </summary>
         Public ReadOnly Property ItemTypes As IEnumerable(Of ItemType)

@@ -285,7 +285,7 @@ Namespace Helpers.Session
 
             RecordTelemetryEvent(exception)
 
-            DispatcherHelper.CheckBeginInvokeOnUI(Sub()
+            GalaSoft.MvvmLight.Threading.DispatcherHelper.CheckBeginInvokeOnUI(Sub()
                                                       Messenger.Default.Send(New HideWaitCursorMessage())
                                                       If Not exception Is Nothing Then
                                                           HandleExportException(exception)
@@ -336,7 +336,7 @@ Namespace Helpers.Session
 
             ' Success hides itself after 3 s and does not bring the main window forward. The
             ' warning and failure toasts wait for the user.
-            Dim toast As BaseToast = New ToastSuccess(ViewModelResources.Toast_WaveExportSucceeded_Title, ViewModelResources.Toast_WaveExportSucceeded_Message, ToastClosingMode.AutoHide()) With {
+            Dim toast As ToastBase = New ToastSuccess(ViewModelResources.Toast_WaveExportSucceeded_Title, ViewModelResources.Toast_WaveExportSucceeded_Message, ToastClosingMode.AutoHide()) With {
                 .AutoHideTimeoutInMilliSeconds = 3000
             }
             Dim [showToastMessage] = New ShowToastMessage(toast) With {

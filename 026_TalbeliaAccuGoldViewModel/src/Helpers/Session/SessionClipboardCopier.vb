@@ -31,7 +31,7 @@ Public NotInheritable Class SessionClipboardCopier
         ' Duplicates are removed only after every column has been added.
         builder.PurgeTripleDoubles()
 
-        Dim exportTriples = builder.Triples
+        Dim exportTriples = builder.Triples.ToList()
         ' Added after the purge, so the error message is always the last column and is never
         ' deduplicated.
         exportTriples.Add(New MeasurementItemIdentifierTriple(ItemTypes.ErrorMessage, Sensors.Digitizer, DeviceTypes.AccuGoldUsbDevice))

@@ -228,7 +228,7 @@ Namespace Helpers.Session
 			' without a header adds none.
 			AddHeader(table, columnDefinitions)
 
-			For Each measurement In measurements
+			For Each measurement As SingleMeasurement In measurements
 				' Each measurement becomes one row, so an empty sequence yields a table with only
 				' the header rows.
 				Dim row = ConvertMeasurementToRow(columnDefinitions, measurement)
@@ -387,7 +387,7 @@ Namespace Helpers.Session
 
 			' CheckBeginInvokeOnUI needs DispatcherHelper.Initialize to have run on the UI thread.
 			' It runs the action inline when already on that thread.
-			DispatcherHelper.CheckBeginInvokeOnUI(Sub()
+			GalaSoft.MvvmLight.Threading.DispatcherHelper.CheckBeginInvokeOnUI(Sub()
 				                                      'Hides the wait animation
 				                                      MessengerInstance.Send(New HideWaitCursorMessage)
 

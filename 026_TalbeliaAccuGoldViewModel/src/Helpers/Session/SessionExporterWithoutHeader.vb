@@ -117,7 +117,7 @@ Namespace Helpers.Session
 		''' <summary>
 		''' Gets the value from the measurement item.
 		''' </summary>
-		Private Function GetValue(measurementItem As MeasurementItem,
+		Private Overloads Function GetValue(measurementItem As MeasurementItem,
 		                          culture As CultureInfo) _
 			As Object
 			'Python cannot handle per se converted numbers adequately, therefore transferring the en-us format to it is a delegate here.

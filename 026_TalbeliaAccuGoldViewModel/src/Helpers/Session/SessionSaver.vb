@@ -70,7 +70,7 @@ Namespace Helpers.Session
                 ' One entry is added per measurement, in collection order. A measurement lacking
                 ' an item still gets an entry with empty strings, so positions stay aligned with
                 ' the measurements.
-                For Each measurement In session.Measurements.Items
+                For Each measurement As SingleMeasurement In session.Measurements.Items
                     Dim rawDataFileName As String = GetRawDataFileNameWithFullPath(measurement)
                     Dim rawDataPrefix As String = GetRawDataPrefixFromMeasurementIndex(measurement)
                     rawDataCollection.Add(New Tuple(Of String, String)(rawDataFileName, rawDataPrefix))

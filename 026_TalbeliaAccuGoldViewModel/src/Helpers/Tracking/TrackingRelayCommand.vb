@@ -30,12 +30,12 @@ Namespace Helpers.Tracking
     ''' <summary>
     ''' Same as the non-generic command, for commands that take a parameter of type T.
     ''' </summary>
-    Public Class TrackingRelayCommand(Of T) : Inherits GalaSoft.MvvmLight.CommandWpf.RelayCommand(Of T)
+    Public Class TrackingRelayCommand(Of T) : Inherits RelayCommand(Of T)
 
         Friend ReadOnly CommandTracker As RelayCommandTracker
 
         Public Sub New(execute As Action(Of T), canExecute As Func(Of T, Boolean), className As String, commandName As String)
-            MyBase.New(execute, canExecute)
+            MyBase.New(execute, AddressOf canExecute.Invoke)
             CommandTracker = New RelayCommandTracker(className, commandName)
         End Sub
 

@@ -1,4 +1,4 @@
-Namespace Talbelia.AccuGold
+Namespace Global.Talbelia.AccuGold
 ''' <summary>
 ''' Declares no members; its namespace nests Talbelia.AccuGold again inside ViewModel.
 ''' </summary>

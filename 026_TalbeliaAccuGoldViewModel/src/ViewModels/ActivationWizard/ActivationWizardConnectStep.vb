@@ -181,7 +181,7 @@ Namespace ViewModels.ActivationWizard
         End Sub
 
         Private Sub SetConnectingState()
-            DispatcherHelper.CheckBeginInvokeOnUI(
+            GalaSoft.MvvmLight.Threading.DispatcherHelper.CheckBeginInvokeOnUI(
                 Sub()
                     ConnectionState = My.Resources.ViewModelResources.ActivationWizardDialog_ConnectionStep_ReadingState
                     ReadingSerialSucceeded = False
@@ -198,7 +198,7 @@ Namespace ViewModels.ActivationWizard
         End Sub
 
         Private Sub SetSuccessState()
-            DispatcherHelper.CheckBeginInvokeOnUI(
+            GalaSoft.MvvmLight.Threading.DispatcherHelper.CheckBeginInvokeOnUI(
                 Sub()
                     ConnectionState = My.Resources.ViewModelResources.ActivationWizardDialog_ConnectionStep_FinishedState
                     ReadingSerialSucceeded = True
@@ -211,7 +211,7 @@ Namespace ViewModels.ActivationWizard
         End Sub
 
         Private Sub SetFailState()
-            DispatcherHelper.CheckBeginInvokeOnUI(
+            GalaSoft.MvvmLight.Threading.DispatcherHelper.CheckBeginInvokeOnUI(
                 Sub()
                     ConnectionState = My.Resources.ViewModelResources.ActivationWizardDialog_ConnectionStep_ErrorState
                     ReadingSerialSucceeded = False

@@ -115,7 +115,7 @@ Public Class AppMenuProfileFavoritesViewModel
     Public ReadOnly Property OpenPresetFavoriteCommand As New RelayCommand(Of Windows.RoutedEventArgs)(AddressOf OnOpenPresetFavorite)
 
     Private Sub OnOpenPresetFavorite(args As Windows.RoutedEventArgs)
-        Dim senderListview As Controls.ListView = CType(args.Source, Controls.ListView)
+        Dim senderListview As System.Windows.Controls.ListView = CType(args.Source, System.Windows.Controls.ListView)
         ' Clearing the selection below can lead here again with no item selected, which must do
         ' nothing.
         If senderListview.SelectedItem Is Nothing Then

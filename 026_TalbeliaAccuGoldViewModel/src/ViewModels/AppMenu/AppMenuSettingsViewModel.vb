@@ -116,7 +116,7 @@ Namespace ViewModels.AppMenu
                                       AppMenu_Settings_ImportProfileLibrary_Dialog_CancelButton_Text)
 
             ' CloseAppMenu is False so the menu stays open behind the dialog.
-            MessengerInstance.Send(New ShowToastMessage(toast) With {.CloseAppMenu = False})
+            MessengerInstance.Send(New ShowToastMessage(toast) With {.CloseMenu = False})
         End Sub
 
         Private Function GetCurrentProfileLibraryVersion() As String
@@ -148,7 +148,7 @@ Namespace ViewModels.AppMenu
             Dim toast = New ToastWarning(AppMenu_Settings_ImportProfileLibraryFailed_Dialog_Title,
                                          AppMenu_Settings_ImportProfileLibraryFailed_Dialog_Body,
                                          ToastClosingMode.WithUserConfirmation())
-            MessengerInstance.Send(New ShowToastMessage(toast) With {.CloseAppMenu = False})
+            MessengerInstance.Send(New ShowToastMessage(toast) With {.CloseMenu = False})
         End Sub
 
         Private Sub OnImportConfirmed(filePath As String)
@@ -162,7 +162,7 @@ Namespace ViewModels.AppMenu
                 Dim toast = New ToastSuccess(AppMenu_Settings_ImportProfileLibrarySuccess_Dialog_Title,
                                              AppMenu_Settings_ImportProfileLibrarySuccess_Dialog_Content,
                                              ToastClosingMode.AutoHide())
-                MessengerInstance.Send(New ShowToastMessage(toast) With {.CloseAppMenu = False})
+                MessengerInstance.Send(New ShowToastMessage(toast) With {.CloseMenu = False})
 
                 ' Sent only on success, after the success toast, so listeners can reload the
                 ' imported library.

@@ -376,7 +376,7 @@ Namespace ViewModels.AppMenu
             ' GetTrialModeMessage. The messenger delivers synchronously, so any reply has already
             ' overwritten trialMode before the Return below. Each call asks again; nothing is
             ' cached.
-            Dim trialMode As IAmATrialMode = Helpers.TrialMode.CreateUnlockedTrial()
+            Dim trialMode As IAmATrialMode = ViewModel.Helpers.TrialMode.CreateUnlockedTrial()
             MessengerInstance.Send(New GetTrialModeMessage(Sub(receivedTrialMode) trialMode = receivedTrialMode))
             Return trialMode
         End Function
@@ -403,7 +403,7 @@ Namespace ViewModels.AppMenu
             If msg.ActivateMainWindow Then
                 MessengerInstance.Send(New BringMainWindowIntoViewMessage)
             End If
-            If msg.CloseAppMenu Then
+            If msg.CloseMenu Then
                 MessengerInstance.Send(New CloseAppMenuMessage)
             End If
 

@@ -155,10 +155,10 @@ Public Class JournalViewModel
         If Me._shouldWarnBeforeRecording AndAlso Me.IsCurrentSessionHistoricJournalSession() Then
             MessengerInstance.Send(New ConfirmRecordingInHistoricSessionMessage(Sub(confirmed As Boolean)
                                                                                     Me._shouldWarnBeforeRecording = Not confirmed
-                                                                                    message.Callback(confirmed)
+                                                                                    message.Callback.Invoke(confirmed)
                                                                                 End Sub))
         Else
-            message.Callback(True)
+            message.Callback.Invoke(True)
         End If
     End Sub
 

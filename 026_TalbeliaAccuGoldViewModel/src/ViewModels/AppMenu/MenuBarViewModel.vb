@@ -208,7 +208,7 @@ Public Class MenuBarViewModel
             settings,
             New FileSystem(),
             yukonConnectionViewModel,
-            New DispatcherHelper(),
+            New ViewModel.Helpers.DispatcherHelper(),
             messenger,
             New ProcessStarter(),
             New TriggerSettingsConfigurationLoader(New FileSystem()),

@@ -251,7 +251,7 @@ Namespace ViewModels.Device
             Dim waitingFor = 0
             While ConnectionState <> ConnectionStatus.Offline
                 _log.Info($"Current State '{ConnectionState}' - Awaiting offline state...")
-                Threading.Thread.Sleep(300)
+                System.Threading.Thread.Sleep(300)
                 waitingFor += 1
             End While
             If waitingFor > 0 Then
@@ -264,7 +264,7 @@ Namespace ViewModels.Device
             Dim waitingFor = 0
             While ConnectionState = ConnectionStatus.Init
                 _log.Info($"Current State '{ConnectionState}' - Awaiting state, where disonnect is allowed...")
-                Threading.Thread.Sleep(300)
+                System.Threading.Thread.Sleep(300)
                 waitingFor += 1
             End While
             If waitingFor > 0 Then

@@ -23,7 +23,7 @@ Namespace ViewModels.Device
         Private Sub OnKlondikeStateChanged(msg As YukonStateChangedMessage)
             Dim state As YukonState = msg.Content
             Dim uiState As KlondikeUiState = KlondikeUiStateMapFactory.Default.Item(state)
-            If uiState.MeasurementStateSound <> MeasurementStateSound.[Nothing] Then
+            If uiState.MeasurementStateSound <> MeasurementStateSound.NoSound Then
                 If _lastState <> state Then 'avoid multiple executions because state is sent several times in sequence
                     If uiState.MeasurementStateSound = MeasurementStateSound.ConnectSound Then
                         _audioPlayer.PlayConnectedSound()

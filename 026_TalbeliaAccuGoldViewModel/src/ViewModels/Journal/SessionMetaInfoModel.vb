@@ -23,7 +23,7 @@ Namespace ViewModels.Journal
 
         Public ReadOnly Property SessionId As Guid
             Get
-                Return _source.SessionId
+                Return _source.Id
             End Get
         End Property
 

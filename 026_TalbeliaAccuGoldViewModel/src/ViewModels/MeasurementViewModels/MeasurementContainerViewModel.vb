@@ -295,7 +295,7 @@ Namespace ViewModels.MeasurementViewModels
 
             ' Runs on the UI thread via the dispatcher, whatever thread sent the command or
             ' message.
-            DispatcherHelper.RunAsync(Sub() _collectionView.MoveCurrentTo(_views(0)))
+            GalaSoft.MvvmLight.Threading.DispatcherHelper.RunAsync(Sub() _collectionView.MoveCurrentTo(_views(0)))
 
             IsSessionViewCurrentContent = False
             IsMainViewCurrentContent = True
@@ -303,29 +303,29 @@ Namespace ViewModels.MeasurementViewModels
             IsAdditionalViewCurrentContent = False
             ' Queued after the move, so these notifications are raised again after CurrentContent
             ' has changed.
-            DispatcherHelper.RunAsync(Sub() NotifySelectedTabChanged())
+            GalaSoft.MvvmLight.Threading.DispatcherHelper.RunAsync(Sub() NotifySelectedTabChanged())
         End Sub
 
         Private Sub ChangeToWaveView()
             Log.Debug("ChangeToWaveView-Command")
-            DispatcherHelper.RunAsync(Sub() _collectionView.MoveCurrentTo(_views(1)))
+            GalaSoft.MvvmLight.Threading.DispatcherHelper.RunAsync(Sub() _collectionView.MoveCurrentTo(_views(1)))
 
             IsSessionViewCurrentContent = False
             IsMainViewCurrentContent = False
             IsWaveViewCurrentContent = True
             IsAdditionalViewCurrentContent = False
-            DispatcherHelper.RunAsync(Sub() NotifySelectedTabChanged())
+            GalaSoft.MvvmLight.Threading.DispatcherHelper.RunAsync(Sub() NotifySelectedTabChanged())
         End Sub
 
         Private Sub ChangeToAdditionalView()
             Log.Debug("ChangeToAdditionalView-Command")
-            DispatcherHelper.RunAsync(Sub() _collectionView.MoveCurrentTo(_views(2)))
+            GalaSoft.MvvmLight.Threading.DispatcherHelper.RunAsync(Sub() _collectionView.MoveCurrentTo(_views(2)))
 
             IsSessionViewCurrentContent = False
             IsMainViewCurrentContent = False
             IsWaveViewCurrentContent = False
             IsAdditionalViewCurrentContent = True
-            DispatcherHelper.RunAsync(Sub() NotifySelectedTabChanged())
+            GalaSoft.MvvmLight.Threading.DispatcherHelper.RunAsync(Sub() NotifySelectedTabChanged())
 
         End Sub
 

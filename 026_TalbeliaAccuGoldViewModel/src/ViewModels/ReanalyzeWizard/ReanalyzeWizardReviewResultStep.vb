@@ -31,7 +31,7 @@ Namespace ViewModels.ReanalyzeWizard
             ' Builds a separate measurement view model that shares the wizard's settings wrapper
             ' and messenger. Viewing profiles are loaded from the store once, when this step is
             ' constructed.
-            _measurementViewModel = New MeasurementMainViewModel(New BandwidthFilterViewModel(), New Helpers.ClipboardWrapper(), _reanalyzeWizard.SettingsWrapper, messenger, ViewingProfileCollectionViewModel.LoadFromProfileStore(New Helpers.MeasureProfileStore()), New RawDataExporter())
+            _measurementViewModel = New MeasurementMainViewModel(New BandwidthFilterViewModel(), New ViewModel.Helpers.ClipboardWrapper(), _reanalyzeWizard.SettingsWrapper, messenger, ViewingProfileCollectionViewModel.LoadFromProfileStore(New ViewModel.Helpers.MeasureProfileStore()), New RawDataExporter())
             ' The processing step handles the same message to navigate. This step only takes the
             ' result.
             MessengerInstance.Register(Of ReanalizingRawDataFinishedMessage)(Me, AddressOf OnReanalizingRawDataFinishedMessage)

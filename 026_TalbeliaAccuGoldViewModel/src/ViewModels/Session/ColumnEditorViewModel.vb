@@ -409,7 +409,7 @@ Namespace ViewModels.Session
 			Dim list = New List(Of ColumnItem)
 
 			For Each triple In triples
-				Dim columnItem = ColumnItem.FromColumnHeader(New ListViewColumnHeader(triple, MessengerInstance))
+				Dim columnItem As ColumnItem = ColumnItem.FromColumnHeader(New ListViewColumnHeader(triple, MessengerInstance))
 
 				list.Add(columnItem)
 

@@ -238,7 +238,7 @@ Namespace ViewModels.Session
 
         Private Sub OnProfileContainerPropertyChanged(sender As Object, e As PropertyChangedEventArgs)
             ' Profile switches and item changes made while the table is hidden only mark it dirty.
-            If e.PropertyName = NameOf(ProfileContainer.Profile) OrElse e.PropertyName = NameOf(ProfileContainer.ProfileMeasurementItems) Then
+            If e.PropertyName = NameOf(MeasurementDisplayProfilePair.Profile) OrElse e.PropertyName = NameOf(MeasurementDisplayProfilePair.ProfileMeasurementItems) Then
                 HandleColumnPresetChangeIfNotActive()
             End If
         End Sub
@@ -308,8 +308,8 @@ Namespace ViewModels.Session
         ''' replaced without a change notification, so this is only called from the constructor.
         ''' </summary>
         Private Sub BuildColumnHeaders()
-            Dim available As ReadOnlyObservableCollection(Of MeasurementItemIdentifierTriple) = ProfileDefinitionGenerator.CreateListAvailableColumnsProfile().Items
-            Dim active As ReadOnlyObservableCollection(Of MeasurementItemIdentifierTriple) = ProfileMenuViewModel.Profiles.AutoProfile.Items
+            Dim available As IEnumerable(Of MeasurementItemIdentifierTriple) = ProfileDefinitionGenerator.CreateListAvailableColumnsProfile().Items
+            Dim active As IEnumerable(Of MeasurementItemIdentifierTriple) = ProfileMenuViewModel.Profiles.AutoProfile.Items
             Dim columnheaderList As List(Of ListViewColumnHeader) = GetColumnHeadersFromTriples(available, active)
             _columnHeaders = New ObservableCollection(Of ListViewColumnHeader)(columnheaderList)
         End Sub
@@ -466,7 +466,7 @@ Namespace ViewModels.Session
 
                 ' Queued on the UI dispatcher so scrolling happens after the add has been
                 ' processed there. The sleep holds that thread for 100 ms before the scroll.
-                DispatcherHelper.RunAsync(Sub()
+                GalaSoft.MvvmLight.Threading.DispatcherHelper.RunAsync(Sub()
                                               Thread.Sleep(100)
                                               SyncSelectionFromViewAndScrollSelectedMeasurementIntoView()
                                               ScrollMeasurementIntoView(measurement)
@@ -635,7 +635,7 @@ Namespace ViewModels.Session
 
             Dim headerTriplesList As New List(Of MeasurementItemIdentifierTriple)
 
-            For Each header In newColumnHeaders
+            For Each header As ListViewColumnHeader In newColumnHeaders
                 headerTriplesList.Add(header.Triple)
             Next
 

@@ -8,7 +8,7 @@ Namespace CommonTypes.Profiles
 ''' </summary>
 ''' <remarks>Obdedex.MeasurementFramework</remarks>
 Partial Public Class ListViewProfileMapper
-    Inherits Obdedex.MeasurementFramework.Profiles.ProfileMapper
+    Inherits ProfileMapper
 
 #Region "Private Constants"
 #End Region

@@ -34,11 +34,11 @@ Namespace CommonTypes.Profiles
                 .Add(New MeasurementItemIdentifierTriple(KVPPV, Dynalyzer, DeviceType))
                 ' FWHM is taken from the Digitizer, not the Dynalyzer, even though it sits with
                 ' the kV items. The same pairing is used in every profile here.
-                .Add(New MeasurementItemIdentifierTriple(FullWidthHalfMax, Digitizer, DeviceType))
+                .Add(New MeasurementItemIdentifierTriple(FullWidthHalfMax, Sensors.Digitizer, DeviceType))
 
                 .Add(New MeasurementItemIdentifierTriple(DoseAreaProduct, DAPChamber, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(DoseAreaProductRate, DAPChamber, DeviceType)) ' no Null sensor needed, only one DAP rate.
-                .Add(New MeasurementItemIdentifierTriple(TotalPulseCount, Digitizer, DeviceType))
+                .Add(New MeasurementItemIdentifierTriple(TotalPulseCount, Sensors.Digitizer, DeviceType))
 
                 'AGMS-DAP with Clamp-On                                                            None              Main Unit
                 ' & 
@@ -88,7 +88,7 @@ Namespace CommonTypes.Profiles
                 .Add(New MeasurementItemIdentifierTriple(KVAverage, Dynalyzer, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(KiloVoltPeak, Dynalyzer, DeviceType)) ' Skip kV ripple, don't think it is used much.
                 .Add(New MeasurementItemIdentifierTriple(KVPPV, Dynalyzer, DeviceType))
-                .Add(New MeasurementItemIdentifierTriple(FullWidthHalfMax, Digitizer, DeviceType))
+                .Add(New MeasurementItemIdentifierTriple(FullWidthHalfMax, Sensors.Digitizer, DeviceType))
 
                 ' From manual:  Identical
                 'Sensor. In Manual, Exposure or Fluoro modes,                               Ion Chamber                          No Kerma, no IC X-Ray Exposure (Old name.)
@@ -106,7 +106,7 @@ Namespace CommonTypes.Profiles
                 .Add(New MeasurementItemIdentifierTriple(DoseRate, IonChamber, DeviceType))
                 ' TotalPulseCount is added in every profile here. PulseRate is added only in the
                 ' Fluoro variants.
-                .Add(New MeasurementItemIdentifierTriple(TotalPulseCount, Digitizer, DeviceType))
+                .Add(New MeasurementItemIdentifierTriple(TotalPulseCount, Sensors.Digitizer, DeviceType))
 
                 ' From manual:  Identical
                 'Sensor and Dynalyzer combos in Elec. Fluoro or Mammo                      Digitizer                            See AccuGold DoseDiode             Dose, per pulse, and pulse rate.
@@ -143,7 +143,7 @@ Namespace CommonTypes.Profiles
                 .Add(New MeasurementItemIdentifierTriple(KVAverage, Dynalyzer, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(KiloVoltPeak, Dynalyzer, DeviceType)) ' Skip kV ripple, don't think it is used much.
                 .Add(New MeasurementItemIdentifierTriple(KVPPV, Dynalyzer, DeviceType))
-                .Add(New MeasurementItemIdentifierTriple(FullWidthHalfMax, Digitizer, DeviceType))
+                .Add(New MeasurementItemIdentifierTriple(FullWidthHalfMax, Sensors.Digitizer, DeviceType))
 
                 ' From manual:  Identical
                 'Sensor. In Manual, Exposure or Fluoro modes,                               Ion Chamber                          No Kerma, no IC X-Ray Exposure.  (Old name.)
@@ -165,8 +165,8 @@ Namespace CommonTypes.Profiles
 
                 ' PulseRate from the Digitizer is the only pulse-rate source. It is paired with
                 ' TotalPulseCount in both Fluoro profiles.
-                .Add(New MeasurementItemIdentifierTriple(PulseRate, Digitizer, DeviceType))
-                .Add(New MeasurementItemIdentifierTriple(TotalPulseCount, Digitizer, DeviceType))
+                .Add(New MeasurementItemIdentifierTriple(PulseRate, Sensors.Digitizer, DeviceType))
+                .Add(New MeasurementItemIdentifierTriple(TotalPulseCount, Sensors.Digitizer, DeviceType))
 
                 ' From manual:  Identical                        Digitizer                           See AccuGold DoseDiode              Dose, per pulse, and pulse rate.
                 .Add(New MeasurementItemIdentifierTriple(Dose, DoseDiode, DeviceType))
@@ -207,7 +207,7 @@ Namespace CommonTypes.Profiles
                 .Add(New MeasurementItemIdentifierTriple(KVAverage, Dynalyzer, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(KiloVoltPeak, Dynalyzer, DeviceType)) ' Skip kV ripple, don't think it is used much.
                 .Add(New MeasurementItemIdentifierTriple(KVPPV, Dynalyzer, DeviceType))
-                .Add(New MeasurementItemIdentifierTriple(FullWidthHalfMax, Digitizer, DeviceType))
+                .Add(New MeasurementItemIdentifierTriple(FullWidthHalfMax, Sensors.Digitizer, DeviceType))
 
                 ' From manual:  Identical
                 'Sensor. In Manual, Exposure or Fluoro modes,                               Ion Chamber                          No Kerma, no IC X-Ray Exposure.  (Old name.)
@@ -226,7 +226,7 @@ Namespace CommonTypes.Profiles
 
                 ' No PulseRate or DosePerPulse is added here, so only the total pulse count is
                 ' shown for this mode.
-                .Add(New MeasurementItemIdentifierTriple(TotalPulseCount, Digitizer, DeviceType))
+                .Add(New MeasurementItemIdentifierTriple(TotalPulseCount, Sensors.Digitizer, DeviceType))
 
                 ' From manual:  Identical                        Digitizer                           See AccuGold DoseDiode              Dose, per pulse, and pulse rate.
                 .Add(New MeasurementItemIdentifierTriple(Dose, DoseDiode, DeviceType))
@@ -269,13 +269,13 @@ Namespace CommonTypes.Profiles
                 .Add(New MeasurementItemIdentifierTriple(KVAverage, Dynalyzer, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(KiloVoltPeak, Dynalyzer, DeviceType)) ' Skip kV ripple, don't think it is used much.
                 .Add(New MeasurementItemIdentifierTriple(KVPPV, Dynalyzer, DeviceType))
-                .Add(New MeasurementItemIdentifierTriple(FullWidthHalfMax, Digitizer, DeviceType))
+                .Add(New MeasurementItemIdentifierTriple(FullWidthHalfMax, Sensors.Digitizer, DeviceType))
 
                 ' DoseAreaProduct and its rate come only from DAPChamber. No other sensor in this
                 ' class supplies DAP items.
                 .Add(New MeasurementItemIdentifierTriple(DoseAreaProduct, DAPChamber, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(DoseAreaProductRate, DAPChamber, DeviceType)) ' no Null sensor needed, only one DAP rate.
-                .Add(New MeasurementItemIdentifierTriple(TotalPulseCount, Digitizer, DeviceType))
+                .Add(New MeasurementItemIdentifierTriple(TotalPulseCount, Sensors.Digitizer, DeviceType))
 
                 'From manual:  Identical
                 'Known DD and Dynalyzer - all modes                                 Digitizer            Dose, per pulse, and pulse rate.
@@ -314,7 +314,7 @@ Namespace CommonTypes.Profiles
                 .Add(New MeasurementItemIdentifierTriple(KVAverage, Dynalyzer, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(KiloVoltPeak, Dynalyzer, DeviceType)) ' Skip kV ripple, don't think it is used much.
                 .Add(New MeasurementItemIdentifierTriple(KVPPV, Dynalyzer, DeviceType))
-                .Add(New MeasurementItemIdentifierTriple(FullWidthHalfMax, Digitizer, DeviceType))
+                .Add(New MeasurementItemIdentifierTriple(FullWidthHalfMax, Sensors.Digitizer, DeviceType))
 
 
                 .Add(New MeasurementItemIdentifierTriple(DoseAreaProduct, DAPChamber, DeviceType))
@@ -324,10 +324,10 @@ Namespace CommonTypes.Profiles
                 .Add(New MeasurementItemIdentifierTriple(DoseAreaProductPerPulse, DAPChamber, DeviceType))
 
                 'From manual:  Identical
-                .Add(New MeasurementItemIdentifierTriple(PulseRate, Digitizer, DeviceType))
+                .Add(New MeasurementItemIdentifierTriple(PulseRate, Sensors.Digitizer, DeviceType))
                 ' The pulse items come from the Digitizer, while the per-pulse dose items come
                 ' from DAPChamber, DoseDiode and Multi.
-                .Add(New MeasurementItemIdentifierTriple(TotalPulseCount, Digitizer, DeviceType))
+                .Add(New MeasurementItemIdentifierTriple(TotalPulseCount, Sensors.Digitizer, DeviceType))
 
                 .Add(New MeasurementItemIdentifierTriple(Dose, DoseDiode, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(DoseRate, DoseDiode, DeviceType))

@@ -24,7 +24,7 @@ Partial Public Class MeasureViewProfileMapper
             .Add(New MeasurementItemIdentifierTriple(DoseAreaProductRate, DAPCheckPlus, DeviceType))
             ' In every automatic layout, Duration always comes from Digitizer and sits in the
             ' third slot, right after the first pair of values.
-            .Add(New MeasurementItemIdentifierTriple(Duration, Digitizer, DeviceType))
+            .Add(New MeasurementItemIdentifierTriple(Duration, Sensors.Digitizer, DeviceType))
             .Add(New MeasurementItemIdentifierTriple(KVAverage, Multi, DeviceType))
             .Add(New MeasurementItemIdentifierTriple(Dose, Multi, DeviceType))
             .Add(New MeasurementItemIdentifierTriple(DoseRate, Multi, DeviceType))
@@ -51,14 +51,14 @@ Partial Public Class MeasureViewProfileMapper
         With automaticProfileData.Items
             .Add(New MeasurementItemIdentifierTriple(Dose, IonChamber, DeviceType))
             .Add(New MeasurementItemIdentifierTriple(DoseRate, IonChamber, DeviceType))
-            .Add(New MeasurementItemIdentifierTriple(Duration, Digitizer, DeviceType))
+            .Add(New MeasurementItemIdentifierTriple(Duration, Sensors.Digitizer, DeviceType))
             .Add(New MeasurementItemIdentifierTriple(Dose, DoseDiode, DeviceType))
             .Add(New MeasurementItemIdentifierTriple(DoseRate, DoseDiode, DeviceType))
             .Add(New MeasurementItemIdentifierTriple(Current, mA, DeviceType))
             .Add(New MeasurementItemIdentifierTriple(CurrentRate, mA, DeviceType))
-            .Add(New MeasurementItemIdentifierTriple(TotalPulseCount, Digitizer, DeviceType))
+            .Add(New MeasurementItemIdentifierTriple(TotalPulseCount, Sensors.Digitizer, DeviceType))
             .Add(New MeasurementItemIdentifierTriple(DosePermAs, IonChamber, DeviceType))
-            .Add(New MeasurementItemIdentifierTriple(PulseRate, Digitizer, DeviceType))
+            .Add(New MeasurementItemIdentifierTriple(PulseRate, Sensors.Digitizer, DeviceType))
             ' These two Empty/Null entries pad the ten real values up to the twelve cells of a 3 ×
             ' 4 grid. Without them the item count falls short of ColumnCount × RowCount.
             .Add(New MeasurementItemIdentifierTriple(Empty, Null, DeviceType))
@@ -78,10 +78,10 @@ Partial Public Class MeasureViewProfileMapper
         With automaticProfileData.Items
             .Add(New MeasurementItemIdentifierTriple(DoseAreaProduct, DAPCheckPlus, DeviceType))
             .Add(New MeasurementItemIdentifierTriple(DoseAreaProductRate, DAPCheckPlus, DeviceType))
-            .Add(New MeasurementItemIdentifierTriple(Duration, Digitizer, DeviceType))
+            .Add(New MeasurementItemIdentifierTriple(Duration, Sensors.Digitizer, DeviceType))
             .Add(New MeasurementItemIdentifierTriple(Dose, IonChamber, DeviceType))
             .Add(New MeasurementItemIdentifierTriple(DoseRate, IonChamber, DeviceType))
-            .Add(New MeasurementItemIdentifierTriple(TotalPulseCount, Digitizer, DeviceType))
+            .Add(New MeasurementItemIdentifierTriple(TotalPulseCount, Sensors.Digitizer, DeviceType))
             .Add(New MeasurementItemIdentifierTriple(Dose, DoseDiode, DeviceType))
             .Add(New MeasurementItemIdentifierTriple(DoseRate, DoseDiode, DeviceType))
             .Add(New MeasurementItemIdentifierTriple(Empty, Null, DeviceType))
@@ -97,10 +97,10 @@ Partial Public Class MeasureViewProfileMapper
         With automaticProfileData.Items
             .Add(New MeasurementItemIdentifierTriple(DoseAreaProduct, DAPCheckPlus, DeviceType))
             .Add(New MeasurementItemIdentifierTriple(DoseAreaProductRate, DAPCheckPlus, DeviceType))
-            .Add(New MeasurementItemIdentifierTriple(Duration, Digitizer, DeviceType))
+            .Add(New MeasurementItemIdentifierTriple(Duration, Sensors.Digitizer, DeviceType))
             .Add(New MeasurementItemIdentifierTriple(Dose, IonChamber, DeviceType))
             .Add(New MeasurementItemIdentifierTriple(DoseRate, IonChamber, DeviceType))
-            .Add(New MeasurementItemIdentifierTriple(TotalPulseCount, Digitizer, DeviceType))
+            .Add(New MeasurementItemIdentifierTriple(TotalPulseCount, Sensors.Digitizer, DeviceType))
             .Add(New MeasurementItemIdentifierTriple(Current, mA, DeviceType))
             .Add(New MeasurementItemIdentifierTriple(CurrentRate, mA, DeviceType))
             .Add(New MeasurementItemIdentifierTriple(DosePermAs, IonChamber, DeviceType))
@@ -120,12 +120,12 @@ Partial Public Class MeasureViewProfileMapper
         With automaticProfileData.Items
             .Add(New MeasurementItemIdentifierTriple(DoseAreaProduct, DAPCheckPlus, DeviceType))
             .Add(New MeasurementItemIdentifierTriple(DoseAreaProductRate, DAPCheckPlus, DeviceType))
-            .Add(New MeasurementItemIdentifierTriple(Duration, Digitizer, DeviceType))
+            .Add(New MeasurementItemIdentifierTriple(Duration, Sensors.Digitizer, DeviceType))
             .Add(New MeasurementItemIdentifierTriple(DoseAreaProduct, DAPChamber, DeviceType))
             .Add(New MeasurementItemIdentifierTriple(DoseAreaProductRate, DAPChamber, DeviceType))
             .Add(New MeasurementItemIdentifierTriple(Dose, DoseDiode, DeviceType))
             .Add(New MeasurementItemIdentifierTriple(DoseRate, DoseDiode, DeviceType))
-            .Add(New MeasurementItemIdentifierTriple(TotalPulseCount, Digitizer, DeviceType))
+            .Add(New MeasurementItemIdentifierTriple(TotalPulseCount, Sensors.Digitizer, DeviceType))
             .Add(New MeasurementItemIdentifierTriple(Empty, Null, DeviceType))
         End With
         automaticProfileData.ColumnCount = 3
@@ -142,7 +142,7 @@ Partial Public Class MeasureViewProfileMapper
         With automaticProfileData.Items
             .Add(New MeasurementItemIdentifierTriple(DoseAreaProduct, DAPCheckPlus, DeviceType))
             .Add(New MeasurementItemIdentifierTriple(DoseAreaProductRate, DAPCheckPlus, DeviceType))
-            .Add(New MeasurementItemIdentifierTriple(Duration, Digitizer, DeviceType))
+            .Add(New MeasurementItemIdentifierTriple(Duration, Sensors.Digitizer, DeviceType))
             .Add(New MeasurementItemIdentifierTriple(DoseAreaProduct, DAPChamber, DeviceType))
             .Add(New MeasurementItemIdentifierTriple(DoseAreaProductRate, DAPChamber, DeviceType))
             .Add(New MeasurementItemIdentifierTriple(Current, mA, DeviceType))
@@ -165,7 +165,7 @@ Partial Public Class MeasureViewProfileMapper
         With automaticProfileData.Items
             .Add(New MeasurementItemIdentifierTriple(DoseAreaProduct, DAPCheckPlus, DeviceType))
             .Add(New MeasurementItemIdentifierTriple(DoseAreaProductRate, DAPCheckPlus, DeviceType))
-            .Add(New MeasurementItemIdentifierTriple(Duration, Digitizer, DeviceType))
+            .Add(New MeasurementItemIdentifierTriple(Duration, Sensors.Digitizer, DeviceType))
             .Add(New MeasurementItemIdentifierTriple(Dose, DoseDiode, DeviceType))
             .Add(New MeasurementItemIdentifierTriple(DoseRate, DoseDiode, DeviceType))
             .Add(New MeasurementItemIdentifierTriple(Current, mA, DeviceType))
@@ -188,11 +188,11 @@ Partial Public Class MeasureViewProfileMapper
 
             .Add(New MeasurementItemIdentifierTriple(DoseAreaProduct, DAPCheckPlus, DeviceType))
             .Add(New MeasurementItemIdentifierTriple(DoseAreaProductRate, DAPCheckPlus, DeviceType))
-            .Add(New MeasurementItemIdentifierTriple(Duration, Digitizer, DeviceType))
+            .Add(New MeasurementItemIdentifierTriple(Duration, Sensors.Digitizer, DeviceType))
 
             .Add(New MeasurementItemIdentifierTriple(Dose, IonChamber, DeviceType))
             .Add(New MeasurementItemIdentifierTriple(DoseRate, IonChamber, DeviceType))
-            .Add(New MeasurementItemIdentifierTriple(TotalPulseCount, Digitizer, DeviceType))
+            .Add(New MeasurementItemIdentifierTriple(TotalPulseCount, Sensors.Digitizer, DeviceType))
 
             .Add(New MeasurementItemIdentifierTriple(Dose, DoseDiode, DeviceType))
             .Add(New MeasurementItemIdentifierTriple(DoseRate, DoseDiode, DeviceType))
@@ -222,12 +222,12 @@ Partial Public Class MeasureViewProfileMapper
 
             .Add(New MeasurementItemIdentifierTriple(DoseAreaProduct, DAPCheckPlus, DeviceType))
             .Add(New MeasurementItemIdentifierTriple(DoseAreaProductRate, DAPCheckPlus, DeviceType))
-            .Add(New MeasurementItemIdentifierTriple(Duration, Digitizer, DeviceType))
+            .Add(New MeasurementItemIdentifierTriple(Duration, Sensors.Digitizer, DeviceType))
 
 
             .Add(New MeasurementItemIdentifierTriple(Dose, IonChamber, DeviceType))
             .Add(New MeasurementItemIdentifierTriple(DoseRate, IonChamber, DeviceType))
-            .Add(New MeasurementItemIdentifierTriple(TotalPulseCount, Digitizer, DeviceType))
+            .Add(New MeasurementItemIdentifierTriple(TotalPulseCount, Sensors.Digitizer, DeviceType))
 
             .Add(New MeasurementItemIdentifierTriple(KVAverage, Multi, DeviceType))
             .Add(New MeasurementItemIdentifierTriple(Dose, Multi, DeviceType))

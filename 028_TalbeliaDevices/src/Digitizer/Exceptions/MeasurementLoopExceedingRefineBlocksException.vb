@@ -9,7 +9,7 @@ Namespace Digitizer.Exceptions
     ''' </summary>
     <Serializable()>
     Public Class MeasurementLoopExceedingRefineBlocksException
-        Inherits MeasurementLoopException
+        Inherits AccuGold.Definitions.Exceptions.MeasurementLoopException
 
         Public Sub New()
             MyBase.New(DeviceStrings.ErrorTextExceedingRefineBlocks.ToLabel, ErrorId.Empty)

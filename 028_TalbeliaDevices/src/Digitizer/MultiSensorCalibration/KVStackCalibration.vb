@@ -447,7 +447,7 @@ Public Class KVStackCalibration
     ''' <summary>
     ''' This overwrites cols 3-6 of rows 36 and 38. The other settings in those rows are kept.
     ''' </summary>
-    Public Sub SetUnscaledNoiseFactors() Implements IKVStackCalibration.SetUnscaledNoiseFactors
+    Public Sub SetUnscaledNoiseFactors()
         Me.NoiseThresholdSampleD1 = 92.0
         Me.NoiseThresholdAverageD1 = 2.0
         Me.NoiseThresholdSampleD2 = 103.0
@@ -462,7 +462,7 @@ Public Class KVStackCalibration
     ''' This writes cols 1-5 of rows 39-41 only. It leaves the PPVMinkV thresholds in col 0 and
     ''' ScaledMinR1Output at [39, 6]. Rows 40 and 41 receive identical coefficients.
     ''' </summary>
-    Public Sub SetStandardPpvCoefficients() Implements IKVStackCalibration.SetStandardPpvCoefficients
+    Public Sub SetStandardPpvCoefficients()
         BaseArray(39, 1) = -18.645203 ' [39,1]	-18.645203
         BaseArray(39, 2) = 0.8506836
         BaseArray(39, 3) = -0.01968138
@@ -484,7 +484,7 @@ Public Class KVStackCalibration
     ''' Only PPVMinkV1-3 go into the array. The other five values live outside it, and CopyFrom does
     ''' not carry them.
     ''' </summary>
-    Public Sub SetStandardPpvThresholds() Implements IKVStackCalibration.SetStandardPpvThresholds
+    Public Sub SetStandardPpvThresholds()
         Me.PPVMinkV1 = 20.0
         Me.PPVMinkV2 = 36.0
         Me.PPVMinkV3 = 150.0

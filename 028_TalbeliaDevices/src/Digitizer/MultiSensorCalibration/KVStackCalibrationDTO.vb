@@ -160,7 +160,7 @@ Public Class KVStackCalibrationDTO
     ''' followed by modality, anode and filter. Serials and Guid are left out, so calibrations that
     ''' differ only in sensor or digitizer share a fingerprint.
     ''' </summary>
-    Friend ReadOnly Property Fingerprint As String
+    Friend ReadOnly Property Fingerprint As String Implements IKVStackCalibration.Fingerprint
         Get
             Return String.Format("{4}-{0}-{1}-{2}-{3}", Name, Modality, AnodeMaterial, FilterMaterial, GroupName)
         End Get

@@ -216,7 +216,7 @@ Namespace Digitizer.PostProcessing
 
     Private Sub CalculatekvEndResults()
       If _hasValidEndInterval Then
-        Dim isFiltrationOutOfRange = IsFiltrationOutOfRange(_kvEndResults.Filtration)
+        Dim isFiltrationOutOfRange = Me.IsFiltrationOutOfRange(_kvEndResults.Filtration)
         ' Uses inclusive limits, the same as the main interval: a value equal to a limit counts as
         ' out of range.
         If Not IsAveragekVOutOfRange(_kvEndResults.AveragekV) And Not IsFiltrationTooHigh(_kvEndResults.Filtration) Then
@@ -475,7 +475,7 @@ Namespace Digitizer.PostProcessing
       End If
       KvWaveRenderer.KVStartIndex = kVRenderStartIndex
       KvWaveRenderer.KVStopIndex = kVRenderStopIndex
-      Dim kVWave() As Single = KvWaveRenderer.Render(SensorType.Multi)
+      Dim kVWave() As Single = KvWaveRenderer.Render(RawConfiguration.SensorIndex(Sensor.Multi))
 
       kVWave = Corrector.CorrectKVWave(kVWave)
       Dim dispStart As Double = RawConfiguration.DigitizerSettings.PostDisplayStart / 10000

@@ -235,8 +235,8 @@ Namespace Digitizer.PostProcessing
             ' An out-of-range filtration is flagged, but kV results are still computed when only
             ' the low bound is hit. They are skipped only when filtration is too high or average
             ' kV is out of range.
-            Dim isFiltrationOutOfRange As Boolean = IsFiltrationOutOfRange(_kvResults.Filtration)
-            Dim isAveragekVOutOfRange As Boolean = IsAveragekVOutOfRange(_kvResults.AveragekV)
+            Dim isFiltrationOutOfRange As Boolean = Me.IsFiltrationOutOfRange(_kvResults.Filtration)
+            Dim isAveragekVOutOfRange As Boolean = Me.IsAveragekVOutOfRange(_kvResults.AveragekV)
 
             If isFiltrationOutOfRange Then
                 SetFiltrationOutOfRangeError()
@@ -267,8 +267,8 @@ Namespace Digitizer.PostProcessing
         Private Sub CalculatekvEndResults()
             If ShouldIncludeEndResults Then
                 If _hasValidEndInterval Then
-                    Dim isFiltrationOutOfRange As Boolean = IsFiltrationOutOfRange(_kvEndResults.Filtration)
-                    Dim isAveragekVOutOfRange As Boolean = IsAveragekVOutOfRange(_kvEndResults.AveragekV)
+                    Dim isFiltrationOutOfRange As Boolean = Me.IsFiltrationOutOfRange(_kvEndResults.Filtration)
+                    Dim isAveragekVOutOfRange As Boolean = Me.IsAveragekVOutOfRange(_kvEndResults.AveragekV)
 
                     ' Same gating as the main results: an average kV within range and filtration
                     ' not too high. End filtration is set whenever it is within range.
@@ -570,7 +570,7 @@ Namespace Digitizer.PostProcessing
 
         Private Function CalculateDoseWave() As Single()
 
-            Dim doseWave As Single() = WaveRenderer.Render(ItemTypes.DoseWave)
+            Dim doseWave As Single() = WaveRenderer.Render(10)
             Return _corrector.CorrectDoseWave(doseWave)
 
         End Function
@@ -622,7 +622,7 @@ Namespace Digitizer.PostProcessing
             KvWaveRenderer.KVStartIndex = startIndex
             KvWaveRenderer.KVStopIndex = stopIndex
 
-            Dim kvWave As Single() = KvWaveRenderer.Render(ItemTypes.KVWave)
+            Dim kvWave As Single() = KvWaveRenderer.Render(RawConfiguration.SensorIndex(Sensor.Multi))
 
             kvWave = _corrector.CorrectKVWave(kvWave)
 

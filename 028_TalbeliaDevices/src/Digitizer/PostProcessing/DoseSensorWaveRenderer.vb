@@ -24,6 +24,11 @@ Namespace Digitizer.PostProcessing
 
         Public Property WaveLength As Long
 
+        ''' <summary>
+        ''' The buffer values are divided by this factor.
+        ''' </summary>
+        Protected Overridable ReadOnly Property ScaleFactor As Double = 1000
+
         Public Function Render(pageIndex As Integer) As Single() Implements BufferChannelWaveRenderer.Render
             ' WaveLength must equal WaveStopIndex - WaveStartIndex + 1, or Render throws or leaves
             ' trailing zeros.
@@ -35,7 +40,7 @@ Namespace Digitizer.PostProcessing
                                                                       waveIndex - _WaveStartIndex
 
                                                                   doseWave(doseWaveIndex) =
-                                                                    _Buffer(waveIndex, pageIndex) / 1000
+                                                                    _Buffer(waveIndex, pageIndex) / ScaleFactor
                                                               End Sub)
 
             Return doseWave

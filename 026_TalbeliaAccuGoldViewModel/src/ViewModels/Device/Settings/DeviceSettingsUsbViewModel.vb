@@ -562,11 +562,11 @@ Namespace ViewModels.Device.Settings
             Select Case item
                 Case EndOfExposureDelay.Minimum
                     AddEndOfExposureDelayButtonMinimum()
-                Case EndOfExposureDelay.Three
+                Case EndOfExposureDelay.ThreeSeconds
                     AddEndOfExposureDelayButtonThree()
-                Case EndOfExposureDelay.Five
+                Case EndOfExposureDelay.FiveSeconds
                     AddEndOfExposureDelayButtonFive()
-                Case EndOfExposureDelay.Eight
+                Case EndOfExposureDelay.EightSeconds
                     AddEndOfExposureDelayButtonEight()
             End Select
         End Sub
@@ -597,9 +597,9 @@ Namespace ViewModels.Device.Settings
                 .IsChecked = False,
                 .Label = ViewModelResources.EndOfExposureDelayThreeLabel,
                 .Tooltip = ViewModelResources.EndOfExposureDelayThreeTooltip,
-                .Command = New RelayCommand(Sub() OnSetEndOfExposureDelay(EndOfExposureDelay.Three), Function() _connectionOpenAndCanTrigger.Invoke())
+                .Command = New RelayCommand(Sub() OnSetEndOfExposureDelay(EndOfExposureDelay.ThreeSeconds), Function() _connectionOpenAndCanTrigger.Invoke())
             }
-            EndOfExposureDelays.Add(EndOfExposureDelay.Three, cmd)
+            EndOfExposureDelays.Add(EndOfExposureDelay.ThreeSeconds, cmd)
         End Sub
 
         Private Sub AddEndOfExposureDelayButtonFive()
@@ -608,9 +608,9 @@ Namespace ViewModels.Device.Settings
                 .IsChecked = False,
                 .Label = ViewModelResources.EndOfExposureDelayFiveLabel,
                 .Tooltip = ViewModelResources.EndOfExposureDelayFiveTooltip,
-                .Command = New RelayCommand(Sub() OnSetEndOfExposureDelay(EndOfExposureDelay.Five), Function() _connectionOpenAndCanTrigger.Invoke())
+                .Command = New RelayCommand(Sub() OnSetEndOfExposureDelay(EndOfExposureDelay.FiveSeconds), Function() _connectionOpenAndCanTrigger.Invoke())
             }
-            EndOfExposureDelays.Add(EndOfExposureDelay.Five, cmd)
+            EndOfExposureDelays.Add(EndOfExposureDelay.FiveSeconds, cmd)
         End Sub
 
         Private Sub AddEndOfExposureDelayButtonEight()
@@ -619,9 +619,9 @@ Namespace ViewModels.Device.Settings
                 .IsChecked = False,
                 .Label = ViewModelResources.EndOfExposureDelayEightLabel,
                 .Tooltip = ViewModelResources.EndOfExposureDelayEightTooltip,
-                .Command = New RelayCommand(Sub() OnSetEndOfExposureDelay(EndOfExposureDelay.Eight), Function() _connectionOpenAndCanTrigger.Invoke())
+                .Command = New RelayCommand(Sub() OnSetEndOfExposureDelay(EndOfExposureDelay.EightSeconds), Function() _connectionOpenAndCanTrigger.Invoke())
             }
-            EndOfExposureDelays.Add(EndOfExposureDelay.Eight, cmd)
+            EndOfExposureDelays.Add(EndOfExposureDelay.EightSeconds, cmd)
         End Sub
 
         Private Sub OnDeviceEndOfExposureDelayAvailabilityChanged()

@@ -123,7 +123,7 @@ Namespace ViewModels.Device.Settings
             Get
                 ' All three must hold: connected, a multi sensor reported, and auto or manual
                 ' mode. A Nothing mode hides it.
-                Return _currentConnectionState <> ConnectionStatus.DISCONNECTED AndAlso _isMultiSensorPresent AndAlso _currentMeasurementMode IsNot Nothing AndAlso (_currentMeasurementMode.Equals(YukonSettingsFactory.StandardMeasurementModeAutoValue) OrElse _currentMeasurementMode.Equals(YukonSettingsFactory.StandardMeasurementModeManualValue))
+                Return _currentConnectionState <> ConnectionStatus.Offline AndAlso _isMultiSensorPresent AndAlso _currentMeasurementMode IsNot Nothing AndAlso (_currentMeasurementMode.Equals(YukonSettingsFactory.StandardMeasurementModeAutoValue) OrElse _currentMeasurementMode.Equals(YukonSettingsFactory.StandardMeasurementModeManualValue))
             End Get
         End Property
 
@@ -219,7 +219,7 @@ Namespace ViewModels.Device.Settings
             _currentConnectionState = message.Content
             ' After a reconnect, calibration stays hidden until device info reports the multi
             ' sensor again.
-            If _currentConnectionState = ConnectionStatus.DISCONNECTED Then _isMultiSensorPresent = False
+            If _currentConnectionState = ConnectionStatus.Offline Then _isMultiSensorPresent = False
             RaisePropertyChanged(NameOf(IsCalibrationSettingVisible))
         End Sub
         ''' <summary>

@@ -158,7 +158,7 @@ Namespace ViewModels.MeasurementViewModels.Additional
       ' the dialog.
       Dim fileName As String = Path.GetFileName(_rawDataExporter.GetRawDataFileNameWithFullPath())
 
-      Dim fileDialog As Helpers.FileDialog.ISaveFileDialog = CreateExportRawDataFileDialog(fileName)
+      Dim fileDialog As ViewModel.Helpers.FileDialog.ISaveFileDialog = CreateExportRawDataFileDialog(fileName)
 
       ' A cancelled dialog exports nothing and shows no toast.
       If fileDialog.ShowDialog() Then
@@ -181,8 +181,8 @@ Namespace ViewModels.MeasurementViewModels.Additional
     ''' <summary>
     ''' Overridable so a derived class can supply another ISaveFileDialog.
     ''' </summary>
-    Private Protected Overridable Function CreateExportRawDataFileDialog(fileName As String) As Helpers.FileDialog.ISaveFileDialog
-      Return New Helpers.FileDialog.SaveFileDialogWrapper() With {.Filter = ViewModelResources.ExportRawDataDialogFilter,
+    Private Protected Overridable Function CreateExportRawDataFileDialog(fileName As String) As ViewModel.Helpers.FileDialog.ISaveFileDialog
+      Return New ViewModel.Helpers.FileDialog.SaveFileDialogWrapper() With {.Filter = ViewModelResources.ExportRawDataDialogFilter,
                                     .Title = ViewModelResources.ExportRawDataDialogTitle,
                                     .FileName = fileName}
 

@@ -23,7 +23,7 @@ Namespace ViewModels.MeasurementViewModels.Main
     Public Class ViewingProfileCollectionViewModel
         Inherits ViewingProfileCollection
 
-        Private ReadOnly _profileStore As Helpers.IStoreProfiles
+        Private ReadOnly _profileStore As ViewModel.Helpers.IStoreProfiles
 
 
         Public Property IsEditEnabled As Boolean
@@ -81,13 +81,13 @@ Namespace ViewModels.MeasurementViewModels.Main
         #End Region
 
 
-        Public Shared Function LoadFromProfileStore(profileStore As Helpers.IStoreProfiles) As ViewingProfileCollectionViewModel
+        Public Shared Function LoadFromProfileStore(profileStore As ViewModel.Helpers.IStoreProfiles) As ViewingProfileCollectionViewModel
             If profileStore Is Nothing Then Throw New ArgumentNullException("profileStore")
             Dim profiles As ViewingProfileCollection = profileStore.LoadAndMergeWithPredefined()
             Return New ViewingProfileCollectionViewModel(profiles, profileStore)
         End Function
 
-        Public Sub New(profiles As ViewingProfileCollection, profileStore As Helpers.IStoreProfiles)
+        Public Sub New(profiles As ViewingProfileCollection, profileStore As ViewModel.Helpers.IStoreProfiles)
             ' This runs the private constructor first, which creates the commands and registers
             ' for messages. _profileStore is set only afterwards.
             Me.New()

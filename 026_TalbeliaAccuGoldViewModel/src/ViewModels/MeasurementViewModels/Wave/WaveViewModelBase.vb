@@ -27,7 +27,7 @@ Namespace ViewModels.MeasurementViewModels.Wave
 
     Partial Public Class WaveViewModelBase : Inherits MeasurementViewModelBase
 
-        Private Shared ReadOnly Log As Logger = New Logger("Talbelia.AccuGold.ViewModel.RuntimeViewModels.MeasurementViewModels.Wave.WaveViewModelBase")
+        Private Shared ReadOnly Log As Obdedex.LogWrapper.Logger = New Obdedex.LogWrapper.Logger("Talbelia.AccuGold.ViewModel.RuntimeViewModels.MeasurementViewModels.Wave.WaveViewModelBase")
 
         Public ReadOnly Property BandwidthFilterViewModel As BandwidthFilterViewModel
 

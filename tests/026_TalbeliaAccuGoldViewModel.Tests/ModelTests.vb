@@ -1,0 +1,94 @@
+Imports System.IO
+Imports System.IO.Abstractions
+Imports System.Threading
+Imports System.Windows.Threading
+Imports GalaSoft.MvvmLight.Messaging
+Imports Obdedex.MeasurementFramework.Device
+Imports Obdedex.MeasurementFramework.Measurement
+Imports Talbelia.AccuGold.Journal
+Imports Talbelia.AccuGold.ViewModel
+Imports Talbelia.AccuGold.ViewModel.Helpers
+Imports Talbelia.AccuGold.ViewModel.Helpers.Session
+Imports Talbelia.AccuGold.ViewModel.Messages.Measurement
+Imports Talbelia.AccuGold.ViewModel.Messages.Session
+Imports Xunit
+
+''' <summary>
+''' The Model as the locator builds it (with the JournalAdapter on the same messenger), driven by
+''' the messages the view models and device adapters send.
+''' </summary>
+<Collection("Journal workspace")>
+Public Class ModelTests
+    Implements IDisposable
+
+    Private ReadOnly _directory As String = Path.Combine(Path.GetTempPath(), "AccuGoldModel_" & Guid.NewGuid().ToString("N"))
+    Private _sessionFile As String
+
+    ''' <summary>Runs UI work inline; there is no dispatcher in a test.</summary>
+    Private Class InlineDispatcher
+        Implements IAmADispatcherHelper
+        Public Sub CheckBeginInvokeOnUI(action As Action) Implements IAmADispatcherHelper.CheckBeginInvokeOnUI
+            action()
+        End Sub
+        Public Sub Initialize() Implements IAmADispatcherHelper.Initialize
+        End Sub
+        Public Sub Reset() Implements IAmADispatcherHelper.Reset
+        End Sub
+        Public Function RunAsync(action As Action) As DispatcherOperation Implements IAmADispatcherHelper.RunAsync
+            action()
+            Return Nothing
+        End Function
+    End Class
+
+    <Fact>
+    Public Async Function NewSessionTakesAFinishedMeasurementIsSavedAndOpensAgain() As Task
+        Dim messenger As New Messenger()
+        Dim index As New JournalIndex(_directory, New FileSystem())
+        Await index.Initialize()
+        ' Journal sessions are saved in the journal workspace, which the program's own index creates.
+        Directory.CreateDirectory(JournalDefinitions.JournalDefaultWorkspace)
+        Dim journal As New JournalAdapter(messenger, index, New SessionLoaderWrapper())
+        Dim model As New Model(New EmptyMeasurementDevice(), New FileSystem(), "", messenger, New InlineDispatcher())
+        Dim finished As New List(Of SingleMeasurement)
+        messenger.Register(Of NewMeasurementFinishedMessage)(Me, Sub(m) finished.Add(m.Content))
+
+        messenger.Send(New StartNewJournalSessionMessage())
+        Assert.NotNull(model.CurrentSession)
+        _sessionFile = model.CurrentSession.FileName
+
+        Dim measurement As New SingleMeasurement()
+        Call New MeasurementManipulator(measurement).SetState(MeasurementState.Finished)
+        ' Selecting the new measurement then asks WPF's CommandManager to requery its commands;
+        ' PresentationCore does not exist under Mono, so only that last step may fail here.
+        Dim selectionError = Record.Exception(Sub() messenger.Send(New CurrentMeasurementRenewed(measurement)))
+        selectionError = If(selectionError?.InnerException, selectionError)
+        Assert.True(selectionError Is Nothing OrElse TypeOf selectionError Is FileNotFoundException, If(selectionError?.ToString(), ""))
+        Assert.Same(measurement, model.CurrentSession.Measurements.Items.Single())
+        Assert.Same(measurement, finished.Single())
+
+        ' A failed save is reported as a toast on the default messenger.
+        Dim saveErrors As New List(Of String)
+        Messenger.Default.Register(Of Messages.ShowToastMessage)(Me, Sub(m) saveErrors.Add(m.Content.Title))
+        Dim listed As New ManualResetEventSlim()
+        messenger.Register(Of UpdateJournalMessage)(Me, Sub(m) If m.Content.Any(Function(s) s.MeasurementCount = 1) Then listed.Set())
+        Dim saved As New ManualResetEventSlim()
+        messenger.Send(New ForceSaveCurrentJournalSessionSilentlyMessage(Sub() saved.Set()))
+        Assert.True(saved.Wait(5000))
+        Messenger.Default.Unregister(Me)
+        Assert.True(File.Exists(_sessionFile), String.Join("; ", saveErrors))
+        ' The saved session reaches the journal list with its measurement.
+        Assert.True(listed.Wait(5000))
+
+        ' The command line's session file is opened by a new Model.
+        Dim reopened As New Model(New EmptyMeasurementDevice(), New FileSystem(), _sessionFile, New Messenger(), New InlineDispatcher())
+        Assert.Equal(1, reopened.CurrentSession.Measurements.Items.Count)
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If _sessionFile IsNot Nothing AndAlso File.Exists(_sessionFile) Then File.Delete(_sessionFile)
+        If Directory.Exists(_directory) Then Directory.Delete(_directory, True)
+        If Directory.Exists(JournalDefinitions.JournalDefaultWorkspace) AndAlso Not Directory.EnumerateFileSystemEntries(JournalDefinitions.JournalDefaultWorkspace).Any() Then
+            Directory.Delete(JournalDefinitions.JournalDefaultWorkspace)
+        End If
+    End Sub
+End Class
