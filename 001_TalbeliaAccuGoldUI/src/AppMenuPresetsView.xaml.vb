@@ -26,7 +26,7 @@ Public Class AppMenuPresetsView
             Else
                 ' A list whose DataContext is not a ProfileTreeViewModel falls back to the
                 ' tree held by the application-wide locator's presets view model.
-                treeViewModel = CType(Application.Current.Resources("ViewModelLocator"), ViewModelLocator).AppMenuPresetsViewModel.ProfileTreeViewModel
+                treeViewModel = CType(Application.Current.Resources("ViewModelLocator"), ViewModelLocator).PresetsViewModel.ProfileTreeViewModel
             End If
             treeViewModel.SelectItemCommand.Execute(listView.SelectedItem)
         End If

@@ -147,7 +147,7 @@ Partial Public Class Application
 
         _logger.Info($"Telemetry Service enabled: {Telemetry.Current.GetAnalyticsLevel()}")
 
-        Telemetry.Current.Start("https://YOUR_SENTRY_KEY@sentry.example/YOUR_PROJECT_ID")
+        Telemetry.Current.Start(My.Settings.SentryDsn)
 
         ' Memory is converted from bytes to GB and rounded by "F0", for example 17,179,869,184
         ' bytes becomes "16 GB". The invariant culture keeps the text the same on every machine.

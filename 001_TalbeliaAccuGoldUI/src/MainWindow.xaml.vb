@@ -96,7 +96,7 @@ Public Class MainWindow
         Messenger.Default.Register(Of ShowMatrixWindowMessage)(Me, AddressOf OnShowMatrixWindow)
         Messenger.Default.Register(Of CloseMenuMessage)(Me, Sub(s) OnCloseMenu())
         Messenger.Default.Register(Of ShowMenuMessage)(Me, AddressOf OnShowMenu)
-        Messenger.Default.Register(Of ShowMessageBoxMessage)(Me, AddressOf OnShowMessageBox)
+        Messenger.Default.Register(Of Navigation.ShowMessageBoxMessage)(Me, AddressOf OnShowMessageBox)
         Messenger.Default.Register(Of ShowWaitCursorMessage)(Me, AddressOf OnShowWaitCursor)
         Messenger.Default.Register(Of HideWaitCursorMessage)(Me, AddressOf OnHideWaitCursor)
         Messenger.Default.Register(Of BringMainWindowIntoViewMessage)(Me, Sub(s) OnBringMainWindowIntoView())
@@ -126,6 +126,7 @@ Public Class MainWindow
         Messenger.Default.Register(Of ShowDeviceDashboardDialogMessage)(Me, AddressOf OnShowDeviceDashboardDialog)
         Messenger.Default.Register(Of CloseDeviceDashboardDialogMessage)(Me, AddressOf OnCloseDeviceDashboardDialog)
         Messenger.Default.Register(Of ShowUpdateAvailableMessage)(Me, AddressOf OnShowUpdateAvailableDialog)
+        Messenger.Default.Register(Of ShowProfileMenuMessage)(Me, AddressOf ToggleProfileMenu)
         ' Each of these messages opens the same kind of dialog. A second one closes the first
         ' dialog and opens a new one.
         Messenger.Default.Register(Of InstallationErrorDetectedMessage)(Me, Sub(s) ShowInstallationErrorDialog())
@@ -142,6 +143,24 @@ Public Class MainWindow
     End Sub
     Private Sub OnCloseMenu()
         _dispatcher.CheckBeginInvokeOnUI(Sub() StartMenuFlyout.IsOpen = False)
+    End Sub
+    Private Sub ToggleProfileMenu(msg As ShowProfileMenuMessage)
+        ' The view model is built only once. Later messages keep the existing one and their
+        ' collection and pair are ignored.
+        If ProfileMenuFlyout.DataContext Is Nothing OrElse Not (TypeOf ProfileMenuFlyout.DataContext Is ViewModels.ProfileMenuViewModel) Then
+            ProfileMenuFlyout.DataContext = New ViewModels.ProfileMenuViewModel(msg.ProfileCollection, msg.SelectedPair)
+        End If
+
+        ' While subscribed, finishing the close sends DisableProfileEditMessage.
+        ProfileMenuFlyout.IsOpen = Not ProfileMenuFlyout.IsOpen
+        If ProfileMenuFlyout.IsOpen Then
+            AddHandler ProfileMenuFlyout.ClosingFinished, AddressOf OnProfileMenuFlyoutClosing
+        Else
+            RemoveHandler ProfileMenuFlyout.ClosingFinished, AddressOf OnProfileMenuFlyoutClosing
+        End If
+    End Sub
+    Private Sub OnProfileMenuFlyoutClosing(sender As Object, e As RoutedEventArgs)
+        Messenger.Default.Send(New DisableProfileEditMessage())
     End Sub
     Private Shared Sub MainWindowClosing(sender As Object, e As CancelEventArgs) Handles Me.Closing
         'close all profile open and pending save
@@ -604,7 +623,7 @@ Public Class MainWindow
     End Sub
 #End Region
 #Region "MESSAGE BOXES"
-    Private Async Sub OnShowMessageBox(ByVal msg As ShowMessageBoxMessage)
+    Private Async Sub OnShowMessageBox(ByVal msg As Navigation.ShowMessageBoxMessage)
         ' Activates the main window first so the box appears over it.
         OnBringMainWindowIntoView()
         Dim result As MessageBoxResult
@@ -616,7 +635,7 @@ Public Class MainWindow
             End Sub)
         ' Callback is optional. When present, it receives the button the user chose.
         If msg.Callback IsNot Nothing Then
-            msg.Callback(result)
+            msg.Callback.Invoke(result)
         End If
     End Sub
 #End Region

@@ -45,6 +45,18 @@ Namespace Actions
     ''' </summary>
     Protected MustOverride Sub ExecuteAction()
 
+    ''' <summary>
+    ''' Called by the trigger with the event arguments of the view model's InteractionRequest:
+    ''' keeps its message and callback for ExecuteAction, then runs it.
+    ''' </summary>
+    Protected Overrides Sub Invoke(parameter As Object)
+        Dim args = TryCast(parameter, Talbelia.AccuGold.ViewModel.Helpers.InteractionRequestEventArgs)
+        If args Is Nothing Then Return
+        _message = TryCast(args.Context, T)
+        _callback = args.Callback
+        ExecuteAction()
+    End Sub
+
 #End Region
 
 End Class

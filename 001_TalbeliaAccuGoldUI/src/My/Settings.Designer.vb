@@ -43,5 +43,14 @@ Namespace My
                 Return defaultInstance
             End Get
         End Property
+        
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("")>  _
+        Public ReadOnly Property SentryDsn() As String
+            Get
+                Return CType(Me("SentryDsn"),String)
+            End Get
+        End Property
     End Class
 End Namespace
