@@ -50,6 +50,7 @@ Friend Class YukonDevice
     Private _exposureArmedBeforeStop As Boolean
     Private _pausedForWaveDownload As Boolean
     Private _exposurePolls As Integer
+    Private _exposureStarted As String
     Private _zeroStabilizingEnds As DateTime
     Private _nextId As Long = 1
     Private _batteryCharge As Integer = 90
@@ -124,6 +125,7 @@ Friend Class YukonDevice
                 If _phase <> Phase.Ready Then Throw New DeviceErrorException(409, "Digitizer is not ready for an exposure")
                 _phase = Phase.Exposing
                 _exposurePolls = 0
+                _exposureStarted = Now.ToString("yyyy-MM-ddTHH:mm:ss", CultureInfo.InvariantCulture)
                 Return New JObject
             Case "PUT /measuring/trigger/stop"
                 If _phase <> Phase.Exposing Then Throw New DeviceErrorException(409, "No exposure is running")
@@ -235,10 +237,12 @@ Friend Class YukonDevice
                     _exposureArmed = False
                     _phase = Phase.Exposing
                     _exposurePolls = 0
+                    _exposureStarted = Now.ToString("yyyy-MM-ddTHH:mm:ss", CultureInfo.InvariantCulture)
                 End If
             Case Phase.Exposing
                 state("DigitizerState") = If(IsManual(), "FreeRunMeasuring", "RadiationMeasurement")
-                state("RealTimeResults") = New JObject From {{"DgId", _nextId}, {"MsDose", 0.001 * (_exposurePolls + 1)}}
+                ' Id and start time name the exposure: the program matches these to the final results by both.
+                state("RealTimeResults") = New JObject From {{"DgId", _nextId}, {"DgDateTime", _exposureStarted}, {"MsDose", 0.001 * (_exposurePolls + 1)}}
                 _exposurePolls += 1
                 ' An automatic exposure lasts one poll; a manual one until trigger/stop.
                 If Not IsManual() Then FinishExposure()
@@ -283,7 +287,7 @@ Friend Class YukonDevice
         Dim exposureSeconds = (TriggerStopIndex - TriggerStartIndex) / SamplesPerSecond
         Return New JObject From {
             {"DgId", id},
-            {"DgDateTime", DateTime.Now.ToString("yyyy-MM-ddTHH:mm:ss", CultureInfo.InvariantCulture)},
+            {"DgDateTime", If(_phase = Phase.Exposing, _exposureStarted, DateTime.Now.ToString("yyyy-MM-ddTHH:mm:ss", CultureInfo.InvariantCulture))},
             {"MsDose", 0.005 * exposureSeconds},
             {"MsAvePeakVoltage", 80450.0}
         }
@@ -300,7 +304,9 @@ Friend Class YukonDevice
         If isFullWave AndAlso _phase = Phase.Offline AndAlso _phaseBeforeStop <> Phase.Offline Then _pausedForWaveDownload = True
         If Not _waves.ContainsKey(id) Then Throw New DeviceErrorException(404, "No wave with this id")
         Dim waves = _waves(id)
+        ' The host names the measurement inside WaveData too: the client hands on WaveData alone.
         Dim waveData As New JObject From {
+            {"DgId", id},
             {"DgSamplesPerSecond", SamplesPerSecond},
             {"DgTriggerStartIndex", TriggerStartIndex},
             {"DgTriggerStopIndex", TriggerStopIndex}

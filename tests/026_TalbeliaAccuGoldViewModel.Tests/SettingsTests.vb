@@ -1,0 +1,109 @@
+Imports System.Collections.Concurrent
+Imports System.Globalization
+Imports System.IO
+Imports System.IO.Abstractions
+Imports GalaSoft.MvvmLight.Messaging
+Imports Obdedex.BuildingBlocks.Telemetry
+Imports Obdedex.MeasurementFramework.Formats
+Imports Obdedex.MeasurementFramework.Measurement
+Imports Obdedex.MeasurementFramework.Types
+Imports Obdedex.MeasurementFramework.Units
+Imports Obdedex.MeasurementFramework.Values
+Imports Talbelia.AccuGold.MeasuringSettings
+Imports Talbelia.AccuGold.ViewModel
+Imports Talbelia.AccuGold.ViewModel.Helpers
+Imports Talbelia.AccuGold.ViewModel.Messages
+Imports Talbelia.AccuGold.ViewModel.ViewModels
+Imports Talbelia.AccuGold.ViewModel.ViewModels.Settings
+Imports Talbelia.Astatine.Yukon
+Imports Talbelia.Devices.AccuGold.Definitions
+Imports Xunit
+
+''' <summary>
+''' The settings menu's unit entries (over My.Settings) and the manual settings sets (over 012's
+''' index), as the locator builds them.
+''' </summary>
+Public Class SettingsTests
+
+    ''' <summary>The telemetry service as the program starts it, here sending nothing anywhere.</summary>
+    Private Class SilentTelemetry
+        Implements ITelemetryServiceApi
+        Public Sub Start(appSecret As String) Implements ITelemetryServiceApi.Start
+        End Sub
+        Public Sub TrackEvent(name As String) Implements ITelemetryServiceApi.TrackEvent
+        End Sub
+        Public Sub TrackEvent(name As String, payload As Dictionary(Of String, String)) Implements ITelemetryServiceApi.TrackEvent
+        End Sub
+        Public Sub SetAnalyticsLevel(level As TelemetryLevel) Implements ITelemetryServiceApi.SetAnalyticsLevel
+        End Sub
+        Public Function GetAnalyticsLevel() As TelemetryLevel Implements ITelemetryServiceApi.GetAnalyticsLevel
+            Return Nothing
+        End Function
+    End Class
+
+    Private Shared Function FormattedUnit() As String
+        Dim dose As New MeasurementItem(New ValueOfDouble(0.001, 4, StandardUnits.Gray), New MeasurementItemIdentifierTriple(ItemTypes.Dose, Sensors.Multi, DeviceTypes.AccuGoldUsbDevice))
+        Return New FormatForValueOfNumeric().FormatToStringRepresentation(dose, CultureInfo.InvariantCulture).Unit
+    End Function
+
+    <Fact>
+    Public Sub ChoosingADoseUnitChangesTheFormattedUnitAndIsStored()
+        If Telemetry.Current Is Nothing Then Telemetry.Init(New SilentTelemetry())
+        Dim order = {DoseUnit.Gray, DoseUnit.Röntgen, DoseUnit.Sievert}
+        Dim original = New NativeSettings().SelectedDoseUnit
+        Dim messenger As New Messenger()
+        Dim formatChanges = 0
+        messenger.Register(Of UnitFormatChangedMessage)(Me, Sub(m) formatChanges += 1)
+
+        Using entry As New DoseUnitSettingsEntry(New SettingsWrapper(New NativeSettings()), messenger)
+            Try
+                entry.SelectedValue = entry.Values.ElementAt(Array.IndexOf(order, DoseUnit.Röntgen))
+                Assert.Equal("mR", FormattedUnit())
+                Assert.Equal(DoseUnit.Röntgen, New NativeSettings().SelectedDoseUnit)
+
+                entry.SelectedValue = entry.Values.ElementAt(Array.IndexOf(order, DoseUnit.Gray))
+                Assert.Equal("mGy", FormattedUnit())
+                Assert.Equal(DoseUnit.Gray, New NativeSettings().SelectedDoseUnit)
+                Assert.True(formatChanges >= 2)
+            Finally
+                entry.SelectedValue = entry.Values.ElementAt(Array.IndexOf(order, original))
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ASettingsSetIsSavedAndReadBack()
+        Dim directory = Path.Combine(Path.GetTempPath(), "AccuGoldSettingsSets_" & Guid.NewGuid().ToString("N"))
+        Try
+            Dim lists As New BlockingCollection(Of List(Of MeasuringSettingsItem))
+            Dim nextList = Function()
+                               Dim list As List(Of MeasuringSettingsItem) = Nothing
+                               Assert.True(lists.TryTake(list, 5000), "no settings set list arrived")
+                               Return list
+                           End Function
+            Dim messenger As New Messenger()
+            messenger.Register(Of UpdateMeasuringSettingsSetsMessage)(Me, Sub(m) lists.Add(m.Content))
+            Dim adapter As New MeasuringSettingsAdapter(messenger, New MeasuringSettingsIndex(directory, New FileSystem()))
+            messenger.Send(New MainViewModelLoadedMessage())
+            Assert.Empty(nextList())
+
+            Dim high = YukonSettingsFactory.StandardTriggerLevelValues("High")
+            messenger.Send(New AddMeasuringSettingsSetMessage(New List(Of (ItemType, ValueBase)) From {(ItemTypes.TriggerLevel, high)}, "Mammography"))
+            Dim saved = nextList().Single()
+
+            ' The next program start reads it from the directory.
+            Dim restarted As New Messenger()
+            restarted.Register(Of UpdateMeasuringSettingsSetsMessage)(Me, Sub(m) lists.Add(m.Content))
+            Dim readBackAdapter As New MeasuringSettingsAdapter(restarted, New MeasuringSettingsIndex(directory, New FileSystem()))
+            restarted.Send(New MainViewModelLoadedMessage())
+            Dim readBack = nextList().Single()
+
+            Assert.Equal(saved.Id, readBack.Id)
+            Assert.Equal("Mammography", readBack.Title)
+            Dim expected = New YukonSettingsConverter().Convert(ItemTypes.TriggerLevel, high)
+            Assert.Equal(expected.Select(Function(x) x.Key & "=" & CStr(x.Value)), readBack.Settings.Select(Function(x) x.Key & "=" & x.Value.ToString()))
+        Finally
+            If IO.Directory.Exists(directory) Then IO.Directory.Delete(directory, True)
+        End Try
+    End Sub
+End Class

@@ -1,0 +1,210 @@
+Imports System.Collections.Concurrent
+Imports System.IO.Abstractions
+Imports System.Net
+Imports System.Threading
+Imports GalaSoft.MvvmLight.Messaging
+Imports Obdedex.MeasurementFramework.Device
+Imports Obdedex.MeasurementFramework.Measurement
+Imports Obdedex.MeasurementFramework.Values
+Imports Talbelia.AccuGold.ViewModel
+Imports Talbelia.AccuGold.ViewModel.Helpers
+Imports Talbelia.AccuGold.ViewModel.Messages
+Imports Talbelia.AccuGold.ViewModel.Messages.Session
+Imports Talbelia.AccuGold.ViewModel.ViewModels.Device
+Imports Talbelia.AccuGold.ViewModel.YukonAdapters
+Imports Talbelia.Astatine.Yukon
+Imports Talbelia.Devices.AccuGold.Definitions
+Imports Talbelia.Devices.Yukon
+Imports Xunit
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' YukonDeviceModel as the locator builds it (Messenger.Default, the scanner's port for USB, port
+''' 47806 for the API), against the stand-in device, driven by the messages the view models send.
+''' </summary>
+<Collection("Yukon device")>
+Public Class YukonDeviceModelTests
+    Implements IDisposable
+
+    Private ReadOnly _states As New ConcurrentQueue(Of YukonState)
+    Private ReadOnly _connection As New ConcurrentQueue(Of ConnectionStatus)
+    Private ReadOnly _reportedSettings As New ConcurrentQueue(Of List(Of YukonSetting))
+    Private _server As YukonTcpServer
+    Private _model As YukonDeviceModel
+
+    Public Sub New()
+        DeviceUiThread.TakeOverDispatcherHelper()
+        While DeviceUiThread.Errors.TryDequeue(Nothing)
+        End While
+        ' The trial mode adapter's answer: an active trial with measurements left.
+        Messenger.Default.Register(Of GetTrialModeMessage)(Me, Sub(m) m.Execute(New TrialMode(5, True)))
+        Messenger.Default.Register(Of YukonStateChangedMessage)(Me, Sub(m) _states.Enqueue(m.Content))
+        Messenger.Default.Register(Of DeviceConnectionStateChangedMessage)(Me, Sub(m) _connection.Enqueue(m.Content))
+        Messenger.Default.Register(Of YukonSettingsChangedMessage)(Me, Sub(m) _reportedSettings.Enqueue(m.Content))
+    End Sub
+
+    ''' <summary>
+    ''' The UI dispatcher as the Model sees it: work is queued to the UI thread (BeginInvoke), so
+    ''' what fails there under Mono does not break the adapter that sent the message.
+    ''' </summary>
+    Private Class PostingDispatcher
+        Implements IAmADispatcherHelper
+        Public Sub CheckBeginInvokeOnUI(action As Action) Implements IAmADispatcherHelper.CheckBeginInvokeOnUI
+            DeviceUiThread.Post(action)
+        End Sub
+        Public Sub Initialize() Implements IAmADispatcherHelper.Initialize
+        End Sub
+        Public Sub Reset() Implements IAmADispatcherHelper.Reset
+        End Sub
+        Public Function RunAsync(action As Action) As Windows.Threading.DispatcherOperation Implements IAmADispatcherHelper.RunAsync
+            DeviceUiThread.Post(action)
+            Return Nothing
+        End Function
+    End Class
+
+    Private Sub WaitUntil(condition As Func(Of Boolean), what As String)
+        Dim deadline = DateTime.Now + TimeSpan.FromSeconds(10)
+        While Not condition()
+            If DateTime.Now > deadline Then
+                Throw New TimeoutException("Waited in vain for " & what & "; states: " & String.Join(", ", _states) & "; UI thread errors: " & String.Join(" | ", DeviceUiThread.Errors.Select(Function(x) x.ToString())))
+            End If
+            Thread.Sleep(20)
+        End While
+    End Sub
+
+    Private Shared Sub Send(Of T)(message As T)
+        DeviceUiThread.Run(Sub() Messenger.Default.Send(message))
+    End Sub
+
+    ''' <summary>
+    ''' Builds the model as InitializeYukonDevice does and opens the connection as the device bar does.
+    ''' </summary>
+    Private Sub Open(interfaceType As ConnectionInterfaceType, endpoint As IPAddress)
+        Dim settings = YukonConnectionSettings.ForTcpConnection(interfaceType, AutoQuickStartDecider.GetFailing(), endpoint, YukonPortScanner.Default)
+        _model = New YukonDeviceModel(settings, New SettingsWrapper(New NativeSettings()), Messenger.Default)
+        DeviceUiThread.RaiseClientEventsOnUiThread(_model)
+        Send(New RequestOpenDeviceConnectionMessage())
+    End Sub
+
+    ''' <summary>
+    ''' Waits, as the device bar does, for the first settings the idle device reports.
+    ''' </summary>
+    Private Sub WaitUntilConnected()
+        WaitUntil(Function() _states.Contains(YukonState.Connected) AndAlso _reportedSettings.Any(), "the connected device's settings")
+    End Sub
+
+    ''' <summary>As 001 starts the USB bridge: on the port the scanner finds free.</summary>
+    Private Sub StartUsbStandIn(Optional idlePollsUntilSleepPending As Integer = 1000)
+        _server = New YukonTcpServer With {.IdlePollsUntilSleepPending = idlePollsUntilSleepPending}
+        _server.Start(YukonPortScanner.Default.ScanNextFreePort())
+        Open(ConnectionInterfaceType.USB, IPAddress.Loopback)
+        WaitUntilConnected()
+    End Sub
+
+    <Fact>
+    Public Sub UsbConnectionToTheBridgePortConnectsAndReportsItsState()
+        StartUsbStandIn()
+
+        Assert.Equal(New YukonState() {YukonState.Connecting, YukonState.Connected}, _states.Distinct().Take(2).ToArray())
+        Assert.Equal(ConnectionStatus.Online, _connection.Last())
+    End Sub
+
+    <Fact>
+    Public Sub ConnectionToAPortWhereNothingListensReportsTheErrorState()
+        YukonPortScanner.Default.ScanNextFreePort()
+        Open(ConnectionInterfaceType.USB, IPAddress.Loopback)
+
+        WaitUntil(Function() _states.Any(AddressOf YukonStateChecker.IsErrorState), "an error state")
+        Assert.DoesNotContain(YukonState.Connected, _states)
+        Assert.Equal(ConnectionStatus.Offline, _connection.Last())
+    End Sub
+
+    <Fact>
+    Public Sub ASettingsChangeReachesTheDeviceAndComesBack()
+        StartUsbStandIn()
+        Dim high = YukonSettingsFactory.StandardTriggerLevelValues("High")
+
+        Send(New RequestSetSettingsMessage(ItemTypes.TriggerLevel, high))
+        Send(New RequestGetSettingsMessage())
+
+        WaitUntil(Function() _reportedSettings.Any(Function(x) x.Any(Function(s) s.Identifier Is ItemTypes.TriggerLevel AndAlso s.SelectedCase Is high)), "the trigger level read back")
+    End Sub
+
+    <Fact>
+    Public Sub CancellingAPendingSleepReachesTheDevice()
+        StartUsbStandIn(idlePollsUntilSleepPending:=10)
+        WaitUntil(Function() _states.Contains(YukonState.SleepPending), "the pending sleep")
+
+        Send(New RequestCancelSleepingMessage())
+
+        ' The stand-in counts its idle polls from zero again, so the host is idle for a while.
+        WaitUntil(Function() _states.Reverse().TakeWhile(Function(s) s <> YukonState.SleepPending).Count() >= 3, "the idle state after the cancel")
+    End Sub
+
+    <Fact>
+    Public Sub ReanalyzingARawFileReturnsAMeasurement()
+        StartUsbStandIn()
+        Dim finished As New ConcurrentQueue(Of ReanalizingRawDataFinishedMessage)
+        Messenger.Default.Register(Of ReanalizingRawDataFinishedMessage)(Me, Sub(m) finished.Enqueue(m))
+
+        ' As the reanalyze wizard sends it: the mode, then the raw file.
+        Send(New RequestReanalizeRawDataMessage(New List(Of (Obdedex.MeasurementFramework.Types.ItemType, ValueBase)) From {
+            (ItemTypes.MeasurementMode, YukonSettingsFactory.StandardMeasurementModeManualValue),
+            (ItemTypes.RawReplayFile, New ValueOfString("exposure.agRaw"))}))
+
+        WaitUntil(Function() finished.Any(), "the reanalyzed measurement")
+        Dim measurement = finished.Single().Measurement
+        Assert.Equal(MeasurementState.Finished, measurement.MeasurementState)
+        Assert.Equal(0.004, CDbl(measurement.MeasurementItemCollection.Items(ItemTypes.Dose).First().Result.Data), 6)
+    End Sub
+
+    ''' <summary>
+    ''' Over the API the recorder keeps preview waves; a full-resolution download replaces them in
+    ''' the Model's measurement.
+    ''' </summary>
+    <Fact>
+    Public Sub ApiRecordingAfterSkippedStabilizingReachesTheModelAndItsFullWaveReplacesThePreview()
+        _server = New YukonTcpServer With {.ZeroStabilizingDuration = TimeSpan.FromSeconds(60)}
+        _server.Start(47806)
+        Dim model As New Model(New EmptyMeasurementDevice(), New FileSystem(), "", Messenger.Default, New PostingDispatcher())
+        Try
+            Send(New StartNewSessionMessage())
+            WaitUntil(Function() model.CurrentSession IsNot Nothing, "the new session")
+            Dim commandLine = DirectCast(GetType(ViewModelLocator).GetMethod("ParseCommandLineOptions", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).
+                Invoke(Nothing, New Object() {New String() {"AccuGold.exe", "-i", "API", "-a", "127.0.0.1"}}), CommandLineOptions)
+            Open(commandLine.ConnectionInterface, commandLine.IpAddress)
+            WaitUntilConnected()
+
+            Send(New RequestStartRecordingMessage())
+            WaitUntil(Function() _states.Contains(YukonState.ZeroStabilizing), "zero stabilizing")
+            Send(New RequestSkipStabilizationMessage())
+            ' The Model takes it into its session; selecting it (Model.CurrentMeasurement) then asks
+            ' WPF's CommandManager to requery, which fails under Mono (no PresentationCore), so the
+            ' selection and NewMeasurementFinishedMessage that follows it cannot be seen here.
+            Dim items = model.CurrentSession.Measurements.Items
+            WaitUntil(Function() items.Any() AndAlso items.Last().MeasurementState = MeasurementState.Finished, "the finished measurement")
+            Send(New RequestStopRecordingMessage())
+
+            Dim measurement = items.Single()
+            Assert.Equal(0.004, CDbl(measurement.MeasurementItemCollection.Items(ItemTypes.Dose).First().Result.Data), 6)
+            Dim preview = DirectCast(measurement.MeasurementItemCollection.Items(ItemTypes.KVWave).Single().Result, ValueOfWave)
+            Assert.Equal(100, preview.Data.Wave.Length)
+
+            Dim id = CInt(measurement.MeasurementItemCollection.Items(ItemTypes.NuggetRawId).First().Result.Data)
+            Send(New RequestFullResolutionWaveDownloadMessage(id))
+            WaitUntil(Function() DirectCast(measurement.MeasurementItemCollection.Items(ItemTypes.KVWave).Single().Result, ValueOfWave).Data.Wave.Length = 1000, "the full wave")
+        Finally
+            Messenger.Default.Unregister(model)
+        End Try
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Messenger.Default.Unregister(Me)
+        If _model IsNot Nothing Then
+            Send(New RequestCloseDeviceConnectionMessage())
+            _model.Dispose()
+        End If
+        _server?.Dispose()
+    End Sub
+End Class
