@@ -154,8 +154,12 @@ Public Class SerialTests
             communication.Open()
             communication.Send("GET /system/state")
             SpinWait.SpinUntil(Function() errors.Count > 0, 2000)
+            Dim firstError As Exception
+            SyncLock errors
+                firstError = errors.First()
+            End SyncLock
 
-            Assert.IsType(Of TimeoutException)(errors.First())
+            Assert.IsType(Of TimeoutException)(firstError)
             Assert.Equal({"GET /system/state"}, ports.Created.Single().Item2.Written)
         End Using
     End Sub
