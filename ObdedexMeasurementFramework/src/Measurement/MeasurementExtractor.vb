@@ -49,8 +49,9 @@ Namespace Measurement
             Dim wave = TryCast(item.Result, ValueOfWave)
             If wave Is Nothing OrElse wave.Data Is Nothing OrElse wave.Data.Wave Is Nothing Then Return Nothing
             Dim data = wave.Data
-            Dim first = Math.Max(0, CInt(Math.Ceiling((startTime - data.StartTime) / data.SampleInterval)))
-            Dim last = Math.Min(data.Wave.Length - 1, CInt(Math.Floor((endTime - data.StartTime) / data.SampleInterval)))
+            ' The small tolerance keeps a sample that lies on a window edge (0.7 / 0.001 is 699.999...).
+            Dim first = Math.Max(0, CInt(Math.Ceiling((startTime - data.StartTime) / data.SampleInterval - 0.000000001)))
+            Dim last = Math.Min(data.Wave.Length - 1, CInt(Math.Floor((endTime - data.StartTime) / data.SampleInterval + 0.000000001)))
             If last < first Then Return Nothing
             Dim samples(last - first) As Single
             Array.Copy(data.Wave, first, samples, 0, samples.Length)
