@@ -37,6 +37,8 @@ Public Class YukonDeviceModelTests
         DeviceUiThread.TakeOverDispatcherHelper()
         While DeviceUiThread.Errors.TryDequeue(Nothing)
         End While
+        ' A fresh Messenger.Default: the adapters of an earlier test's model stay registered on it.
+        Messenger.Reset()
         ' The trial mode adapter's answer: an active trial with measurements left.
         Messenger.Default.Register(Of GetTrialModeMessage)(Me, Sub(m) m.Execute(New TrialMode(5, True)))
         Messenger.Default.Register(Of YukonStateChangedMessage)(Me, Sub(m) _states.Enqueue(m.Content))
@@ -196,6 +198,58 @@ Public Class YukonDeviceModelTests
             WaitUntil(Function() DirectCast(measurement.MeasurementItemCollection.Items(ItemTypes.KVWave).Single().Result, ValueOfWave).Data.Wave.Length = 1000, "the full wave")
         Finally
             Messenger.Default.Unregister(model)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' The upload runs as the adapter runs it, on a thread of its own; that thread is made
+    ''' DispatcherHelper's UI thread, since Mono's Dispatcher cannot post from a worker, while the
+    ''' device's replies reach the adapter through the device UI thread as in the other tests.
+    ''' </summary>
+    <Fact>
+    Public Sub TheProfileLibraryUploadTransfersBothFiles()
+        Dim library = ViewModels.Helpers.ResourcesPathHelper.ProfileLibraryPath
+        Dim libraryJson = IO.Path.Combine(ViewModels.Helpers.ResourcesPathHelper.YukonResourcesPath, "library.json")
+        Dim keptLibrary = library & "_" & Guid.NewGuid().ToString("N")
+        Dim keptJson = libraryJson & "_" & Guid.NewGuid().ToString("N")
+        If IO.Directory.Exists(library) Then IO.Directory.Move(library, keptLibrary)
+        If IO.File.Exists(libraryJson) Then IO.File.Move(libraryJson, keptJson)
+        Try
+            IO.Directory.CreateDirectory(library)
+            IO.File.WriteAllText(IO.Path.Combine(library, "Mammo.xml"), "<Profile Name=""Mammo""/>")
+            IO.File.WriteAllText(IO.Path.Combine(library, "Dental.xml"), New String("d"c, 2000))
+            IO.File.WriteAllText(libraryJson, "{""Profiles"":[""Mammo"",""Dental""]}")
+            StartUsbStandIn()
+            Dim progress As New ConcurrentQueue(Of FileTransferStateChangedMessage)
+            Messenger.Default.Register(Of FileTransferStateChangedMessage)(Me, Sub(m) progress.Enqueue(m))
+
+            Const Flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+            Dim adapter = GetType(YukonDeviceModel).GetField("_yukonFileTransferAdapter", Flags).GetValue(_model)
+            Dim upload = GetType(YukonFileTransferAdapter).GetMethod("TransferLibraryProfileFilesAsync", Flags)
+            Dim failure As Exception = Nothing
+            Dim worker As New Thread(Sub()
+                                         GalaSoft.MvvmLight.Threading.DispatcherHelper.Reset()
+                                         GalaSoft.MvvmLight.Threading.DispatcherHelper.Initialize()
+                                         Try
+                                             upload.Invoke(adapter, Nothing)
+                                         Catch ex As Exception
+                                             failure = ex
+                                         End Try
+                                     End Sub)
+            worker.Start()
+            Assert.True(worker.Join(30000))
+            DeviceUiThread.TakeOverDispatcherHelper()
+            Assert.Null(failure)
+
+            Dim states = progress.Select(Function(m) m.TransferState).ToList()
+            Assert.DoesNotContain(Talbelia.AccuGold.ViewModel.My.Resources.ViewModelResources.FileTransferState_Aborted, states)
+            Assert.Equal(Talbelia.AccuGold.ViewModel.My.Resources.ViewModelResources.FileTransferState_Done, states.Last())
+            Assert.Equal(1.0, progress.Last().TransferProgress)
+        Finally
+            If IO.Directory.Exists(library) Then IO.Directory.Delete(library, True)
+            If IO.File.Exists(libraryJson) Then IO.File.Delete(libraryJson)
+            If IO.Directory.Exists(keptLibrary) Then IO.Directory.Move(keptLibrary, library)
+            If IO.File.Exists(keptJson) Then IO.File.Move(keptJson, libraryJson)
         End Try
     End Sub
 
