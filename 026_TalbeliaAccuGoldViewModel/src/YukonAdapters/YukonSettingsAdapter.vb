@@ -115,6 +115,7 @@ Public Class YukonSettingsAdapter : Implements IDisposable
             If disposing Then
                 RemoveHandler Me._settingsReporter.SettingsChanged, AddressOf OnSettingsChanged
                 Messenger.Default.Unregister(Of RequestSetSettingsMessage)(Me, AddressOf OnRequestSetSettingsMessage)
+                Messenger.Default.Unregister(Of RequestGetSettingsMessage)(Me, AddressOf OnRequestGetSettingsMessage)
             End If
         End If
         Me._isDisposed = True
