@@ -3,6 +3,7 @@
 ' every reply from the request and its own simple state.
 
 Imports System.Globalization
+Imports System.IO
 Imports System.IO.Hashing
 Imports System.Text
 Imports Newtonsoft.Json.Linq
@@ -11,12 +12,15 @@ Imports Newtonsoft.Json.Linq
 ''' Answers one request payload (" 1 " &amp; request line &amp; " " &amp; CRLF, then an optional JSON
 ''' body) with a reply payload: " 1 OK" or " 1 ERROR", CRLF, then a JSON body. The digitizer moves
 ''' Offline -&gt; ZeroInit -&gt; ZeroStabilize -&gt; ZeroRefine (ready) after PUT /measuring/start, one
-''' step per GET /system/state, and back to Offline on PUT /measuring/stop. In the Automatic
-''' trigger mode (setting DgTriggerMode) a start arms one simulated exposure (RadiationMeasurement
-''' for one poll), which runs once the digitizer is ready; in the Manual mode the digitizer waits
-''' in ReadyForExternalTrigger, and PUT /measuring/trigger/start and /stop bound an exposure
-''' (FreeRunMeasuring). Each exposure leaves
-''' one measurement in the cache and its waves in the wave cache.
+''' step per GET /system/state, and back to Offline on PUT /measuring/stop. The trigger mode
+''' follows the measurement mode the program sets (DgMeasurementMode): in the Manual mode the
+''' digitizer waits in ReadyForExternalTrigger, and PUT /measuring/trigger/start and /stop bound an
+''' exposure (FreeRunMeasuring); in every other mode a start arms one simulated exposure
+''' (RadiationMeasurement for one poll), which runs once the digitizer is ready. Each exposure
+''' leaves one measurement in the cache, its waves in the wave cache and its raw recording in a
+''' file under YukonTcpServer.RawDataRecordingsDirectory, from which a reanalysis computes its
+''' results again. After another calibration is selected (MsCalId) or the profile library is
+''' updated, the digitizer reads its calibration (Init) for one poll.
 ''' </summary>
 Friend Class YukonDevice
 
@@ -27,6 +31,7 @@ Friend Class YukonDevice
     Private Const ChunkSampleCount As Integer = 400
     Private Const PreviewStep As Integer = 10
     Private Const SecondsFromSleepPendingToSleep As Integer = 60
+    Private Const Serial As String = "YUKON-STAND-IN"
 
     Private Enum Phase
         Offline
@@ -37,10 +42,17 @@ Friend Class YukonDevice
     End Enum
 
     Private ReadOnly _lock As New Object
+    ''' <summary>The calibrations the program offers for selection, keyed as the device lists them.</summary>
+    Private Shared ReadOnly Calibrations As New JObject From {
+        {"0", New JObject From {{"MsCalId", "3f1c2a10-0001-4d6e-9a51-000000000001"}, {"MsCalName", "Standard"}, {"MsCalModality", "Diagnostic"}, {"MsCalAnode", "W"}, {"MsCalFilter", "Al"}, {"MsCalSensorType", "diode"}}},
+        {"1", New JObject From {{"MsCalId", "3f1c2a10-0002-4d6e-9a51-000000000002"}, {"MsCalName", "28kV"}, {"MsCalModality", "Mammo"}, {"MsCalAnode", "Mo"}, {"MsCalFilter", "Mo"}, {"MsCalSensorType", "diode"}}},
+        {"2", New JObject From {{"MsCalId", "3f1c2a10-0003-4d6e-9a51-000000000003"}, {"MsCalName", "120kV"}, {"MsCalModality", "CT"}, {"MsCalAnode", "W"}, {"MsCalFilter", "Cu"}, {"MsCalSensorType", "diode"}}}
+    }
     Private ReadOnly _settings As New JObject From {
-        {"DgTriggerMode", "Automatic"},
+        {"DgMeasurementMode", "Auto"},
         {"DgMeasurementProfileFilePath", "Default.agp"},
-        {"DgSamplesPerSecond", SamplesPerSecond}
+        {"DgSamplesPerSecond", SamplesPerSecond},
+        {"MsCalId", Calibrations("0")("MsCalId")}
     }
     Private ReadOnly _measurements As New SortedDictionary(Of Long, JObject)
     Private ReadOnly _waves As New Dictionary(Of Long, Single()())
@@ -57,6 +69,7 @@ Friend Class YukonDevice
     Private _idlePolls As Integer
     Private _sleepPendingSince As DateTime?
     Private _transfer As FileTransfer
+    Private _readingCalibration As Boolean
 
     Friend Property ZeroStabilizingDuration As TimeSpan = TimeSpan.FromSeconds(10)
     Friend Property IdlePollsUntilSleepPending As Integer = 200
@@ -100,18 +113,22 @@ Friend Class YukonDevice
         Dim segments = path.Trim("/"c).Split("/"c)
 
         Select Case method & " " & path
-            Case "PUT /system/connection", "PUT /system/sensors", "PUT /measuring/profiles/library"
+            Case "PUT /system/connection", "PUT /system/sensors"
+                Return New JObject
+            Case "PUT /measuring/profiles/library"
+                _readingCalibration = True
                 Return New JObject
             Case "PUT /system/time"
                 Return New JObject From {{"SysTime", body("SysTime")}}
             Case "GET /system/state"
                 Return PollState()
             Case "GET /system/descriptors"
-                Return New JObject From {{"Descriptors", New JObject From {{"DgNuggetVersion", "1.0.0"}, {"DgSerialNumber", "YUKON-STAND-IN"}}}}
+                Return New JObject From {{"Descriptors", New JObject From {{"DgNuggetVersion", "1.0.0"}, {"DgTypeAndSerial", Serial}, {"SysSerial", Serial}, {"MsCalibrations", Calibrations.DeepClone()}}}}
             Case "GET /measuring/settings"
                 Return New JObject From {{"Settings", _settings.DeepClone()}}
             Case "PUT /measuring/settings"
                 For Each item In body.Properties()
+                    If item.Name = "MsCalId" AndAlso Not JToken.DeepEquals(item.Value, _settings("MsCalId")) Then _readingCalibration = True
                     _settings(item.Name) = item.Value
                 Next
                 Return New JObject
@@ -132,7 +149,9 @@ Friend Class YukonDevice
                 FinishExposure()
                 Return New JObject
             Case "PUT /measuring/reanalyze"
-                Return New JObject From {{"Results", CreateMeasurement()}}
+                Dim rawFile = CStr(body("DgRawReplayFilePath"))
+                If rawFile Is Nothing OrElse Not File.Exists(rawFile) Then Return New JObject From {{"DigitizerErrorId", "RawDataFileError"}}
+                Return New JObject From {{"Results", Analyze(JObject.Parse(File.ReadAllText(rawFile)), rawFile)}}
             Case "DELETE /system/state/zerostabilizing"
                 If _phase = Phase.ZeroStabilize Then _phase = Phase.Ready
                 Return New JObject
@@ -207,9 +226,14 @@ Friend Class YukonDevice
     End Sub
 
     ''' <summary>
-    ''' Reports the current state and moves the digitizer one step on.
+    ''' Reports the current state and moves the digitizer one step on; while it reads its
+    ''' calibration, the digitizer reports that state alone.
     ''' </summary>
     Private Function PollState() As JObject
+        If _readingCalibration Then
+            _readingCalibration = False
+            Return New JObject From {{"DigitizerState", "Init"}}
+        End If
         Dim state As New JObject
         ' Counted before this poll's step, so a finishing exposure is still seen as measuring.
         state("CountOfCachedMeasurements") = _measurements.Count
@@ -247,7 +271,7 @@ Friend Class YukonDevice
                 ' An automatic exposure lasts one poll; a manual one until trigger/stop.
                 If Not IsManual() Then FinishExposure()
         End Select
-        state("DgTriggerMode") = _settings("DgTriggerMode")
+        state("DgTriggerMode") = If(IsManual(), "Manual", "Automatic")
         state("SysBatteryCharge") = _batteryCharge
         state("SysBatteryLevel") = If(_batteryCharge > 75, "High", If(_batteryCharge > 50, "Medium", If(_batteryCharge > 25, "Low", "VeryLow")))
         state("SysBatteryIsCharging") = False
@@ -261,7 +285,7 @@ Friend Class YukonDevice
     End Function
 
     Private Function IsManual() As Boolean
-        Return CStr(_settings("DgTriggerMode")) = "Manual"
+        Return CStr(_settings("DgMeasurementMode")) = "Manual"
     End Function
 
     Private Sub FinishExposure()
@@ -272,24 +296,48 @@ Friend Class YukonDevice
     End Sub
 
     ''' <summary>
-    ''' Makes the results of one exposure and puts its waves into the wave cache.
+    ''' Records one exposure's raw data (the sampled waves, base64 as the wave cache sends them)
+    ''' into a file of its own and analyzes it.
     ''' </summary>
     Private Function CreateMeasurement() As JObject
-        Dim id = _nextId
-        _nextId += 1
         Dim voltage(WaveSampleCount - 1) As Single
         Dim rate(WaveSampleCount - 1) As Single
         For i = TriggerStartIndex To TriggerStopIndex - 1
             voltage(i) = 80.0F + (i Mod 10) * 0.1F
             rate(i) = 5.0F
         Next
+        Dim recording As New JObject From {
+            {"DgDateTime", If(_phase = Phase.Exposing, _exposureStarted, DateTime.Now.ToString("yyyy-MM-ddTHH:mm:ss", CultureInfo.InvariantCulture))},
+            {"DgSamplesPerSecond", SamplesPerSecond},
+            {"DgTriggerStartIndex", TriggerStartIndex},
+            {"DgTriggerStopIndex", TriggerStopIndex},
+            {"MsVoltageWave", ToBase64(voltage)},
+            {"MsRateWave", ToBase64(rate)}
+        }
+        Directory.CreateDirectory(YukonTcpServer.RawDataRecordingsDirectory)
+        Dim rawFile = Path.Combine(YukonTcpServer.RawDataRecordingsDirectory, DateTime.Now.ToString("yyyyMMdd-HHmmss", CultureInfo.InvariantCulture) & "-" & _nextId & ".agRaw")
+        File.WriteAllText(rawFile, recording.ToString(Newtonsoft.Json.Formatting.None))
+        Return Analyze(recording, rawFile)
+    End Function
+
+    ''' <summary>
+    ''' The results of a raw recording under a new id, its waves put into the wave cache: the dose
+    ''' integrates the rate wave (mGy/s) and the peak voltage averages the voltage wave (kV) over the
+    ''' exposure.
+    ''' </summary>
+    Private Function Analyze(recording As JObject, rawFile As String) As JObject
+        Dim id = _nextId
+        _nextId += 1
+        Dim voltage = FromBase64(CStr(recording("MsVoltageWave")))
+        Dim rate = FromBase64(CStr(recording("MsRateWave")))
         _waves(id) = {voltage, rate}
-        Dim exposureSeconds = (TriggerStopIndex - TriggerStartIndex) / SamplesPerSecond
+        Dim exposure = Enumerable.Range(CInt(recording("DgTriggerStartIndex")), CInt(recording("DgTriggerStopIndex")) - CInt(recording("DgTriggerStartIndex")))
         Return New JObject From {
             {"DgId", id},
-            {"DgDateTime", If(_phase = Phase.Exposing, _exposureStarted, DateTime.Now.ToString("yyyy-MM-ddTHH:mm:ss", CultureInfo.InvariantCulture))},
-            {"MsDose", 0.005 * exposureSeconds},
-            {"MsAvePeakVoltage", 80450.0}
+            {"DgDateTime", recording("DgDateTime")},
+            {"DgRawRecordingFileId", rawFile},
+            {"MsDose", exposure.Sum(Function(i) CDbl(rate(i))) / 1000 / CInt(recording("DgSamplesPerSecond"))},
+            {"MsAvePeakVoltage", Math.Round(1000 * exposure.Average(Function(i) CDbl(voltage(i))))}
         }
     End Function
 
@@ -330,6 +378,16 @@ Friend Class YukonDevice
             {"MsRateWave", ToBase64(selected(waves(1)))}
         }
         Return New JObject From {{"DgId", id}, {"WaveData", waveData}}
+    End Function
+
+    Private Shared Function FromBase64(text As String) As Single()
+        Dim bytes = Convert.FromBase64String(text)
+        Dim samples(bytes.Length \ 4 - 1) As Single
+        For i = 0 To samples.Length - 1
+            If Not BitConverter.IsLittleEndian Then Array.Reverse(bytes, i * 4, 4)
+            samples(i) = BitConverter.ToSingle(bytes, i * 4)
+        Next
+        Return samples
     End Function
 
     Private Shared Function ToBase64(samples As Single()) As String

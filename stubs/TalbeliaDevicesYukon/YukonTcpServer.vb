@@ -56,12 +56,11 @@ Public Class YukonTcpServer
     End Property
 
     ''' <summary>
-    ''' Throws YukonTcpServerException when the port cannot be bound.
+    ''' Throws YukonTcpServerException when the port cannot be bound, as when another server
+    ''' listens on it (001's start then tries the next port).
     ''' </summary>
     Public Sub Start(port As Integer)
         Dim listener = New TcpListener(IPAddress.Loopback, port)
-        ' A restart on the same port must not wait for the closed connections to time out.
-        listener.Server.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True)
         Try
             listener.Start()
         Catch ex As SocketException

@@ -24,7 +24,7 @@ Public Class YukonClientTests
             Assert.Contains(device.States, Function(x) TypeOf x Is OnlineState)
             ' The first polls also deliver the settings, battery and trigger mode.
             Dim settings = device.WaitForEvent(Of YukonSettingsChangedEventArgs)("SettingsChanged")
-            Assert.Equal("Automatic", settings.Settings("DgTriggerMode"))
+            Assert.Equal("Auto", settings.Settings("DgMeasurementMode"))
             Assert.Equal("High", device.WaitForEvent(Of YukonDataEventArgs)("BatteryDataChanged").Results("SysBatteryLevel"))
 
             device.ClearRecorded()
@@ -97,7 +97,7 @@ Public Class YukonClientTests
             device.WaitForEvent(Of YukonSettingsChangedEventArgs)("SettingsChanged")
             device.ClearRecorded()
 
-            device.Client.SetSettings(New YukonDataDictionary From {{"DgTriggerMode", "Manual"}, {"DgMeasurementProfileFilePath", "Mammo.agp"}})
+            device.Client.SetSettings(New YukonDataDictionary From {{"DgMeasurementMode", "Manual"}, {"DgMeasurementProfileFilePath", "Mammo.agp"}})
             device.Client.GetSettings()
 
             Dim settings = device.WaitForEvent(Of YukonSettingsChangedEventArgs)("SettingsChanged")
@@ -151,9 +151,12 @@ Public Class YukonClientTests
     <Fact>
     Public Sub ReanalyzingRawDataDeliversNewResultsWithTheirWave()
         Using device As New LoopbackDevice
+            device.Server.ZeroStabilizingDuration = TimeSpan.Zero
             device.Connect()
+            device.Client.StartRecording()
+            Dim rawFile = device.WaitForEvent(Of YukonDataEventArgs)("FinishedMeasurement").Results("DgRawRecordingFileId")
 
-            device.Client.ReanalizeRawData(New YukonDataDictionary From {{"DgMeasurementProfileFilePath", "Mammo.agp"}})
+            device.Client.ReanalizeRawData(New YukonDataDictionary From {{"DgMeasurementProfileFilePath", "Mammo.agp"}, {"DgRawReplayFilePath", rawFile}})
 
             Dim results = device.WaitForEvent(Of YukonDataEventArgs)("ReanalizingRawDataFinished").Results
             Assert.True(results.ContainsKey("DgId"))

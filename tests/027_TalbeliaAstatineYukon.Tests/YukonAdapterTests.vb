@@ -118,12 +118,12 @@ Public Class YukonAdapterTests
                 Dim converter As IYukonSettingsConverterToTalbeliaSettings = New YukonSettingsConverter()
                 Dim high = YukonSettingsFactory.StandardTriggerLevelValues("High")
                 Dim toSend = converter.Convert(ItemTypes.TriggerLevel, high)
-                toSend.Add("MsCalId", "2")
+                toSend.Add("MsCalId", "3f1c2a10-0002-4d6e-9a51-000000000002")
                 device.Client.SetSettings(toSend)
                 device.Client.GetSettings()
-                WaitUntil(Function() changes.Any(Function(x) x.Settings.ContainsKey("MsCalId")), "the settings read back")
+                WaitUntil(Function() changes.Any(Function(x) x.Settings.ContainsKey("DgTriggerLevel")), "the settings read back")
 
-                Dim change = changes.First(Function(x) x.Settings.ContainsKey("MsCalId"))
+                Dim change = changes.First(Function(x) x.Settings.ContainsKey("DgTriggerLevel"))
                 Dim settings = YukonSettingsConverterFactory.Create(change.Descriptors).Convert(change.Settings, change.Descriptors)
                 Dim triggerLevel = settings.Single(Function(x) x.Identifier Is ItemTypes.TriggerLevel)
                 Assert.Same(high, triggerLevel.SelectedCase)
@@ -131,12 +131,8 @@ Public Class YukonAdapterTests
                 Dim infos = YukonDeviceInfosConverter.Convert(change.Descriptors).Infos
                 Assert.Equal("1.0.0", infos.Items(ItemTypes.NuggetVersion).Single().Result.Data)
 
-                ' The stand-in's descriptors list no calibrations; two are added as a device lists them.
-                change.Descriptors.Add("MsCalibrations", New YukonDataDictionary From {
-                    {"0", New YukonDataDictionary From {{"MsCalId", "1"}, {"MsCalName", "RAD"}, {"MsCalAnode", "W"}, {"MsCalFilter", "Al"}}},
-                    {"1", New YukonDataDictionary From {{"MsCalId", "2"}, {"MsCalName", "MAM"}, {"MsCalAnode", "Mo"}, {"MsCalFilter", "Mo"}}}})
                 Dim calibrations = YukonCalibrationsConverter.Convert(change.Descriptors)
-                Assert.Equal({"RAD", "MAM"}, calibrations.Select(Function(x) x.Name))
+                Assert.Equal({"Standard", "28kV", "120kV"}, calibrations.Select(Function(x) x.Name))
                 Assert.Same(calibrations(1), YukonCalibrationsConverter.FilterForSelectedCalibrationAndConvert(change.Settings, calibrations))
             End Using
         End Using
