@@ -329,6 +329,8 @@ Public Class YukonDeviceModel
         DisposeBatteryDataAdapter()
         DisposeMeasurementRecorderAdapter()
         DisposeWaveDownloadAdapter()
+        _yukonUpdateMeasurementProfileLibraryAdapter?.Dispose()
+        _yukonFileTransferAdapter?.Dispose()
         DisposeSessionControlAdapter()
         DisposeYukonClient()
         YukonDependencyFactory.Reset()
@@ -366,7 +368,7 @@ Public Class YukonDeviceModel
 
     Private Sub DisposeManualRecordMeasurementsAdapter()
         If _yukonManualRecordMeasurementsAdapter IsNot Nothing Then
-            ' This adapter is only released, with no Dispose call.
+            _yukonManualRecordMeasurementsAdapter.Dispose()
             _yukonManualRecordMeasurementsAdapter = Nothing
         End If
     End Sub
@@ -395,7 +397,7 @@ Public Class YukonDeviceModel
 
     Private Sub DisposeCancelPendingSleepAdapter()
         If _yukonCancelPendingSleepAdapter IsNot Nothing Then
-            ' Only released; no Dispose call is made here.
+            _yukonCancelPendingSleepAdapter.Dispose()
             _yukonCancelPendingSleepAdapter = Nothing
         End If
     End Sub

@@ -9,6 +9,7 @@ Imports Obdedex.MeasurementFramework.Values
 Imports Talbelia.AccuGold.ViewModel
 Imports Talbelia.AccuGold.ViewModel.Helpers
 Imports Talbelia.AccuGold.ViewModel.Messages
+Imports Talbelia.AccuGold.ViewModel.Messages.Measurement
 Imports Talbelia.AccuGold.ViewModel.Messages.Session
 Imports Talbelia.AccuGold.ViewModel.ViewModels.Device
 Imports Talbelia.AccuGold.ViewModel.YukonAdapters
@@ -30,8 +31,11 @@ Public Class YukonDeviceModelTests
     Private ReadOnly _states As New ConcurrentQueue(Of YukonState)
     Private ReadOnly _connection As New ConcurrentQueue(Of ConnectionStatus)
     Private ReadOnly _reportedSettings As New ConcurrentQueue(Of List(Of YukonSetting))
+    Private ReadOnly _recorded As New ConcurrentQueue(Of SingleMeasurement)
+    Private ReadOnly _triggerModes As New ConcurrentQueue(Of YukonTriggerMode)
     Private _server As YukonTcpServer
     Private _model As YukonDeviceModel
+    Private _settingsWrapper As SettingsWrapper
 
     Public Sub New()
         DeviceUiThread.TakeOverDispatcherHelper()
@@ -42,6 +46,8 @@ Public Class YukonDeviceModelTests
         Messenger.Default.Register(Of YukonStateChangedMessage)(Me, Sub(m) _states.Enqueue(m.Content))
         Messenger.Default.Register(Of DeviceConnectionStateChangedMessage)(Me, Sub(m) _connection.Enqueue(m.Content))
         Messenger.Default.Register(Of YukonSettingsChangedMessage)(Me, Sub(m) _reportedSettings.Enqueue(m.Content))
+        Messenger.Default.Register(Of CurrentMeasurementRenewed)(Me, Sub(m) _recorded.Enqueue(m.Content))
+        Messenger.Default.Register(Of YukonTriggerModeChangedMessage)(Me, Sub(m) _triggerModes.Enqueue(m.Content))
     End Sub
 
     ''' <summary>
@@ -82,7 +88,8 @@ Public Class YukonDeviceModelTests
     ''' </summary>
     Private Sub Open(interfaceType As ConnectionInterfaceType, endpoint As IPAddress)
         Dim settings = YukonConnectionSettings.ForTcpConnection(interfaceType, AutoQuickStartDecider.GetFailing(), endpoint, YukonPortScanner.Default)
-        _model = New YukonDeviceModel(settings, New SettingsWrapper(New NativeSettings()), Messenger.Default)
+        _settingsWrapper = New SettingsWrapper(New NativeSettings())
+        _model = New YukonDeviceModel(settings, _settingsWrapper, Messenger.Default)
         DeviceUiThread.RaiseClientEventsOnUiThread(_model)
         Send(New RequestOpenDeviceConnectionMessage())
     End Sub
@@ -96,10 +103,20 @@ Public Class YukonDeviceModelTests
 
     ''' <summary>As 001 starts the USB bridge: on the port the scanner finds free.</summary>
     Private Sub StartUsbStandIn(Optional idlePollsUntilSleepPending As Integer = 1000)
-        _server = New YukonTcpServer With {.IdlePollsUntilSleepPending = idlePollsUntilSleepPending}
+        _server = New YukonTcpServer With {.IdlePollsUntilSleepPending = idlePollsUntilSleepPending, .ZeroStabilizingDuration = TimeSpan.Zero}
         _server.Start(YukonPortScanner.Default.ScanNextFreePort())
         Open(ConnectionInterfaceType.USB, IPAddress.Loopback)
         WaitUntilConnected()
+    End Sub
+
+    ''' <summary>
+    ''' As the menu bar starts a manual measurement: the mode, then the start; the manual recording
+    ''' controls apply once the device reports the manual trigger mode and is ready.
+    ''' </summary>
+    Private Sub StartManualMeasuring()
+        Send(New RequestSetSettingsMessage(ItemTypes.MeasurementMode, YukonSettingsFactory.StandardMeasurementModeManualValue))
+        Send(New RequestStartRecordingMessage())
+        WaitUntil(Function() _triggerModes.Contains(YukonTriggerMode.Manual) AndAlso _states.Reverse().TakeWhile(Function(s) s <> YukonState.ZeroInitializing).Contains(YukonState.Ready), "the device ready for a manual exposure")
     End Sub
 
     <Fact>
@@ -109,6 +126,104 @@ Public Class YukonDeviceModelTests
         Assert.Equal(New YukonState() {YukonState.Connecting, YukonState.Connected}, _states.Distinct().Take(2).ToArray())
         Assert.Equal(ConnectionStatus.Online, _connection.Last())
     End Sub
+
+    ''' <summary>001's start tries the next port when the bridge cannot listen on the scanned one.</summary>
+    <Fact>
+    Public Sub StartingTheBridgeOnAPortAnotherServerListensOnFails()
+        _server = New YukonTcpServer
+        Dim port = YukonPortScanner.Default.ScanNextFreePort()
+        _server.Start(port)
+
+        Using second As New YukonTcpServer
+            Assert.Throws(Of YukonTcpServerException)(Sub() second.Start(port))
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The connection panel names the USB device by the digitizer's SensorID item, and the settings
+    ''' adapter remembers the same serial.
+    ''' </summary>
+    <Fact>
+    Public Sub TheDeviceSerialReachesTheDevicePanelAndIsRemembered()
+        Dim infos As New ConcurrentQueue(Of YukonDeviceInfos)
+        Messenger.Default.Register(Of YukonDeviceInfoChangedMessage)(Me, Sub(m) infos.Enqueue(m.Content))
+        Dim applicationSettings As New SettingsWrapper(New NativeSettings())
+        applicationSettings.LastDeviceSerial = ""
+
+        StartUsbStandIn()
+
+        WaitUntil(Function() infos.Any(), "the device infos")
+        Dim serial = infos.Last().Infos.Single(Function(i) i.IdentifierTriple.Equals(New Obdedex.MeasurementFramework.Types.MeasurementItemIdentifierTriple(ItemTypes.SensorID, Sensors.Digitizer, DeviceTypes.AccuGoldUsbDevice)))
+        Assert.Equal("YUKON-STAND-IN", serial.Result.Data)
+        Assert.Equal("YUKON-STAND-IN", _settingsWrapper.LastDeviceSerial)
+    End Sub
+
+    ''' <summary>As the calibrations view model offers them and sends the one picked.</summary>
+    <Fact>
+    Public Sub TheCalibrationListArrivesAndAChosenCalibrationComesBackSelected()
+        Dim calibrations As New ConcurrentQueue(Of YukonCalibrationsChangedMessage)
+        Messenger.Default.Register(Of YukonCalibrationsChangedMessage)(Me, Sub(m) calibrations.Enqueue(m))
+        StartUsbStandIn()
+        WaitUntil(Function() calibrations.Any(), "the calibrations")
+        Dim offered = calibrations.Last()
+        Assert.Equal(3, offered.Calibrations.Count)
+        Assert.Equal(offered.Calibrations(0).Id, offered.SelectedCalibration.Id)
+
+        Dim chosen = offered.Calibrations(1).Id
+        Send(New RequestSetSettingsMessage(ItemTypes.CalibrationGuid, New ValueOfString(chosen)))
+
+        WaitUntil(Function() calibrations.Last().SelectedCalibration?.Id = chosen, "the chosen calibration selected")
+    End Sub
+
+    <Fact>
+    Public Sub AManualRecordingRecordsAfterTheProgramSetsManualMode()
+        StartUsbStandIn()
+
+        StartManualMeasuring()
+        Send(New RequestManualStartRecordingMessage())
+        WaitUntil(Function() _states.Last() = YukonState.Measuring, "the manual exposure")
+        Send(New RequestManualStopRecordingMessage())
+
+        WaitUntil(Function() _recorded.Any(Function(m) m.MeasurementState = MeasurementState.Finished), "the recorded measurement")
+        Send(New RequestStopRecordingMessage())
+        Assert.Equal(0.004, CDbl(_recorded.Last().MeasurementItemCollection.Items(ItemTypes.Dose).First().Result.Data), 6)
+    End Sub
+
+    ''' <summary>
+    ''' As the locator switches: the connection closes, the old model is disposed and a new one
+    ''' connects. The old client then holds no request it was sent, and none reaches it with a refusal.
+    ''' </summary>
+    <Fact>
+    Public Sub AfterAConnectionSwitchOnlyTheNewDeviceAnswers()
+        StartUsbStandIn()
+        Dim oldClient = GetType(YukonDeviceModel).GetField("_yukonClient", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(_model)
+        Send(New RequestCloseDeviceConnectionMessage())
+        _model.Dispose()
+        _server.Dispose()
+        Dim pendingBefore = PendingRequests(oldClient)
+        While _states.TryDequeue(Nothing)
+        End While
+        StartUsbStandIn()
+
+        Send(New RequestSkipStabilizationMessage())
+        Send(New RequestCancelSleepingMessage())
+        StartManualMeasuring()
+        Send(New RequestManualStartRecordingMessage())
+        WaitUntil(Function() _states.Last() = YukonState.Measuring, "the manual exposure")
+        Send(New RequestManualStopRecordingMessage())
+        Send(New RequestStopRecordingMessage())
+        Send(New RequestUpdateMeasurementProfileLibraryMessage())
+
+        Assert.Equal(pendingBefore, PendingRequests(oldClient))
+    End Sub
+
+    ''' <summary>The requests a client keeps for its loop (a flag each), as names.</summary>
+    Private Shared Function PendingRequests(client As Object) As String()
+        Const Flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        Dim loopSequence = client.GetType().GetField("_loopSequence", Flags).GetValue(client)
+        Dim body = loopSequence.GetType().GetField("_loopBody", Flags).GetValue(loopSequence)
+        Return body.GetType().GetFields(Flags).Where(Function(f) f.FieldType Is GetType(Boolean) AndAlso f.Name.EndsWith("IsPending") AndAlso CBool(f.GetValue(body))).Select(Function(f) f.Name).ToArray()
+    End Function
 
     <Fact>
     Public Sub ConnectionToAPortWhereNothingListensReportsTheErrorState()
@@ -142,21 +257,42 @@ Public Class YukonDeviceModelTests
         WaitUntil(Function() _states.Reverse().TakeWhile(Function(s) s <> YukonState.SleepPending).Count() >= 3, "the idle state after the cancel")
     End Sub
 
+    ''' <summary>
+    ''' The additional info view exports the selected measurement's raw data through RawDataExporter;
+    ''' the reanalyze wizard sends the mode and the measurement's raw data file.
+    ''' </summary>
     <Fact>
-    Public Sub ReanalyzingARawFileReturnsAMeasurement()
+    Public Sub ARecordedMeasurementsRawDataExportsAndReanalyzesIntoANewMeasurement()
         StartUsbStandIn()
+        Send(New RequestStartRecordingMessage())
+        WaitUntil(Function() _recorded.Any(Function(m) m.MeasurementState = MeasurementState.Finished), "the recorded measurement")
+        Send(New RequestStopRecordingMessage())
+        Dim measurement = _recorded.Last()
+        Dim rawFile = CStr(measurement.MeasurementItemCollection.Items(ItemTypes.RawDataFileName).Single().Result.Data)
+        Dim exported = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".agRaw")
         Dim finished As New ConcurrentQueue(Of ReanalizingRawDataFinishedMessage)
         Messenger.Default.Register(Of ReanalizingRawDataFinishedMessage)(Me, Sub(m) finished.Enqueue(m))
+        Dim exporter As New RawDataExporter()
+        Try
+            Send(New SelectedMeasurementChangedMessage(measurement))
+            Assert.True(exporter.IsRawDataAvailable())
+            exporter.ExportRawData(exported)
+            Assert.Equal(IO.File.ReadAllBytes(rawFile), IO.File.ReadAllBytes(exported))
 
-        ' As the reanalyze wizard sends it: the mode, then the raw file.
-        Send(New RequestReanalizeRawDataMessage(New List(Of (Obdedex.MeasurementFramework.Types.ItemType, ValueBase)) From {
-            (ItemTypes.MeasurementMode, YukonSettingsFactory.StandardMeasurementModeManualValue),
-            (ItemTypes.RawReplayFile, New ValueOfString("exposure.agRaw"))}))
+            Send(New RequestReanalizeRawDataMessage(New List(Of (Obdedex.MeasurementFramework.Types.ItemType, ValueBase)) From {
+                (ItemTypes.MeasurementMode, YukonSettingsFactory.StandardMeasurementModeManualValue),
+                (ItemTypes.RawReplayFile, New ValueOfString(rawFile))}))
 
-        WaitUntil(Function() finished.Any(), "the reanalyzed measurement")
-        Dim measurement = finished.Single().Measurement
-        Assert.Equal(MeasurementState.Finished, measurement.MeasurementState)
-        Assert.Equal(0.004, CDbl(measurement.MeasurementItemCollection.Items(ItemTypes.Dose).First().Result.Data), 6)
+            WaitUntil(Function() finished.Any(), "the reanalyzed measurement")
+            Dim reanalyzed = finished.Single().Measurement
+            Assert.Equal(MeasurementState.Finished, reanalyzed.MeasurementState)
+            Assert.NotEqual(measurement.MeasurementItemCollection.Items(ItemTypes.NuggetRawId).First().Result.Data, reanalyzed.MeasurementItemCollection.Items(ItemTypes.NuggetRawId).First().Result.Data)
+            Assert.Equal(CDbl(measurement.MeasurementItemCollection.Items(ItemTypes.Dose).First().Result.Data), CDbl(reanalyzed.MeasurementItemCollection.Items(ItemTypes.Dose).First().Result.Data), 9)
+        Finally
+            Messenger.Default.Unregister(exporter)
+            IO.File.Delete(exported)
+            IO.File.Delete(rawFile)
+        End Try
     End Sub
 
     ''' <summary>
@@ -220,6 +356,7 @@ Public Class YukonDeviceModelTests
             StartUsbStandIn()
             Dim progress As New ConcurrentQueue(Of FileTransferStateChangedMessage)
             Messenger.Default.Register(Of FileTransferStateChangedMessage)(Me, Sub(m) progress.Enqueue(m))
+            Dim settingsBefore = _reportedSettings.Count
 
             Const Flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
             Dim adapter = GetType(YukonDeviceModel).GetField("_yukonFileTransferAdapter", Flags).GetValue(_model)
@@ -238,11 +375,11 @@ Public Class YukonDeviceModelTests
 
             Dim states = progress.Select(Function(m) m.TransferState).ToList()
             ' Every file went out, and both stages were finalized: the device checks the bytes at
-            ' finalize, and a refused step aborts the transfer. (The settings request that follows
-            ' the library update may meet the client while it applies the library: not part of this.)
+            ' finalize, and a refused step aborts the transfer.
             Assert.DoesNotContain(Talbelia.AccuGold.ViewModel.My.Resources.ViewModelResources.FileTransferState_Aborted, states)
-            Assert.Contains(Talbelia.AccuGold.ViewModel.My.Resources.ViewModelResources.FileTransferState_Finalizing, states)
+            Assert.Equal(Talbelia.AccuGold.ViewModel.My.Resources.ViewModelResources.FileTransferState_Done, states.Last())
             Assert.Equal(1.0, progress.Last().TransferProgress)
+            WaitUntil(Function() _reportedSettings.Count > settingsBefore, "the settings read after the library update")
         Finally
             If IO.Directory.Exists(library) Then IO.Directory.Delete(library, True)
             If IO.File.Exists(libraryJson) Then IO.File.Delete(libraryJson)

@@ -5,10 +5,11 @@ Imports Talbelia.Yukon.YukonClient.Contracts
 Namespace YukonAdapters
 
     ''' <summary>
-    ''' Relays RequestCancelSleepingMessage to the canceler. It registers with Messenger.Default and
-    ''' has no Dispose, so nothing here unregisters it.
+    ''' Relays RequestCancelSleepingMessage to the canceler. It registers with Messenger.Default
+    ''' until disposed.
     ''' </summary>
     Public Class CancelPendingSleepAdapter
+        Implements IDisposable
         Private ReadOnly _sleepPendingCanceler As ICanCancelPendingSleep
         Public Sub New(sleepPendingCanceler As ICanCancelPendingSleep)
             _sleepPendingCanceler = sleepPendingCanceler
@@ -17,6 +18,10 @@ Namespace YukonAdapters
 
         Private Sub OnRequestCancelSleepPending(obj As RequestCancelSleepingMessage)
             _sleepPendingCanceler.CancelPendingSleep()
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            Messenger.Default.Unregister(Of RequestCancelSleepingMessage)(Me, AddressOf OnRequestCancelSleepPending)
         End Sub
 
     End Class

@@ -5,10 +5,10 @@ Imports Talbelia.Yukon.YukonClient.Contracts
 Namespace YukonAdapters
     ''' <summary>
     ''' Maps manual start and stop recording messages onto the recorder. It uses the injected
-    ''' messenger, not Messenger.Default, and has no Dispose, so the registrations are not removed
-    ''' here.
+    ''' messenger, not Messenger.Default, and stays registered there until disposed.
     ''' </summary>
     Public Class ManualRecordMeasurementsAdapter
+        Implements IDisposable
         Private ReadOnly _manualMeasurementsRecorder As ICanManualRecordMeasurements
         Private ReadOnly _messenger As IMessenger
 
@@ -25,6 +25,10 @@ Namespace YukonAdapters
 
         Private Sub OnRequestManualStopRecording(msg As RequestManualStopRecordingMessage)
             _manualMeasurementsRecorder.StopManualRecording()
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            _messenger.Unregister(Me)
         End Sub
 
     End Class

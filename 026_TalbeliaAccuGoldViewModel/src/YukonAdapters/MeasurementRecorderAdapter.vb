@@ -350,6 +350,8 @@ Namespace YukonAdapters
                         RemoveHandler _measurementRecorder.RealTimeValuesUpdated, AddressOf OnRealTimeValuesUpdatedEvent
                         RemoveHandler _measurementRecorder.FinishedMeasurement, AddressOf OnFinishedMeasurementEvent
                     End If
+                    _messenger.Unregister(Of RequestStartRecordingMessage)(Me)
+                    _messenger.Unregister(Of RequestStopRecordingMessage)(Me)
 
                     If _currentMeasurement IsNot Nothing Then
                         ' The adapter owns the measurement it created, so it disposes the one

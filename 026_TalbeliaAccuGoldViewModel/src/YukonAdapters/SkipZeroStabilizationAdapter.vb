@@ -41,6 +41,7 @@ Public Class SkipZeroStabilizationAdapter
                 ' This detaches the device event so no further countdown messages are sent for
                 ' this instance.
                 RemoveHandler _zeroStabilizingCountdownDurationReporter.ZeroStabilizingCountdownDurationDataChanged, AddressOf OnZeroStabilizingCountdownDurationDataChanged
+                Messenger.Default.Unregister(Of RequestSkipStabilizationMessage)(Me, AddressOf OnRequestSkipStabilization)
             End If
         End If
         _disposedValue = True

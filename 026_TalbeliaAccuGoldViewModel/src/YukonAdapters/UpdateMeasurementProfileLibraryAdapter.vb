@@ -8,6 +8,7 @@ Namespace YukonAdapters
 ''' the constructor, so the messenger must be ready before the adapter is built.
 ''' </summary>
 Public Class UpdateMeasurementProfileLibraryAdapter
+    Implements IDisposable
 
     Private ReadOnly _measurementProfileLibraryUpdater As ICanUpdateMeasurementProfileLibrary
     Private ReadOnly _messenger As IMessenger
@@ -25,6 +26,10 @@ Public Class UpdateMeasurementProfileLibraryAdapter
 
     Private Sub OnRequestUpdateMeasurementProfileLibrary(msg As RequestUpdateMeasurementProfileLibraryMessage)
         _measurementProfileLibraryUpdater.UpdateMeasurementProfileLibrary()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        _messenger.Unregister(Of RequestUpdateMeasurementProfileLibraryMessage)(Me)
     End Sub
 End Class
 End Namespace

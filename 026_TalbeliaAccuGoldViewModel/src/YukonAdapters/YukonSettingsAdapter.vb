@@ -65,7 +65,11 @@ Public Class YukonSettingsAdapter : Implements IDisposable
     ''' </summary>
     Private Sub OnRequestGetSettingsMessage(msg As RequestGetSettingsMessage)
         Log.Log(LogLevel.None, "Enter")
-        _settingsGetter.GetSettings()
+        Try
+            _settingsGetter.GetSettings()
+        Catch ex As CommandNotAllowedException
+            Log.Error("GetSettings failed", ex)
+        End Try
     End Sub
 
     Private Sub OnSettingsChanged(sender As Object, e As YukonSettingsChangedEventArgs)
