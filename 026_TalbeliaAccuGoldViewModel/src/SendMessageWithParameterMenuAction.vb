@@ -9,6 +9,11 @@ Public Class SendMessageWithParameterMenuAction(Of T As GenericMessage(Of String
 
     Private ReadOnly _messageFactory As Func(Of Object, T)
 
+    Public Sub New(callBefore As Action, actionName As String, messageFactory As Func(Of Object, T))
+        MyBase.New(callBefore, actionName)
+        _messageFactory = messageFactory
+    End Sub
+
     Protected Overrides Sub InternalExecute(parameter As Object)
         Messenger.Default.Send(_messageFactory(parameter))
     End Sub

@@ -46,15 +46,17 @@ Namespace Klondike
 
       Log.Log(LogLevel.Trace, "Enter")
 
-      Dim mydic As KlondikeDataDictionary
-      mydic = _klondikeSettingsConverter.Convert(
-        msg.Identifier, msg.Value)
+      For Each setting In msg.Settings
+        Dim mydic As KlondikeDataDictionary
+        mydic = _klondikeSettingsConverter.Convert(
+          setting.Item1, setting.Item2)
 
-      ' An empty result means nothing for this identifier could be converted, so no call reaches
-      ' the meter.
-      If mydic.Any() Then
-        _settingsSetter.SetSettings(mydic)
-      End If
+        ' An empty result means nothing for this identifier could be converted, so no call reaches
+        ' the meter.
+        If mydic.Any() Then
+          _settingsSetter.SetSettings(mydic)
+        End If
+      Next
 
     End Sub
 

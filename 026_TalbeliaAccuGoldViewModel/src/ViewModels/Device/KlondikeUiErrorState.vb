@@ -8,7 +8,7 @@ Namespace ViewModels.Device
 
         Public Sub New(stateTextResource As String)
             MyBase.New(stateTextResource,
-                       Talbelia.AccuGold.ViewModel.ViewModels.Device.StartStopButtonState.ShowStartButton,
+                       RecordingState.Enabled, RecordingState.NotAvailable,
                        Talbelia.AccuGold.ViewModel.ViewModels.Device.SettingsMenuState.CannotChangeSettings,
                        Talbelia.AccuGold.ViewModel.ViewModels.Device.CalibrationsComboboxState.CalibrationsHidden,
                        StabilizationSkippingState.NotAvailable,
