@@ -71,7 +71,7 @@ Public Class AuxPostProcessor
     ''' value remains.
     ''' </summary>
     Private Sub HandleOutOfRange()
-        MeasurementWrapper.SetLightIsOutOfRange()
+        MeasurementWrapper.SetSensorOutOfRange(Sensors.Light)
         MeasurementWrapper.SetFaultAndAddToErrorDescription(My.Resources.DeviceStrings.MeasurementErrorAuxOutOfRange)
         ClearAll()
     End Sub

@@ -67,7 +67,7 @@ Public Class RealtimeMeasurementConverter
     ''' sensor that is no longer relevant do not linger.
     ''' </summary>
     Private Sub ConvertTaskEntry()
-        _wrapper = New MeasurementWrapper(_measurement, _device)
+        _wrapper = New MeasurementWrapper(_measurement)
         ConvertTime()
         ConvertLuminance()
         ConvertIlluminance()
@@ -181,7 +181,7 @@ Public Class RealtimeMeasurementConverter
         ' The lock keeps the setter from swapping the correction part way through, so all four
         ' values come from one correction object.
         SyncLock Me
-            Dim corrector = New MultiSensorCorrector(_multiSensorCorrection)
+            Dim corrector = New MultiSensorCorrector(_multiSensorCorrection, hvlIngMm)
             currentKvAverage = corrector.CorrectVoltage(voltage)
             currentDose = corrector.CorrectDose(doseInGy)
             currentDoseRate = corrector.CorrectDose(doseInGyPerSecond)

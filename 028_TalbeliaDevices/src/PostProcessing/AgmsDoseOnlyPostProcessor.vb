@@ -29,7 +29,7 @@ Public Class AgmsDoseOnlyPostProcessor
 
     Private Sub CalculateAgmsResults()
         ' The corrector is created before any dose value is calculated.
-        CreateCorrector()
+        CreateCorrector(0)
         CalculateMultisensorDoseResults()
     End Sub
 

@@ -75,6 +75,10 @@ Namespace Digitizer.PostProcessing
             Return Corrector.CorrectDose(agmsTotalDose)
         End Function
 
+        Protected Overridable Function CalculateAgmsRate() As Double
+            Return CalculateAgmsTotalDose() / MainPulseDurationSeconds
+        End Function
+
         Protected Overridable Function CalculateDosePerPulse() As Double
             If IsPulsed Then
                 ' This branch is only reached when PulseCount is above 1, so the division never
