@@ -31,13 +31,20 @@ Public Class MeasurementMainView
         ' This call is required by the designer.
         InitializeComponent()
 
-        ' Caching and linking happen only here, so if DataContext is not a
-        ' MeasurementMainViewModel at construction, both flags stay False and visibility
-        ' changes are never forwarded.
+        ' Links here when DataContext already holds a MeasurementMainViewModel; a view made by a
+        ' DataTemplate gets it later and links in MeasurementMainViewDataContextChanged.
         If TryCacheViewModel() Then
             LinkViewModelWaveTarget()
         End If
 
+    End Sub
+
+    Private Sub MeasurementMainViewDataContextChanged(sender As Object, e As DependencyPropertyChangedEventArgs) Handles Me.DataContextChanged
+        If Not _isLinked AndAlso TryCacheViewModel() Then
+            LinkViewModelWaveTarget()
+            ' A visibility change before linking was dropped, so the preview hears the current one.
+            If _isLinked Then _viewModel.PreviewWaveViewModel.IsVisibleChanged(IsVisible)
+        End If
     End Sub
 
 #End Region

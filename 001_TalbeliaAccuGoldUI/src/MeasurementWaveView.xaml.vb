@@ -12,10 +12,18 @@ Inherits TrackingUserControl
 
     Public Sub New()
         InitializeComponent()
-        ' Linking happens only when DataContext already holds a MeasurementWaveViewModel here;
-        ' otherwise the view stays unlinked.
+        ' Links here when DataContext already holds a MeasurementWaveViewModel; a view made by a
+        ' DataTemplate gets it later and links in MeasurementWaveViewDataContextChanged.
         If TryCacheViewModel() Then
             LinkViewModelWaveTarget()
+        End If
+    End Sub
+
+    Private Sub MeasurementWaveViewDataContextChanged(sender As Object, e As DependencyPropertyChangedEventArgs) Handles Me.DataContextChanged
+        If Not _isLinked AndAlso TryCacheViewModel() Then
+            LinkViewModelWaveTarget()
+            ' A visibility change before linking was dropped, so the view model hears the current one.
+            ReportVisibilityChanged(IsVisible)
         End If
     End Sub
 

@@ -26,15 +26,16 @@ Partial Public Class SessionListView
         ' This call is required by the designer.
         InitializeComponent()
 
-        ' Read once here, so PropertyChanged is handled only for the view model present at
-        ' construction.
-        _viewModel = TryCast(DataContext, GridViewModel)
-
         ' This fires only because the ItemsSource binding sets NotifyOnTargetUpdated=True; it
         ' hides the hint shown when Measurements changes.
         Binding.AddTargetUpdatedHandler(ListTabDataGrid, AddressOf OnDataGridBindingChangeFinished)
 
         Log.Log(LogLevel.Info, ListTabDataGrid.GetHashCode().ToString(CultureInfo.InvariantCulture))
+    End Sub
+
+    Private Sub SessionListViewDataContextChanged(sender As Object, e As DependencyPropertyChangedEventArgs) Handles Me.DataContextChanged
+        ' A view made by a DataTemplate gets its GridViewModel after construction.
+        _viewModel = TryCast(DataContext, GridViewModel)
     End Sub
 
     Private Sub ViewModelPropertyChanged(sender As Object, e As PropertyChangedEventArgs) Handles _viewModel.PropertyChanged
@@ -85,6 +86,16 @@ Partial Public Class SessionListView
     Private Sub OnListTabDataGridVisibilityChanged(sender As Object, e As DependencyPropertyChangedEventArgs) Handles ListTabDataGrid.IsVisibleChanged
         ' Cell selection needs to be cleared in some cases, e.g. when navigating back from filter overview.
         ListTabDataGrid.SelectedCells.Clear()
+        ' A shown grid rebuilds the rows and columns that changed while it was hidden.
+        If CBool(e.NewValue) AndAlso _viewModel IsNot Nothing Then _viewModel.OnListViewIsVisibleCommand.Execute(Nothing)
+    End Sub
+
+    Private Sub SelectProfileButton_Click(sender As Object, e As RoutedEventArgs) Handles SelectProfileButton.Click
+        PopupSelectProfile.IsOpen = True
+    End Sub
+
+    Private Sub EditColumnsButton_Click(sender As Object, e As RoutedEventArgs) Handles EditColumnsButton.Click
+        PopupAddColumn.IsOpen = True
     End Sub
 
     Private Sub Copy(sender As Object, e As ExecutedRoutedEventArgs)
