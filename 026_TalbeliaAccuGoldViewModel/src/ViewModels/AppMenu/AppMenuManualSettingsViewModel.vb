@@ -309,7 +309,7 @@ Namespace ViewModels.AppMenu
                 Dim isSelected As Boolean = IsSelectedValue(element.SelectedCase, value)
                 ' The enabled flag is fixed when the entry is built. A later state change does not
                 ' update it until the next rebuild.
-                Dim visualCase = New SettingCase(value, value.Data.ToString(), GetLabelResource(value), isSelected, CanChangeSettings(_lastState))
+                Dim visualCase = New SettingCase(value, value.Data.ToString(), SettingsEntryConverter.GetLabelResource(value), isSelected, CanChangeSettings(_lastState))
                 cases.Add(visualCase)
                 If isSelected Then selectedCase = visualCase
             Next

@@ -39,7 +39,7 @@ Namespace ViewModels.Device.Settings
             Return selected.Data Is item.Data
         End Function
 
-        Private Shared Function GetLabelResource(value As ValueBase) As LabelResource
+        Friend Shared Function GetLabelResource(value As ValueBase) As LabelResource
             If TypeOf value Is Values.ValueOfSensorType Then
                 ' Sensor types bring their own label resource.
                 Return CType(CType(value, Values.ValueOfSensorType).Data, AbstractType).LabelResource
