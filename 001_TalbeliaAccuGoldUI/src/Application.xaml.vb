@@ -93,22 +93,7 @@ Partial Public Class Application
     End Sub
 
     Private Sub InitLogging()
-        Logger.SetLogWriterFactory(New LogWriterFactory)
-        _logger = New Logger("Talbelia.AccuGold.UI.App")
-        LogAppStart()
-    End Sub
-
-    Private Sub LogAppStart()
-        Dim assembly = [GetType]().Assembly
-        Dim version = assembly.GetCustomAttribute(Of System.Reflection.AssemblyInformationalVersionAttribute).InformationalVersion
-        Dim fullName = assembly.FullName
-
-        Dim message = $"Application Start - Version: {version}, FullName: {fullName}"
-
-        _logger.Log(LogLevel.Information, message)
-        ' We forward the most important infos to the Yukon Log, so that it might could be seen in Yukon logfile
-        ' after the log level of the app was set to verbose by the user.
-        NLog.LogManager.GetLogger("YukonLogger").Log(NLog.LogLevel.Info, message)
+        _logger = ApplicationStartLog.InitLogging(New LogWriterFactory)
     End Sub
 
     Private Sub InitCrashReporting()

@@ -16,7 +16,9 @@ Public Class ApplicationInstanceWatchdog
     Private Const InstanceName As String = "Talbelia.AccuGold.UI.SingleInstance"
     Private Const ConnectTimeoutMilliseconds As Integer = 3000
 
-    Private Shared ReadOnly _logger As New Logger(GetType(ApplicationInstanceWatchdog))
+    ' Made at the first line logged: a logger takes its writer when it is made, and Application
+    ' creates the watchdog before it sets the log writer factory.
+    Private Shared ReadOnly _logger As New Lazy(Of Logger)(Function() New Logger(GetType(ApplicationInstanceWatchdog)))
 
     Private ReadOnly _mutex As Mutex
     Private ReadOnly _isOtherInstanceRunning As Boolean
@@ -53,7 +55,7 @@ Public Class ApplicationInstanceWatchdog
                 End Using
             End Using
         Catch ex As Exception When TypeOf ex Is IOException OrElse TypeOf ex Is TimeoutException
-            _logger.Log(LogLevel.Warning, $"Could not notify the running instance: {ex.Message}")
+            _logger.Value.Log(LogLevel.Warning, $"Could not notify the running instance: {ex.Message}")
         End Try
     End Sub
 
@@ -80,11 +82,11 @@ Public Class ApplicationInstanceWatchdog
                             args(i) = reader.ReadString()
                         Next
                     End Using
-                    _logger.Log(LogLevel.Information, "Another instance was started and passed its arguments")
+                    _logger.Value.Log(LogLevel.Information, "Another instance was started and passed its arguments")
                     Messenger.Default.Send(New NewAppInstanceDetectedMessage(args))
                 End Using
             Catch ex As IOException
-                _logger.Log(LogLevel.Warning, $"Reading from another instance failed: {ex.Message}")
+                _logger.Value.Log(LogLevel.Warning, $"Reading from another instance failed: {ex.Message}")
             End Try
         Loop
     End Sub

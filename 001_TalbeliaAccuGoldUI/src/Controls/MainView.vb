@@ -4,8 +4,9 @@ Imports System.Windows.Data
 
 Namespace Controls
     ''' <summary>
-    ''' The main screen inside MainWindow: the menu bar on top, the device bar for the locator's
-    ''' current DeviceBarViewModel under it, and the measurement tabs filling the rest.
+    ''' The main screen inside MainWindow: the menu bar on top, under it the device switch, the
+    ''' connection control and the device bar for the locator's current DeviceBarViewModel, and
+    ''' the measurement tabs filling the rest.
     ''' </summary>
     Public Class MainView
         Inherits TrackingUserControl
@@ -16,10 +17,14 @@ Namespace Controls
             DockPanel.SetDock(menuBar, Dock.Top)
             panel.Children.Add(menuBar)
 
+            Dim deviceRow As New StackPanel With {.Orientation = Orientation.Horizontal}
+            DockPanel.SetDock(deviceRow, Dock.Top)
+            deviceRow.Children.Add(New DeviceSwitch)
+            deviceRow.Children.Add(New YukonConnectionControl)
             Dim deviceBar As New KlondikeControl
-            DockPanel.SetDock(deviceBar, Dock.Top)
             deviceBar.SetBinding(DataContextProperty, New Binding("DeviceBarViewModel") With {.Source = Application.Current?.TryFindResource("ViewModelLocator")})
-            panel.Children.Add(deviceBar)
+            deviceRow.Children.Add(deviceBar)
+            panel.Children.Add(deviceRow)
 
             panel.Children.Add(New DesktopViewControl)
             Content = panel

@@ -53,6 +53,15 @@ Public Class MainWindowViewModel
         End Set
     End Property
 
+    ''' <summary>
+    ''' The window title: the program's product name.
+    ''' </summary>
+    Public ReadOnly Property Title As String
+        Get
+            Return My.Application.Info.ProductName
+        End Get
+    End Property
+
     Public ReadOnly Property SessionViewModel As SessionViewModel
         Get
             Return _sessionViewModel
