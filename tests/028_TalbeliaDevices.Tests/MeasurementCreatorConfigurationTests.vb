@@ -1,0 +1,28 @@
+Imports Obdedex.MeasurementFramework.Algorithms.Management
+Imports Obdedex.MeasurementFramework.Units
+Imports Talbelia.Devices.CommonTypes
+
+Public Class MeasurementCreatorConfigurationTests
+
+    Private Shared Function Item(itemType As ItemType, sensor As SensorType, value As ValueBase) As MeasurementItem
+        Return New MeasurementItem(value, New MeasurementItemIdentifierTriple(itemType, sensor, DeviceTypes.AccuGoldUsbDevice))
+    End Function
+
+    ''' <summary>
+    ''' Five pulses of 20 ms every 100 ms at 1 Gy/s, sampled every ms: the pulse average duration is
+    ''' the pulses' width, not their period.
+    ''' </summary>
+    <Fact>
+    Public Sub PulseAverageDurationIsThePulseWidth()
+        Dim samples = Enumerable.Range(0, 500).Select(Function(i) If(i Mod 100 < 20, 1.0F, 0.0F)).ToArray()
+        Dim items = {Item(ItemTypes.DoseRateWave, Sensors.IonChamber, New ValueOfWave(New WaveData(samples, 0.0, 0.001), 4, StandardUnits.GrayPerSecond)),
+                     Item(ItemTypes.TriggerSensor, Sensors.Digitizer, New ValueOfSensorType(Sensors.IonChamber)),
+                     Item(ItemTypes.BackgroundThreshold, Sensors.IonChamber, New ValueOfDouble(0.1, 4, StandardUnits.GrayPerSecond))}
+
+        Dim results = MeasurementItemFromAlgorithmFactory.CreateMeasurementItems(New MeasurementCreatorConfiguration().ParametrizedAlgorithms, items)
+
+        Dim duration = results.Single(Function(i) i.IdentifierTriple.ItemType.Equals(ItemTypes.PulseAverageDuration))
+        Assert.Equal(0.02, CDbl(duration.Result.Data), 6)
+    End Sub
+
+End Class
