@@ -420,6 +420,11 @@ Partial Public Class ViewModelLocator
 
     Private Shared Sub ParameterizeRoiAlgorithm()
         Obdedex.MeasurementFramework.Formats.Rendering.ROI.RoiValuesCalculator.RoiAlgorithmCalculatorBuilderStandardParametrization.Parametrization = New Talbelia.Devices.CommonTypes.MeasurementCreatorConfiguration()
+        ' kV and mA waves are zero outside the exposure; a region's mean leaves those zeros out.
+        Dim ignoredUnits = Obdedex.MeasurementFramework.Formats.Rendering.ROI.RoiValuesCalculator.IgnoreZeroForUnitsCache.IgnoreUnits
+        For Each unit In {Obdedex.MeasurementFramework.Units.StandardUnits.Volt, Obdedex.MeasurementFramework.Units.StandardUnits.Ampere}
+            If Not ignoredUnits.Contains(unit) Then ignoredUnits.Add(unit)
+        Next
     End Sub
 
     ''' <summary>

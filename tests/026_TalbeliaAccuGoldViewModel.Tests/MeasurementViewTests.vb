@@ -97,16 +97,20 @@ Public Class MeasurementViewTests
     Public Sub RoiGivesItsValuesAndTheExtractedMeasurementJoinsTheSession()
         Dim parametrization = RoiValuesCalculator.RoiAlgorithmCalculatorBuilderStandardParametrization.Parametrization
         ' As the locator sets it at start.
-        RoiValuesCalculator.RoiAlgorithmCalculatorBuilderStandardParametrization.Parametrization = New MeasurementCreatorConfiguration()
+        GetType(ViewModelLocator).GetMethod("ParameterizeRoiAlgorithm", BindingFlags.NonPublic Or BindingFlags.Static).Invoke(Nothing, Nothing)
         Dim source = IonChamberMeasurement()
+        ' 80 kV pulses, zero outside the exposure.
+        Call New MeasurementManipulator(source).GetOrCreateItemWithValue(ItemTypes.KVWave, Sensors.Multi, DeviceTypes.AccuGoldUsbDevice, New ValueOfWave(New WaveData(New Single() {0, 0, 0, 80000, 80000, 0, 0, 0, 0, 0}, 0.0, 0.1), 4, StandardUnits.Volt))
         Try
             Dim values = RoiValuesCalculator.Calculate(source.MeasurementItemCollection, 0.2, 0.5)
 
             Assert.Equal(3.0, CDbl(values.AverageItems.Items(ItemTypes.DoseRateWave).Single().Result.Data), 6)
+            Assert.Equal(80000.0, CDbl(values.AverageItems.Items(ItemTypes.KVWave).Single().Result.Data), 6)
             Assert.Equal(5.0, CDbl(values.AlgorithmItems.Items(ItemTypes.DoseRateMax, Sensors.IonChamber).Single().Result.Data), 6)
             Assert.Equal(0.3, CDbl(values.Duration.Result.Data), 6)
         Finally
             RoiValuesCalculator.RoiAlgorithmCalculatorBuilderStandardParametrization.Parametrization = parametrization
+            RoiValuesCalculator.IgnoreZeroForUnitsCache.IgnoreUnits.Clear()
         End Try
 
         Dim messenger As New Messenger()
