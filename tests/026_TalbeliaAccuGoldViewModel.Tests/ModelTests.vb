@@ -1,16 +1,24 @@
 Imports System.IO
 Imports System.IO.Abstractions
+Imports System.Reflection
 Imports System.Threading
 Imports System.Windows.Threading
 Imports GalaSoft.MvvmLight.Messaging
 Imports Obdedex.MeasurementFramework.Device
 Imports Obdedex.MeasurementFramework.Measurement
+Imports Obdedex.MeasurementFramework.Session
+Imports Obdedex.MeasurementFramework.Types
+Imports Obdedex.MeasurementFramework.Values
+Imports Obdedex.MeasurementFramework.Zip
 Imports Talbelia.AccuGold.Journal
 Imports Talbelia.AccuGold.ViewModel
 Imports Talbelia.AccuGold.ViewModel.Helpers
+Imports Talbelia.AccuGold.ViewModel.Helpers.FileDialog
 Imports Talbelia.AccuGold.ViewModel.Helpers.Session
 Imports Talbelia.AccuGold.ViewModel.Messages.Measurement
 Imports Talbelia.AccuGold.ViewModel.Messages.Session
+Imports Talbelia.AccuGold.ViewModel.ViewModels.AppMenu
+Imports Talbelia.Devices.AccuGold.Definitions
 Imports Xunit
 
 ''' <summary>
@@ -37,6 +45,30 @@ Public Class ModelTests
         Public Function RunAsync(action As Action) As DispatcherOperation Implements IAmADispatcherHelper.RunAsync
             action()
             Return Nothing
+        End Function
+    End Class
+
+    ''' <summary>
+    ''' The share dialog's save dialog, closed here: the save after it keeps WPF's SaveFileDialog
+    ''' in its state machine, whose PresentationFramework Mono does not have, so the test hands the
+    ''' proposed name to the saver's own save step.
+    ''' </summary>
+    Private Class SaveDialog
+        Implements ISaveFileDialog, ISaveFileDialogFactory
+        Public Property Filter As String Implements ISaveFileDialog.Filter
+        Public Property Title As String Implements ISaveFileDialog.Title
+        Public Property FileName As String Implements ISaveFileDialog.FileName
+        Public Function ShowDialog() As Boolean Implements ISaveFileDialog.ShowDialog
+            Return False
+        End Function
+        Public Function Create() As ISaveFileDialog Implements ISaveFileDialogFactory.Create
+            Return Me
+        End Function
+        Public Function Create(title As String, filter As String, defaultFileName As String) As ISaveFileDialog Implements ISaveFileDialogFactory.Create
+            Me.Title = title
+            Me.Filter = filter
+            FileName = defaultFileName
+            Return Me
         End Function
     End Class
 
@@ -83,6 +115,33 @@ Public Class ModelTests
         Dim reopened As New Model(New EmptyMeasurementDevice(), New FileSystem(), _sessionFile, New Messenger(), New InlineDispatcher())
         Assert.Equal(1, reopened.CurrentSession.Measurements.Items.Count)
     End Function
+
+    <Fact>
+    Public Sub SharedRawSessionHoldsTheRawDataOfItsMeasurement()
+        ' The share dialog saves the Model's current session under the name its save dialog proposes.
+        Directory.CreateDirectory(_directory)
+        Dim rawFile = Path.Combine(_directory, "exposure.raw")
+        File.WriteAllBytes(rawFile, {1, 2, 3})
+        Dim measurement As New SingleMeasurement()
+        Dim manipulator As New MeasurementManipulator(measurement)
+        manipulator.GetOrCreateItemWithValue(ItemTypes.RawDataFileName, Sensors.Digitizer, DeviceTypes.AccuGoldUsbDevice, New ValueOfString(rawFile))
+        manipulator.GetOrCreateItemWithValue(StandardItemTypes.MeasurementHierarchicalIndex, SensorType.Empty(), DeviceTypes.AccuGoldUsbDevice, New ValueOfString("1"))
+        Dim session As New MeasurementSession()
+        session.Measurements.Items.Add(measurement)
+        session.SaveAs(New FileSystem(), Path.Combine(_directory, "run.agold3"), Nothing)
+        Dim messenger As New Messenger()
+        ' The session opened from its file, as the Model opens a file given on the command line.
+        Dim model As New Model(New EmptyMeasurementDevice(), New FileSystem(), session.FileName, messenger, New InlineDispatcher())
+        Dim dialog As New SaveDialog()
+
+        Call New ShareRawSessionViewModel(messenger, New ProcessStarter(), dialog, New FileSystem()).SaveRawSessionCommand.Execute(Nothing)
+        GetType(SessionSaver).GetMethod("SaveSession", BindingFlags.NonPublic Or BindingFlags.Static).Invoke(Nothing, {New FileSystem(), model.CurrentSession, dialog.FileName})
+
+        Assert.EndsWith("|*" & Path.GetExtension(dialog.FileName), dialog.Filter)
+        Using zip = ZipFile.Read(dialog.FileName)
+            Assert.Equal({"Info", "Measurements", "RawDataCollection/exposure1_exposure.raw"}, zip.Entries.Select(Function(e) e.FileName).OrderBy(Function(n) n, StringComparer.Ordinal))
+        End Using
+    End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
         If _sessionFile IsNot Nothing AndAlso File.Exists(_sessionFile) Then File.Delete(_sessionFile)

@@ -56,7 +56,8 @@ Namespace ViewModels.AppMenu
             )))
         End Sub
         Private Function RequestSaveFileLocationFromUser(session As MeasurementSession) As String
-            Dim newFileName = FileExtensionConverter.ConvertWhenYukonOrLegacySession(SessionFileNameProposer.GetNewFileName(session))
+            ' The saver packs raw data only into a .rawgold3 file.
+            Dim newFileName = System.Text.RegularExpressions.Regex.Replace(FileExtensionConverter.ConvertWhenYukonOrLegacySession(SessionFileNameProposer.GetNewFileName(session)), "\.agold3$", "") & ".rawgold3"
             Dim saveFileDialog = _saveFileDialogFactory.Create(
                 ViewModelResources.SaveSessionDialogTitle,
                 ViewModelResources.FileDialogFilterRawAG3Session,
