@@ -6,14 +6,14 @@ Imports Talbelia.AccuGold.ViewModel.Helpers
 Imports Xunit
 
 ''' <summary>
-''' The about view's log export: the fixed log folder and the system report go into the chosen
+''' The about view's log export: the log writer's folder and the system report go into the chosen
 ''' zip, the log folder is emptied and the target folder is shown.
 ''' </summary>
 Public Class LogExportTests
     Implements IDisposable
 
-    ' The folder as LogExporter names it.
-    Private ReadOnly _logDirectory As String = New FileSystem().DirectoryInfo.FromDirectoryName(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData) & "\Temp\Accu-Gold 3\Logs\").FullName
+    ' The folder the program's NLog writer writes its logs to.
+    Private ReadOnly _logDirectory As String = Obdedex.LogWrapper.LogWriterNLog.LogWriterFactory.DefaultLogDirectory
     Private ReadOnly _target As String = Path.Combine(Path.GetTempPath(), "AccuGoldLogs_" & Guid.NewGuid().ToString("N") & ".zip")
     Private ReadOnly _created As New List(Of String)
 

@@ -20,9 +20,9 @@ Namespace Helpers
             _zipFileFactory = zipFileFactory
             _processStarter = processStarter
             _fileSystem = fileSystem
-            ' Fixed log location under local application data. If it does not exist, ExportLogs
-            ' does nothing.
-            _logDirectory = _fileSystem.DirectoryInfo.FromDirectoryName(System.Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData) & "\Temp\Accu-Gold 3\Logs\")
+            ' The folder the NLog writer writes the logs to. If it does not exist, ExportLogs does
+            ' nothing.
+            _logDirectory = _fileSystem.DirectoryInfo.FromDirectoryName(Obdedex.LogWrapper.LogWriterNLog.LogWriterFactory.DefaultLogDirectory)
             _systemInfosHarvester = systemInfosHarvester
         End Sub
 
