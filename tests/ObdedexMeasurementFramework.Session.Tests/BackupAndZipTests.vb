@@ -18,22 +18,26 @@ Public Class BackupAndZipTests
     End Sub
 
     <Fact>
-    Public Sub FinishedMeasurementIsBackedUpAndRestoredAfterARestart()
+    Public Sub FinishedMeasurementsAreBackedUpAndRestoredInTheirOrderAfterARestart()
         Dim session As New MeasurementSession()
         Dim saver As New BackupAutoSaver(session)
         Assert.StartsWith(_directory, saver.BackupDirectory)
-        Dim measurement As New SingleMeasurement()
-        measurement.MeasurementItemCollection.Add(New MeasurementItem(New ValueOfString("kept"), TestTypes.Item(0)))
-        session.Measurements.Items.Add(measurement)
-        Assert.Equal(0, saver.HowManyFilesAreThereThatCouldBeBackups())
-        Call New MeasurementManipulator(measurement).SetState(MeasurementState.Finished)
+        Dim doses = {"0.0101", "0.0202", "0.0303", "0.0404"}
+        For Each dose In doses
+            Dim measurement As New SingleMeasurement()
+            measurement.MeasurementItemCollection.Add(New MeasurementItem(New ValueOfString(dose), TestTypes.Item(0)))
+            session.Measurements.Items.Add(measurement)
+            Assert.Equal(0, saver.HowManyFilesAreThereThatCouldBeBackups())
+            Call New MeasurementManipulator(measurement).SetState(MeasurementState.Finished)
+        Next
 
+        ' The program ended without a clean exit: the next start finds the backups.
         Dim restartedSession As New MeasurementSession()
         Dim restarted As New BackupAutoSaver(restartedSession)
-        Assert.Equal(1, restarted.HowManyFilesAreThereThatCouldBeBackups())
+        Assert.Equal(doses.Length, restarted.HowManyFilesAreThereThatCouldBeBackups())
         Dim restored = restarted.GetAndAppendOldMeasurementsToSession()
-        Assert.Equal("kept", restored.Single().MeasurementItemCollection(TestTypes.Item(0)).Result.Data)
-        Assert.Same(restored.Single(), restartedSession.Measurements.Items.Single())
+        Assert.Equal(doses, restored.Select(Function(m) CStr(m.MeasurementItemCollection(TestTypes.Item(0)).Result.Data)))
+        Assert.Equal(restored, restartedSession.Measurements.Items)
         Assert.Equal(0, restarted.HowManyFilesAreThereThatCouldBeBackups())
 
         ' A clean exit sets an empty session, which removes the saver's own backups.

@@ -15,6 +15,7 @@ Namespace Session
         Private Const BackupFileExtension As String = ".backup"
         Private ReadOnly _fileSystem As IFileSystem = New FileSystem()
         Private ReadOnly _ownFiles As New Dictionary(Of SingleMeasurement, String)
+        Private Shared _lastBackupStamp As Long
         Private _session As MeasurementSession
 
         Public Sub New(session As MeasurementSession)
@@ -71,7 +72,9 @@ Namespace Session
         Private Sub Backup(measurement As SingleMeasurement)
             Dim fileName As String = Nothing
             If Not _ownFiles.TryGetValue(measurement, fileName) Then
-                fileName = Path.Combine(BackupDirectory, Guid.NewGuid().ToString() & BackupFileExtension)
+                ' Named by a rising time stamp first, so the names sort in recorded order.
+                _lastBackupStamp = Math.Max(Date.UtcNow.Ticks, _lastBackupStamp + 1)
+                fileName = Path.Combine(BackupDirectory, $"{_lastBackupStamp:D19}_{Guid.NewGuid()}{BackupFileExtension}")
                 _ownFiles.Add(measurement, fileName)
             End If
             SessionFile.Write(_fileSystem, fileName, {measurement})
@@ -85,7 +88,7 @@ Namespace Session
         End Sub
 
         Private Function OldBackupFiles() As List(Of String)
-            Return _fileSystem.Directory.GetFiles(BackupDirectory, "*" & BackupFileExtension).Except(_ownFiles.Values).ToList()
+            Return _fileSystem.Directory.GetFiles(BackupDirectory, "*" & BackupFileExtension).Except(_ownFiles.Values).OrderBy(Function(f) f, StringComparer.Ordinal).ToList()
         End Function
 
         Public Function HowManyFilesAreThereThatCouldBeBackups() As Integer
@@ -100,9 +103,9 @@ Namespace Session
         End Sub
 
         ''' <summary>
-        ''' Appends the measurements of the earlier run's backups to the session and deletes those
-        ''' files. Backups that cannot be read are kept and reported together in an AggregateException
-        ''' after the others are appended.
+        ''' Appends the measurements of the earlier run's backups to the session, in the order they
+        ''' were recorded, and deletes those files. Backups that cannot be read are kept and reported
+        ''' together in an AggregateException after the others are appended.
         ''' </summary>
         Public Function GetAndAppendOldMeasurementsToSession() As List(Of SingleMeasurement)
             Dim restored As New List(Of SingleMeasurement)
