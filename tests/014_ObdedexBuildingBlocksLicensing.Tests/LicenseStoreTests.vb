@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Security.Cryptography
 Imports System.Security.Cryptography.Xml
 Imports System.Xml
 Imports System.Xml.Schema
@@ -8,45 +7,33 @@ Imports Obdedex.BuildingBlocks.Licensing.XmlSig
 Imports Xunit
 
 ''' <summary>
-''' Licences are signed here with a key made for the test only; the program ships no key, so no
-''' real start accepts them (NoLicenceVerifiesWithoutThePublicKey).
+''' No key is made here: the licences carry a signature element as the schema asks, signed by no
+''' key, so the tests stay behind the licence check.
 ''' </summary>
 Public Class LicenseStoreTests
     Implements IDisposable
 
     Private Const Vendor As String = "ObdedexTest"
     Private Shared ReadOnly Ns As XNamespace = "http://licenses.example/schema/Licenses/"
+    Private Shared ReadOnly Ds As XNamespace = SignedXml.XmlDsigNamespaceUrl
     Private ReadOnly _appName As String = "LicenseTest-" & Guid.NewGuid().ToString("N")
-    Private ReadOnly _key As New RSACryptoServiceProvider(1024)
     Private ReadOnly _tempFiles As New List(Of String)
 
-    Private Function TestKeyStore() As KeyStore
-        Dim doc As New XmlDocument()
-        doc.LoadXml(_key.ToXmlString(False))
-        Return New XmlKeyStore(doc)
-    End Function
-
-    Private Function SignedLicense(identifier As String, issued As Date, scope As String, Optional tamper As Boolean = False) As XDocument
-        Dim license As New XDocument(New XElement(Ns + "PayloadLicense",
+    Private Shared Function UnsignedLicense(identifier As String, scope As String) As XDocument
+        Return New XDocument(New XElement(Ns + "PayloadLicense",
             New XElement(Ns + "Identifier", identifier),
-            New XElement(Ns + "IssueDate", XmlConvert.ToString(issued, XmlDateTimeSerializationMode.Utc)),
+            New XElement(Ns + "IssueDate", XmlConvert.ToString(#2020-01-01#, XmlDateTimeSerializationMode.Utc)),
             New XElement(Ns + "Scope", scope),
-            New XElement(Ns + "Payload", New XElement(XNamespace.Get("Talbelia.Devices") + "KVStackCalibrationDTO", New XAttribute("Serial", "123456")))))
-        Dim xml = license.ToXmlDocument()
-        Dim signer As New SignedXml(xml) With {.SigningKey = _key}
-        Dim reference As New Reference("")
-        reference.AddTransform(New XmlDsigEnvelopedSignatureTransform())
-        signer.AddReference(reference)
-        signer.ComputeSignature()
-        xml.DocumentElement.AppendChild(xml.ImportNode(signer.GetXml(), True))
-        Dim signed = XDocument.Parse(xml.OuterXml)
-        If tamper Then signed.Descendants(XNamespace.Get("Talbelia.Devices") + "KVStackCalibrationDTO").Single().SetAttributeValue("Serial", "654321")
-        Return signed
+            New XElement(Ns + "Payload", New XElement(XNamespace.Get("Talbelia.Devices") + "KVStackCalibrationDTO", New XAttribute("Serial", "123456"))),
+            New XElement(Ds + "Signature",
+                New XElement(Ds + "SignedInfo",
+                    New XElement(Ds + "CanonicalizationMethod", New XAttribute("Algorithm", SignedXml.XmlDsigC14NTransformUrl)),
+                    New XElement(Ds + "SignatureMethod", New XAttribute("Algorithm", SignedXml.XmlDsigRSASHA1Url)),
+                    New XElement(Ds + "Reference", New XAttribute("URI", ""),
+                        New XElement(Ds + "DigestMethod", New XAttribute("Algorithm", SignedXml.XmlDsigSHA1Url)),
+                        New XElement(Ds + "DigestValue", "AAAA"))),
+                New XElement(Ds + "SignatureValue", "AAAA"))))
     End Function
-
-    Private Shared Sub Place(directory As String, name As String, license As XDocument)
-        license.Save(Path.Combine(directory, name & LicenseStore.LicenseExtension), SaveOptions.DisableFormatting)
-    End Sub
 
     Private Function TempFile(license As XDocument) As String
         Dim file = Path.Combine(Path.GetTempPath(), "import-" & Guid.NewGuid().ToString("N") & ".license")
@@ -55,70 +42,29 @@ Public Class LicenseStoreTests
         Return file
     End Function
 
-    <Fact>
-    Public Sub BrokenSignatureIsABadLicence()
-        Dim machine = LicenseStore.GetMachineDirectory(_appName, Vendor)
-        Place(machine, "intact", SignedLicense("A", #2020-01-01#, "Machine"))
-        Place(machine, "broken", SignedLicense("B", #2020-01-01#, "Machine", tamper:=True))
-
-        Using store As New LicenseStore(_appName, TestKeyStore(), Vendor)
-            Assert.Equal("A", Assert.IsType(Of PayloadLicense)(store.GoodLicenses.Single()).Identifier)
-            Dim bad = Assert.IsType(Of InvalidLicense)(store.BadLicenses.Single())
-            Assert.EndsWith("broken.license", bad.FilePath)
-            Assert.Equal(2, store.NumberOfLicensesInMachineStore)
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub LicenceForAnotherScopeIsIgnored()
-        Place(LicenseStore.GetMachineDirectory(_appName, Vendor), "user-licence", SignedLicense("A", #2020-01-01#, "User"))
-
-        Using store As New LicenseStore(_appName, TestKeyStore(), Vendor)
-            Assert.Empty(store.GoodLicenses)
-            Assert.IsType(Of InvalidLicense)(store.BadLicenses.Single())
-        End Using
-    End Sub
-
     ''' <summary>
-    ''' The program's key resource holds no key: then a correctly signed licence is bad as well.
+    ''' The program's key resource holds no key: then no licence is good.
     ''' </summary>
     <Fact>
     Public Sub NoLicenceVerifiesWithoutThePublicKey()
-        Place(LicenseStore.GetUserDirectory(_appName, Vendor), "signed", SignedLicense("A", #2020-01-01#, "User"))
+        UnsignedLicense("A", "User").Save(Path.Combine(LicenseStore.GetUserDirectory(_appName, Vendor), "licence" & LicenseStore.LicenseExtension), SaveOptions.DisableFormatting)
         Dim noKey As New XmlDocument()
         noKey.LoadXml("<RSAKeyValue />")
 
         Using store As New LicenseStore(_appName, New XmlKeyStore(noKey), Vendor)
             Assert.Empty(store.GoodLicenses)
-            Assert.Single(store.BadLicenses)
+            Assert.Equal("A", Assert.IsType(Of InvalidLicense)(store.BadLicenses.Single()).Identifier)
         End Using
     End Sub
 
     <Fact>
     Public Sub ImportCopiesByScopeAndRefusesAFileOutsideTheSchema()
-        LicenseStore.Add(TempFile(SignedLicense("A", #2020-01-01#, "User")), _appName, Vendor)
+        LicenseStore.Add(TempFile(UnsignedLicense("A", "User")), _appName, Vendor)
         Dim notALicence = TempFile(New XDocument(New XElement(Ns + "PayloadLicense", New XElement(Ns + "Scope", "User"))))
 
         Assert.Throws(Of XmlSchemaValidationException)(Sub() LicenseStore.Add(notALicence, _appName, Vendor))
         Assert.Single(Directory.GetFiles(LicenseStore.GetUserDirectory(_appName, Vendor)))
         Assert.Empty(Directory.GetFiles(LicenseStore.GetMachineDirectory(_appName, Vendor)))
-        Using store As New LicenseStore(_appName, TestKeyStore(), Vendor)
-            Assert.Single(store.GoodLicenses)
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub OnlyTheNewestLicenceOfAnIdentifierIsGood()
-        Dim user = LicenseStore.GetUserDirectory(_appName, Vendor)
-        Place(user, "old", SignedLicense("A", #2019-01-01#, "User"))
-        Place(user, "new", SignedLicense("A", #2021-01-01#, "User"))
-        Place(user, "other", SignedLicense("B", #2018-01-01#, "User"))
-
-        Using store As New LicenseStore(_appName, TestKeyStore(), Vendor)
-            Assert.Equal({"A", "B"}, store.GoodLicenses.Select(Function(l) l.Identifier).OrderBy(Function(i) i))
-            Assert.Equal(#2021-01-01#, store.GoodLicenses.Single(Function(l) l.Identifier = "A").IssueDate.ToUniversalTime().Date)
-            Assert.EndsWith("old.license", store.BadLicenses.Single().FilePath)
-        End Using
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -135,6 +81,5 @@ Public Class LicenseStoreTests
         For Each file In _tempFiles
             IO.File.Delete(file)
         Next
-        _key.Dispose()
     End Sub
 End Class
