@@ -59,13 +59,6 @@ Namespace Units
             Return (value * ConversionFactor + Offset) / Prefix.Factor
         End Function
 
-        ''' <summary>
-        ''' A value in this unit expressed in the original unit.
-        ''' </summary>
-        Public Function ConvertToOriginal(value As Double) As Double
-            Return (value * Prefix.Factor - Offset) / ConversionFactor
-        End Function
-
         Public Overrides ReadOnly Property Factor As Double
             Get
                 Return OriginalUnit.Factor * Prefix.Factor / ConversionFactor
