@@ -6,58 +6,16 @@ Imports Xunit
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' The Yukon jobs through the program's own chain (CommandsFactory, keep-alive TCP transporter,
-''' YukonSequenceFactory, YukonClient and its decorators) against the stand-in device on loopback.
+''' The Yukon client's chunked download, file transfer and error paths through the program's own
+''' chain (CommandsFactory, keep-alive TCP transporter, YukonSequenceFactory, YukonClient and its
+''' decorators) against the stand-in device on loopback; the plain jobs run through 026's
+''' YukonDeviceModelTests.
 ''' </summary>
 Public Class YukonClientTests
 
     Private Shared Function Waves(data As YukonDataDictionary) As YukonDataDictionary
         Return DirectCast(data("Waves"), YukonDataDictionary)
     End Function
-
-    <Fact>
-    Public Sub ConnectReachesIdleAndStopGoesOffline()
-        Using device As New LoopbackDevice
-            device.Connect()
-
-            Assert.IsType(Of ConnectingState)(device.States.First())
-            Assert.Contains(device.States, Function(x) TypeOf x Is OnlineState)
-            ' The first polls also deliver the settings, battery and trigger mode.
-            Dim settings = device.WaitForEvent(Of YukonSettingsChangedEventArgs)("SettingsChanged")
-            Assert.Equal("Automatic", settings.Settings("DgTriggerMode"))
-            Assert.Equal("High", device.WaitForEvent(Of YukonDataEventArgs)("BatteryDataChanged").Results("SysBatteryLevel"))
-
-            device.ClearRecorded()
-            device.Session.Stop()
-            device.WaitForState(Of OfflineState)()
-            Assert.Contains(device.States, Function(x) TypeOf x Is DisconnectingState)
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub RecordingDeliversTheFinishedMeasurementWithItsPreviewWave()
-        Using device As New LoopbackDevice
-            device.Connect()
-            device.Client.StartRecording()
-
-            Dim exposure = device.WaitForEvent(Of YukonDataEventArgs)("NewExposureStarted")
-            Dim measurement = device.WaitForEvent(Of YukonDataEventArgs)("FinishedMeasurement")
-
-            Assert.Equal(exposure.Results("DgId"), measurement.Results("DgId"))
-            Assert.Equal(0.004, CDbl(measurement.Results("MsDose")), 6)
-            Dim voltage = DirectCast(Waves(measurement.Results)("MsVoltageWave"), Single())
-            Assert.Equal(100, voltage.Length)
-            Assert.Equal(0.0F, voltage(0))
-            Assert.Equal(80.0F, voltage(50))
-            Assert.Contains(device.States, Function(x) TypeOf x Is MeasuringState)
-            device.ClearRecorded()
-            device.WaitForState(Of ReadyState)()
-
-            device.Client.StopRecording()
-            device.ClearRecorded()
-            device.WaitForState(Of IdleState)()
-        End Using
-    End Sub
 
     <Fact>
     Public Sub FullResolutionWaveIsDownloadedInChunksAndAMissingWaveIsReported()
@@ -87,78 +45,6 @@ Public Class YukonClientTests
             device.Client.DownloadWave(id + 100)
 
             Assert.Equal(id + 100, device.WaitForEvent(Of FullResolutionWaveMissingEventArgs)("FullResolutionWaveMissing").NuggetRawId)
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub SettingsAreSetAndReadBackAndManualTriggeringRecords()
-        Using device As New LoopbackDevice
-            device.Connect()
-            device.WaitForEvent(Of YukonSettingsChangedEventArgs)("SettingsChanged")
-            device.ClearRecorded()
-
-            device.Client.SetSettings(New YukonDataDictionary From {{"DgTriggerMode", "Manual"}, {"DgMeasurementProfileFilePath", "Mammo.agp"}})
-            device.Client.GetSettings()
-
-            Dim settings = device.WaitForEvent(Of YukonSettingsChangedEventArgs)("SettingsChanged")
-            Assert.Equal("Mammo.agp", settings.Settings("DgMeasurementProfileFilePath"))
-            Assert.Equal("Manual", device.WaitForEvent(Of YukonDataEventArgs)("TriggerModeDataChanged", Function(x) CStr(x.Results("DgTriggerMode")) = "Manual").Results("DgTriggerMode"))
-            Assert.Contains(device.States, Function(x) TypeOf x Is ApplyingSettingsState)
-
-            ' In the manual mode a start only gets the digitizer ready; triggering records.
-            device.Client.StartRecording()
-            device.WaitForState(Of ReadyForExternalTriggerState)()
-            device.Client.StartManualRecording()
-            device.WaitForState(Of FreeRunMeasuringState)()
-            Assert.DoesNotContain(device.Events, Function(x) x.Key = "FinishedMeasurement")
-            device.Client.StopManualRecording()
-            device.WaitForEvent(Of YukonDataEventArgs)("FinishedMeasurement")
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub ZeroStabilizingIsSkippedAndAPendingSleepIsCanceled()
-        Using device As New LoopbackDevice
-            device.Server.ZeroStabilizingDuration = TimeSpan.FromMinutes(5)
-            device.Connect()
-            device.Client.StartRecording()
-            device.WaitForState(Of ZeroStabilizingState)()
-            Dim remaining = device.WaitForEvent(Of YukonDataEventArgs)("ZeroStabilizingCountdownDurationDataChanged")
-            Assert.True(CInt(remaining.Results("DgRemainingZeroStabilizingDuration")) > 200)
-
-            device.Client.SkipZeroStabilizing()
-
-            device.WaitForEvent(Of YukonDataEventArgs)("FinishedMeasurement")
-            device.ClearRecorded()
-            device.WaitForState(Of ReadyState)()
-            device.Client.StopRecording()
-            device.WaitForState(Of StoppingState)()
-            device.ClearRecorded()
-            device.Server.IdlePollsUntilSleepPending = 2
-
-            device.WaitForState(Of SleepPendingState)()
-            Assert.True(CInt(device.WaitForEvent(Of YukonDataEventArgs)("PendingSleepTimeDataChanged").Results("SysSecondsUntilSleeping")) > 0)
-            device.Server.IdlePollsUntilSleepPending = 1000
-            device.ClearRecorded()
-
-            device.Client.CancelPendingSleep()
-
-            device.WaitForState(Of IdleState)()
-            Assert.DoesNotContain(device.States, Function(x) TypeOf x Is SleepPendingState)
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub ReanalyzingRawDataDeliversNewResultsWithTheirWave()
-        Using device As New LoopbackDevice
-            device.Connect()
-
-            device.Client.ReanalizeRawData(New YukonDataDictionary From {{"DgMeasurementProfileFilePath", "Mammo.agp"}})
-
-            Dim results = device.WaitForEvent(Of YukonDataEventArgs)("ReanalizingRawDataFinished").Results
-            Assert.True(results.ContainsKey("DgId"))
-            Assert.Equal(100, DirectCast(Waves(results)("MsRateWave"), Single()).Length)
-            Assert.Contains(device.States, Function(x) TypeOf x Is ReanalizingRawDataState)
         End Using
     End Sub
 

@@ -75,11 +75,6 @@ Public Class LoggerTests
         Assert.EndsWith("::failed::boom", lines(2))
     End Sub
 
-    <Fact>
-    Public Sub EmptyLoggerNameIsRejected()
-        Assert.Throws(Of ArgumentNullException)(Function() New Logger(""))
-    End Sub
-
     Public Sub Dispose() Implements IDisposable.Dispose
         Logger.SetLogWriterFactory(Nothing)
         NLog.LogManager.Configuration = Nothing

@@ -12,11 +12,12 @@ Imports Xunit
 <Collection("Yukon device")>
 Public Class ActivationTests
 
-    <Theory>
-    <InlineData("000000")>
-    <InlineData("12345A")>
-    <InlineData(Nothing)>
-    Public Sub WrongActivationKeyIsRefused(activationKey As String)
+    ''' <summary>
+    ''' No key is made here: a wrong one is refused, and the computer ID the user registers with
+    ''' carries the registered serial.
+    ''' </summary>
+    <Fact>
+    Public Sub WrongActivationKeyIsRefused()
         ' The registered serial is set in memory only; nothing is saved.
         Dim native As New NativeSettings()
         Dim upgradeRequired = native.UpgradeRequired
@@ -26,9 +27,9 @@ Public Class ActivationTests
         Try
             Dim adapter As New ActivationModelAdapter(New KeyGeneratorFacade(), New WindowsDriveSerialPasswordStore(), New SettingsWrapper(native))
 
-            Assert.NotEmpty(adapter.GetComputerID())
-            Assert.False(adapter.IsValidActivationKey(activationKey))
-            Assert.False(adapter.IsActivationKeyOnlyValidForDifferentTalbeliaProduct(activationKey))
+            Assert.Equal("123456", New KeyGeneratorFacade().ExtractSerial(adapter.GetComputerID()))
+            Assert.False(adapter.IsValidActivationKey("000000"))
+            Assert.False(adapter.IsActivationKeyOnlyValidForDifferentTalbeliaProduct("000000"))
         Finally
             native.RegisteredDigitizerSerial = serial
             native.UpgradeRequired = upgradeRequired

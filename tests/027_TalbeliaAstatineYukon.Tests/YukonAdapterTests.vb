@@ -107,27 +107,23 @@ Public Class YukonAdapterTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' The settings round trip itself runs through 026's YukonDeviceModelTests; here what the
+    ''' settings report carries besides: the device's infos and its selected calibration.
+    ''' </summary>
     <Fact>
-    Public Sub ASettingSentAndReadBackBecomesTheProgramsSettingsAndCalibrations()
+    Public Sub TheSettingsReportGivesTheDeviceInfosAndTheSelectedCalibration()
         Using device As New LoopbackDevice
             Dim reports As New UiThreadReports(device.Client)
             Dim changes As New ConcurrentQueue(Of YukonSettingsChangedEventArgs)
             Using settingsDispatcher As New YukonSettingsEventDispatcher(reports)
                 AddHandler settingsDispatcher.SettingsChanged, Sub(s, e) changes.Enqueue(e)
                 device.Connect()
-                Dim converter As IYukonSettingsConverterToTalbeliaSettings = New YukonSettingsConverter()
-                Dim high = YukonSettingsFactory.StandardTriggerLevelValues("High")
-                Dim toSend = converter.Convert(ItemTypes.TriggerLevel, high)
-                toSend.Add("MsCalId", "2")
-                device.Client.SetSettings(toSend)
+                device.Client.SetSettings(New YukonDataDictionary From {{"MsCalId", "2"}})
                 device.Client.GetSettings()
                 WaitUntil(Function() changes.Any(Function(x) x.Settings.ContainsKey("MsCalId")), "the settings read back")
 
                 Dim change = changes.First(Function(x) x.Settings.ContainsKey("MsCalId"))
-                Dim settings = YukonSettingsConverterFactory.Create(change.Descriptors).Convert(change.Settings, change.Descriptors)
-                Dim triggerLevel = settings.Single(Function(x) x.Identifier Is ItemTypes.TriggerLevel)
-                Assert.Same(high, triggerLevel.SelectedCase)
-                Assert.Equal(3, triggerLevel.Cases.Count)
                 Dim infos = YukonDeviceInfosConverter.Convert(change.Descriptors).Infos
                 Assert.Equal("1.0.0", infos.Items(ItemTypes.NuggetVersion).Single().Result.Data)
 

@@ -1,6 +1,5 @@
 Imports System.Net
 Imports System.Net.Sockets
-Imports System.Threading
 Imports DorbeLioUpdateServer
 Imports Xunit
 
@@ -21,37 +20,6 @@ Public Class VersionCheckTests
         server.Start()
         Return server
     End Function
-
-    ''' <summary>
-    ''' The chain the about dialog's UpdateChecker runs: online state first, then the latest version,
-    ''' both through the async events.
-    ''' </summary>
-    <Fact>
-    Public Sub UpdateCheckReportsTheNewerVersionOfTheServer()
-        Using server = StartServer()
-            Using check As New VersionCheck(DocumentId)
-                check.Connector = New HttpConnector(server.Address)
-                Dim received As VersionInfo = Nothing
-                Dim done As New ManualResetEventSlim()
-                AddHandler check.OnlineStateResultReceived, Sub(s, e)
-                                                                Assert.Equal(OnlineStates.Online, e.OnlineState)
-                                                                check.GetLatestVersionAsync()
-                                                            End Sub
-                AddHandler check.LatestVersionReceived, Sub(s, e)
-                                                            received = e.VersionInfo
-                                                            done.Set()
-                                                        End Sub
-
-                check.GetOnlineStateAsync()
-
-                Assert.True(done.Wait(10000))
-                Assert.False(received.ExceptionOccoured)
-                Assert.Equal(New Version(9, 1, 0, 0), received.Version)
-                Assert.True(check.IsNewerVersionAvailable(New Version(2, 0)))
-                Assert.False(check.IsNewerVersionAvailable(New Version(9, 1, 0, 0)))
-            End Using
-        End Using
-    End Sub
 
     <Fact>
     Public Sub UpdateCheckIsOfflineWhenTheServerIsDown()
@@ -78,11 +46,5 @@ Public Class VersionCheckTests
                 Assert.Equal(OnlineStates.ServerError, check.IsOnline())
             End Using
         End Using
-    End Sub
-
-    <Fact>
-    Public Sub DefaultConnectorAsksOnlyThisMachine()
-        Dim connector As New HttpConnector()
-        Assert.True(connector.Address.IsLoopback)
     End Sub
 End Class

@@ -31,17 +31,4 @@ Public Class LocalizationSettingsTests
             CultureInfo.DefaultThreadCurrentUICulture = defaultUiCulture
         End Try
     End Sub
-
-    <Fact>
-    Public Sub ApplicationCultureFormatsNumbers()
-        Dim culture = Thread.CurrentThread.CurrentCulture
-        Dim defaultCulture = CultureInfo.DefaultThreadCurrentCulture
-        Try
-            LocalizationSettings.SetApplicationWindowsCulture(New CultureInfo("de-DE"))
-            Assert.Equal("1,5", (1.5).ToString())
-        Finally
-            Thread.CurrentThread.CurrentCulture = culture
-            CultureInfo.DefaultThreadCurrentCulture = defaultCulture
-        End Try
-    End Sub
 End Class

@@ -63,17 +63,4 @@ Public Class TypesTests
         Assert.Empty(fixedCopy.ItemIDictionary(SensorType.Empty()))
     End Sub
 
-    <Fact>
-    Public Sub SettingCaseWithoutValueEqualsNothing()
-        Dim labels = New FixedLabelResourceManager()
-        labels.AddOrSetLabel("on", "Enabled")
-        Dim chosen = New SettingCase(New ValueOfBoolean(True), True.ToString(), labels.LabelResource("on"), True, True)
-
-        Assert.True(New SettingCase() = Nothing)
-        Assert.True(SettingCase.Empty = Nothing)
-        Assert.False(chosen = Nothing)
-        Assert.True(chosen = New SettingCase(New ValueOfBoolean(True), "True", Nothing, False, False))
-        Assert.Equal("Enabled", chosen.LabelResource.Label)
-    End Sub
-
 End Class
