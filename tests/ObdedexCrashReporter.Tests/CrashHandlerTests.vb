@@ -1,13 +1,14 @@
 Imports System.Configuration
 Imports System.IO
-Imports System.Runtime.CompilerServices
 Imports Obdedex.CrashReporter
 Imports Xunit
 
 Public Class CrashHandlerTests
     Implements IDisposable
 
-    Private ReadOnly _reportDirectory As String = Path.Combine(Path.GetTempPath(), "CrashReports-" & Guid.NewGuid().ToString("N"))
+    ''' <summary>Where the handler writes its reports; those found there before are left alone.</summary>
+    Private Shared ReadOnly ReportDirectory As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "Obdedex", "CrashReports")
+    Private ReadOnly _before As String() = If(Directory.Exists(ReportDirectory), Directory.GetFiles(ReportDirectory), New String() {})
 
     Private Class TestSettings
         Inherits ApplicationSettingsBase
@@ -23,14 +24,19 @@ Public Class CrashHandlerTests
         End Property
     End Class
 
-    <MethodImpl(MethodImplOptions.NoInlining)>
+    ''' <summary>
+    ''' The task runs on a thread of its own and is waited for on another; both end, so no stack
+    ''' (Mono scans them conservatively) keeps it from being collected.
+    ''' </summary>
     Private Shared Sub LeaveAFaultedTaskUnobserved()
         ' Waiting on the handle does not observe the exception.
-        CType(Task.Factory.StartNew(Sub() Throw New InvalidOperationException("Lost in a task")), IAsyncResult).AsyncWaitHandle.WaitOne(5000)
+        Dim waiter As New Threading.Thread(Sub() CType(Task.Factory.StartNew(Sub() Throw New InvalidOperationException("Lost in a task"), TaskCreationOptions.LongRunning), IAsyncResult).AsyncWaitHandle.WaitOne(5000))
+        waiter.Start()
+        waiter.Join()
     End Sub
 
     ''' <summary>
-    ''' Set up as the application sets it up (without a WPF application and without asking the
+    ''' Set up as the application sets it up, without a WPF application (so without asking the
     ''' user); the exception of a task nobody observed reaches the handler.
     ''' </summary>
     <Fact>
@@ -38,8 +44,6 @@ Public Class CrashHandlerTests
         Dim configuration = Crash.CrashConfiguration.GetStandardConfiguration()
         configuration.RecipientInformation.MailContent.SupportAddress = "support@example.invalid"
         configuration.WatchUnhandledTaskExceptions = True
-        configuration.ReportDirectory = _reportDirectory
-        configuration.OfferReport = False
         Crash.CrashHandler.InitializeCrashHandler(Nothing, configuration)
         Dim settings As New TestSettings()
         Dim unused = settings.SelectedLanguageCode
@@ -49,16 +53,29 @@ Public Class CrashHandlerTests
         For attempt = 1 To 20
             GC.Collect()
             GC.WaitForPendingFinalizers()
-            If Directory.Exists(_reportDirectory) AndAlso Directory.GetFiles(_reportDirectory).Any() Then Exit For
+            If NewReports().Any() Then Exit For
             Threading.Thread.Sleep(50)
         Next
 
-        Dim report = File.ReadAllText(Directory.GetFiles(_reportDirectory).Single())
+        Dim report = File.ReadAllText(NewReports().Single())
         Assert.Contains("Lost in a task", report)
         Assert.Contains("SelectedLanguageCode = de-DE", report)
     End Sub
 
+    Private Function NewReports() As IEnumerable(Of String)
+        If Not Directory.Exists(ReportDirectory) Then Return New String() {}
+        Return Directory.GetFiles(ReportDirectory).Except(_before)
+    End Function
+
     Public Sub Dispose() Implements IDisposable.Dispose
-        If Directory.Exists(_reportDirectory) Then Directory.Delete(_reportDirectory, True)
+        For Each report In NewReports().ToList()
+            File.Delete(report)
+        Next
+        ' The folders, once nothing else is left in them.
+        Try
+            Directory.Delete(ReportDirectory)
+            Directory.Delete(Path.GetDirectoryName(ReportDirectory))
+        Catch ex As IOException
+        End Try
     End Sub
 End Class

@@ -1,5 +1,3 @@
-Imports System.IO
-
 Namespace Crash
     Public Class CrashConfiguration
         Public Property RecipientInformation As New RecipientInformation()
@@ -10,22 +8,10 @@ Namespace Crash
         Public Property WatchUnhandledTaskExceptions As Boolean
 
         ''' <summary>
-        ''' Where reports are written.
-        ''' </summary>
-        Public Property ReportDirectory As String
-
-        ''' <summary>
-        ''' Ask the user whether to write the support e-mail for a report. Off, the report is only
-        ''' written.
-        ''' </summary>
-        Public Property OfferReport As Boolean = True
-
-        ''' <summary>
         ''' Reports go to &lt;LocalApplicationData&gt;\Obdedex\CrashReports; the user is asked.
         ''' </summary>
         Public Shared Function GetStandardConfiguration() As CrashConfiguration
-            Return New CrashConfiguration() With {
-                .ReportDirectory = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "Obdedex", "CrashReports")}
+            Return New CrashConfiguration()
         End Function
     End Class
 End Namespace

@@ -12,7 +12,9 @@ Namespace Crash
     ''' </summary>
     Public NotInheritable Class CrashHandler
 
+        Private Shared ReadOnly ReportDirectory As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "Obdedex", "CrashReports")
         Private Shared _configuration As CrashConfiguration
+        Private Shared _offerReport As Boolean
         Private Shared _settings As ApplicationSettingsBase
         Private Shared _lastException As Exception
         Private Shared ReadOnly Lock As New Object()
@@ -22,12 +24,14 @@ Namespace Crash
 
         ''' <summary>
         ''' Watches the app domain, unobserved tasks if configured, and the dispatcher of the WPF
-        ''' application given (Nothing: no dispatcher).
+        ''' application given. The offer is a WPF dialog as well: without an application (Nothing)
+        ''' there is no dispatcher and a report is only written.
         ''' </summary>
         Public Shared Sub InitializeCrashHandler(application As Object, configuration As CrashConfiguration)
             If configuration Is Nothing Then Throw New ArgumentNullException(NameOf(configuration))
             If _configuration IsNot Nothing Then RemoveHandlers()
             _configuration = configuration
+            _offerReport = application IsNot Nothing
             AddHandler AppDomain.CurrentDomain.UnhandledException, AddressOf OnUnhandledException
             If configuration.WatchUnhandledTaskExceptions Then
                 AddHandler TaskScheduler.UnobservedTaskException, AddressOf OnUnobservedTaskException
@@ -71,16 +75,16 @@ Namespace Crash
                 _lastException = exception
                 reportPath = WriteReport(exception)
             End SyncLock
-            If _configuration.OfferReport Then
+            If _offerReport Then
                 ReportOffer.Offer(reportPath, _configuration.RecipientInformation.MailContent)
             End If
             Return reportPath
         End Function
 
         Private Shared Function WriteReport(exception As Exception) As String
-            Directory.CreateDirectory(_configuration.ReportDirectory)
+            Directory.CreateDirectory(ReportDirectory)
             Dim now = Date.Now
-            Dim reportPath = Path.Combine(_configuration.ReportDirectory, $"CrashReport-{now.ToString("yyyyMMdd-HHmmss-fff", CultureInfo.InvariantCulture)}.txt")
+            Dim reportPath = Path.Combine(ReportDirectory, $"CrashReport-{now.ToString("yyyyMMdd-HHmmss-fff", CultureInfo.InvariantCulture)}.txt")
             Dim report As New StringBuilder()
             Dim entry = Reflection.Assembly.GetEntryAssembly()
             report.AppendLine($"Time: {now.ToString("o", CultureInfo.InvariantCulture)}")
