@@ -28,8 +28,8 @@ Namespace ViewModels.Device
 
         ''' <summary>
         ''' Only Manual trigger mode has entries, so in any other mode both commands are
-        ''' NotAvailable. Start is Enabled only in Prepared and CalibrationReady, and Stop only in
-        ''' Recording. Dictionary.Add throws on a repeated key, so each combination may appear once.
+        ''' NotAvailable. Start is Enabled only in Prepared, Ready and CalibrationReady, and Stop
+        ''' only in Recording and Measuring (the Yukon device's states). Dictionary.Add throws on a repeated key, so each combination may appear once.
         ''' </summary>
         Private Sub BuildUiStateMap()
             _uiStateMap.Add(New CombinedKlondikeState(YukonState.Charging, YukonTriggerMode.Manual),
@@ -42,6 +42,10 @@ Namespace ViewModels.Device
             _uiStateMap.Add(New CombinedKlondikeState(YukonState.Prepared, YukonTriggerMode.Manual),
                         New UiState(ManualStartRecordingState.Enabled, ManualStopRecordingState.NotAvailable))
             _uiStateMap.Add(New CombinedKlondikeState(YukonState.Recording, YukonTriggerMode.Manual),
+                        New UiState(ManualStartRecordingState.NotAvailable, ManualStopRecordingState.Enabled))
+            _uiStateMap.Add(New CombinedKlondikeState(YukonState.Ready, YukonTriggerMode.Manual),
+                        New UiState(ManualStartRecordingState.Enabled, ManualStopRecordingState.NotAvailable))
+            _uiStateMap.Add(New CombinedKlondikeState(YukonState.Measuring, YukonTriggerMode.Manual),
                         New UiState(ManualStartRecordingState.NotAvailable, ManualStopRecordingState.Enabled))
 
             _uiStateMap.Add(New CombinedKlondikeState(YukonState.RecordingTerminated, YukonTriggerMode.Manual),
