@@ -1,6 +1,7 @@
 Imports System.Collections.Concurrent
 Imports System.Reflection
 Imports System.Threading
+Imports System.Windows.Threading
 Imports GalaSoft.MvvmLight.Threading
 Imports Talbelia.AccuGold.ViewModel
 
@@ -86,5 +87,21 @@ Friend NotInheritable Class DeviceUiThread
                                 End Sub) With {.IsBackground = True, .Name = "UI"}
         thread.Start()
         Return thread
+    End Function
+End Class
+
+''' <summary>Runs UI work inline; there is no dispatcher in a test.</summary>
+Friend Class InlineDispatcher
+    Implements Helpers.IAmADispatcherHelper
+    Public Sub CheckBeginInvokeOnUI(action As Action) Implements Helpers.IAmADispatcherHelper.CheckBeginInvokeOnUI
+        action()
+    End Sub
+    Public Sub Initialize() Implements Helpers.IAmADispatcherHelper.Initialize
+    End Sub
+    Public Sub Reset() Implements Helpers.IAmADispatcherHelper.Reset
+    End Sub
+    Public Function RunAsync(action As Action) As DispatcherOperation Implements Helpers.IAmADispatcherHelper.RunAsync
+        action()
+        Return Nothing
     End Function
 End Class

@@ -33,22 +33,6 @@ Public Class MeasurementViewTests
     Private ReadOnly _profilesFile As String = Helpers.ProfileSerializer.GetAppDataPath(MeasureProfileStore.MeasureProfilesFileName)
     Private ReadOnly _backup As String = _profilesFile & "." & Guid.NewGuid().ToString("N")
 
-    ''' <summary>Runs UI work inline; there is no dispatcher in a test.</summary>
-    Private Class InlineDispatcher
-        Implements IAmADispatcherHelper
-        Public Sub CheckBeginInvokeOnUI(action As Action) Implements IAmADispatcherHelper.CheckBeginInvokeOnUI
-            action()
-        End Sub
-        Public Sub Initialize() Implements IAmADispatcherHelper.Initialize
-        End Sub
-        Public Sub Reset() Implements IAmADispatcherHelper.Reset
-        End Sub
-        Public Function RunAsync(action As Action) As DispatcherOperation Implements IAmADispatcherHelper.RunAsync
-            action()
-            Return Nothing
-        End Function
-    End Class
-
     Public Sub New()
         ' The store's file lies in the user's application data; an existing one is kept aside.
         If File.Exists(_profilesFile) Then File.Move(_profilesFile, _backup)

@@ -32,22 +32,6 @@ Public Class ModelTests
     Private ReadOnly _directory As String = Path.Combine(Path.GetTempPath(), "AccuGoldModel_" & Guid.NewGuid().ToString("N"))
     Private _sessionFile As String
 
-    ''' <summary>Runs UI work inline; there is no dispatcher in a test.</summary>
-    Private Class InlineDispatcher
-        Implements IAmADispatcherHelper
-        Public Sub CheckBeginInvokeOnUI(action As Action) Implements IAmADispatcherHelper.CheckBeginInvokeOnUI
-            action()
-        End Sub
-        Public Sub Initialize() Implements IAmADispatcherHelper.Initialize
-        End Sub
-        Public Sub Reset() Implements IAmADispatcherHelper.Reset
-        End Sub
-        Public Function RunAsync(action As Action) As DispatcherOperation Implements IAmADispatcherHelper.RunAsync
-            action()
-            Return Nothing
-        End Function
-    End Class
-
     ''' <summary>
     ''' The share dialog's save dialog, closed here: the save after it keeps WPF's SaveFileDialog
     ''' in its state machine, whose PresentationFramework Mono does not have, so the test hands the

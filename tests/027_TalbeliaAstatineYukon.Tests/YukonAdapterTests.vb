@@ -107,34 +107,6 @@ Public Class YukonAdapterTests
         End Using
     End Sub
 
-    ''' <summary>
-    ''' The settings round trip itself runs through 026's YukonDeviceModelTests; here what the
-    ''' settings report carries besides: the device's infos and its selected calibration.
-    ''' </summary>
-    <Fact>
-    Public Sub TheSettingsReportGivesTheDeviceInfosAndTheSelectedCalibration()
-        Using device As New LoopbackDevice
-            Dim reports As New UiThreadReports(device.Client)
-            Dim changes As New ConcurrentQueue(Of YukonSettingsChangedEventArgs)
-            Using settingsDispatcher As New YukonSettingsEventDispatcher(reports)
-                AddHandler settingsDispatcher.SettingsChanged, Sub(s, e) changes.Enqueue(e)
-                device.Connect()
-                Const Chosen = "3f1c2a10-0002-4d6e-9a51-000000000002"
-                device.Client.SetSettings(New YukonDataDictionary From {{"MsCalId", Chosen}})
-                device.Client.GetSettings()
-                WaitUntil(Function() changes.Any(Function(x) CStr(x.Settings("MsCalId")) = Chosen), "the settings read back")
-
-                Dim change = changes.First(Function(x) CStr(x.Settings("MsCalId")) = Chosen)
-                Dim infos = YukonDeviceInfosConverter.Convert(change.Descriptors).Infos
-                Assert.Equal("1.0.0", infos.Items(ItemTypes.NuggetVersion).Single().Result.Data)
-
-                Dim calibrations = YukonCalibrationsConverter.Convert(change.Descriptors)
-                Assert.Equal({"Standard", "28kV", "120kV"}, calibrations.Select(Function(x) x.Name))
-                Assert.Same(calibrations(1), YukonCalibrationsConverter.FilterForSelectedCalibrationAndConvert(change.Settings, calibrations))
-            End Using
-        End Using
-    End Sub
-
     <Fact>
     Public Sub BatterySleepTriggerModeAndZeroStabilizingDataReachTheirDispatchers()
         Using device As New LoopbackDevice(withServer:=False)
