@@ -120,11 +120,13 @@ Public Class YukonDeviceModelTests
     End Sub
 
     <Fact>
-    Public Sub UsbConnectionToTheBridgePortConnectsAndReportsItsState()
+    Public Sub UsbConnectionToTheBridgePortConnectsReportsItsStateAndDisconnects()
         StartUsbStandIn()
 
         Assert.Equal(New YukonState() {YukonState.Connecting, YukonState.Connected}, _states.Distinct().Take(2).ToArray())
         Assert.Equal(ConnectionStatus.Online, _connection.Last())
+        Send(New RequestCloseDeviceConnectionMessage())
+        WaitUntil(Function() _connection.Last() = ConnectionStatus.Offline, "the closed connection")
     End Sub
 
     ''' <summary>001's start tries the next port when the bridge cannot listen on the scanned one.</summary>
