@@ -69,8 +69,15 @@ Namespace Values
             _data = data
         End Sub
 
+        ''' <summary>
+        ''' The boxed data that Data returns: one object while the value holds the same data, so
+        ''' callers that compare Data by reference (Is) find the value they hold.
+        ''' </summary>
+        Private _boxedData As Object
+
         Protected Overrides Function GetData() As Object
-            Return _data
+            If Not Object.Equals(_boxedData, _data) Then _boxedData = _data
+            Return _boxedData
         End Function
 
         Protected Overrides Sub SetDataObject(data As Object)
