@@ -37,7 +37,7 @@ Public Class StartTests
         ' About and the update check read the view model assembly's version: the same program version.
         Assert.Equal(version, GetType(Talbelia.AccuGold.ViewModel.ViewModelLocator).Assembly.GetName().Version)
         Dim appLog = File.ReadAllText(log.LogWriter.GetLogFilePaths().Single(Function(p) p.EndsWith("AccuGold.log")))
-        Assert.Contains($"Application Start - Version: {version.ToString(3)}, FullName: Talbelia.AccuGold.UI, Version={version}", appLog)
+        Assert.Contains($"Application Start - Version: {version.ToString(3)}, FullName: Talbelia.AccuGold, Version={version}", appLog)
         Assert.Contains("Another instance was started and passed its arguments", appLog)
     End Sub
 

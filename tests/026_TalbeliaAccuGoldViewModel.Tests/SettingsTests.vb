@@ -14,14 +14,15 @@ Imports Talbelia.AccuGold.ViewModel
 Imports Talbelia.AccuGold.ViewModel.Helpers
 Imports Talbelia.AccuGold.ViewModel.Messages
 Imports Talbelia.AccuGold.ViewModel.ViewModels
+Imports Talbelia.AccuGold.ViewModel.ViewModels.Device.Settings
 Imports Talbelia.AccuGold.ViewModel.ViewModels.Settings
 Imports Talbelia.Astatine.Yukon
 Imports Talbelia.Devices.AccuGold.Definitions
 Imports Xunit
 
 ''' <summary>
-''' The settings menu's unit entries (over My.Settings) and the manual settings sets (over 012's
-''' index), as the locator builds them.
+''' The settings menu's unit entries (over My.Settings), the manual settings sets (over 012's
+''' index), as the locator builds them, and the device bar's optional settings.
 ''' </summary>
 Public Class SettingsTests
 
@@ -105,5 +106,24 @@ Public Class SettingsTests
         Finally
             If IO.Directory.Exists(directory) Then IO.Directory.Delete(directory, True)
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub TheOptionalSettingsOpenFromTheDeviceBarSendOnlyAChangeAndClose()
+        Dim messenger As New Messenger()
+        Dim sent As UpdateOptionalDeviceSettingsAndStartMeasuringMessage = Nothing
+        messenger.Register(Of UpdateOptionalDeviceSettingsAndStartMeasuringMessage)(Me, Sub(m) sent = m)
+        Dim menu As New KlondikeOptionalSettingsViewModel(messenger, New FileSystem())
+        menu.ToggleVisibilityCommand.Execute(Nothing)
+        Assert.True(menu.IsVisible)
+
+        menu.ApplySettingsCommand.Execute(Nothing)
+        Assert.Null(sent)
+        menu.ExtraAlSettingsEntry.IsChecked = Not menu.ExtraAlSettingsEntry.IsChecked
+        menu.ApplySettingsCommand.Execute(Nothing)
+        Assert.Same(menu.ExtraAlSettingsEntry.SelectedEntry.Value, sent.Settings.Single(Function(s) s.Item1 Is ItemTypes.ExtraAl).Item2)
+
+        menu.CloseCommand.Execute(Nothing)
+        Assert.False(menu.IsVisible)
     End Sub
 End Class

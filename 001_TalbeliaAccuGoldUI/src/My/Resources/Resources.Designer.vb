@@ -12,7 +12,7 @@ Namespace My.Resources
      Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
      Global.System.Runtime.CompilerServices.CompilerGeneratedAttribute(),  _
      Global.Microsoft.VisualBasic.HideModuleNameAttribute()>  _
-    Friend Module Resources
+    Public Module Resources
         
         Private resourceMan As Global.System.Resources.ResourceManager
         
@@ -58,7 +58,7 @@ Namespace My.Resources
             End Get
         End Property
         
-        Friend ReadOnly Property MainWindow_Dialog_Touch_Library_Title() As String
+        Public ReadOnly Property MainWindow_Dialog_Touch_Library_Title() As String
             Get
                 Return ResourceManager.GetString("MainWindow_Dialog_Touch_Library_Title", resourceCulture)
             End Get

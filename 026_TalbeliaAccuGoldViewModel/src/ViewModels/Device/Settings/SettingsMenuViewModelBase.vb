@@ -39,6 +39,11 @@ Public MustInherit Class SettingsMenuViewModelBase
         End Get
     End Property
 
+    ''' <summary>
+    ''' Hides the menu: the close button of the flyout that shows it.
+    ''' </summary>
+    Public ReadOnly Property CloseCommand As New RelayCommand(Sub() IsVisible = False)
+
     Protected Sub New(messenger As IMessenger)
         MyBase.New(messenger)
 
