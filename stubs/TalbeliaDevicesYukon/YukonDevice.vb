@@ -48,11 +48,26 @@ Friend Class YukonDevice
         {"1", New JObject From {{"MsCalId", "3f1c2a10-0002-4d6e-9a51-000000000002"}, {"MsCalName", "28kV"}, {"MsCalModality", "Mammo"}, {"MsCalAnode", "Mo"}, {"MsCalFilter", "Mo"}, {"MsCalSensorType", "diode"}}},
         {"2", New JObject From {{"MsCalId", "3f1c2a10-0003-4d6e-9a51-000000000003"}, {"MsCalName", "120kV"}, {"MsCalModality", "CT"}, {"MsCalAnode", "W"}, {"MsCalFilter", "Cu"}, {"MsCalSensorType", "diode"}}}
     }
+    ''' <summary>
+    ''' The measuring settings, under the keys the program reads and writes, each starting at one
+    ''' of its standard cases: trigger sensor (a sensor key), trigger level, end-of-exposure delay
+    ''' (seconds, as a number with a fraction), and the on/off settings.
+    ''' </summary>
     Private ReadOnly _settings As New JObject From {
         {"DgMeasurementMode", "Auto"},
         {"DgMeasurementProfileFilePath", "Default.agp"},
         {"DgSamplesPerSecond", SamplesPerSecond},
-        {"MsCalId", Calibrations("0")("MsCalId")}
+        {"MsCalId", Calibrations("0")("MsCalId")},
+        {"DgTriggerSource", "Ms"},
+        {"DgTriggerLevel", "Standard"},
+        {"DgEndDelaySeconds", 1.0},
+        {"DgIsIcEnabled", False},
+        {"DgIsDdEnabled", False},
+        {"DgIsMaEnabled", False},
+        {"DgIsSlowRiseWaveModeEnabled", False},
+        {"DgIsDpOrDlEnabled", False},
+        {"DgExtraAl", False},
+        {"DgNoPaddle", False}
     }
     Private ReadOnly _measurements As New SortedDictionary(Of Long, JObject)
     Private ReadOnly _waves As New Dictionary(Of Long, Single()())
@@ -123,7 +138,7 @@ Friend Class YukonDevice
             Case "GET /system/state"
                 Return PollState()
             Case "GET /system/descriptors"
-                Return New JObject From {{"Descriptors", New JObject From {{"DgNuggetVersion", "1.0.0"}, {"DgTypeAndSerial", Serial}, {"SysSerial", Serial}, {"MsCalibrations", Calibrations.DeepClone()}}}}
+                Return New JObject From {{"Descriptors", New JObject From {{"DgNuggetVersion", "1.0.0"}, {"DgTypeAndSerial", Serial}, {"SysSerial", Serial}, {"DgCanSetEndDelaySeconds", True}, {"MsCalibrations", Calibrations.DeepClone()}}}}
             Case "GET /measuring/settings"
                 Return New JObject From {{"Settings", _settings.DeepClone()}}
             Case "PUT /measuring/settings"

@@ -11,7 +11,10 @@ Imports Talbelia.AccuGold.ViewModel.Helpers
 Imports Talbelia.AccuGold.ViewModel.Messages
 Imports Talbelia.AccuGold.ViewModel.Messages.Measurement
 Imports Talbelia.AccuGold.ViewModel.Messages.Session
+Imports Talbelia.AccuGold.ViewModel.ViewModels.AppMenu
 Imports Talbelia.AccuGold.ViewModel.ViewModels.Device
+Imports Talbelia.AccuGold.ViewModel.ViewModels.Device.Connection
+Imports Talbelia.AccuGold.ViewModel.ViewModels.Device.Settings
 Imports Talbelia.AccuGold.ViewModel.YukonAdapters
 Imports Talbelia.Astatine.Yukon
 Imports Talbelia.Devices.AccuGold.Definitions
@@ -246,6 +249,47 @@ Public Class YukonDeviceModelTests
         Send(New RequestGetSettingsMessage())
 
         WaitUntil(Function() _reportedSettings.Any(Function(x) x.Any(Function(s) s.Identifier Is ItemTypes.TriggerLevel AndAlso s.SelectedCase Is high)), "the trigger level read back")
+    End Sub
+
+    ''' <summary>
+    ''' The manual settings dialog and the menu bar that applies it, as the locator builds them: the
+    ''' connected device's trigger level is offered, and the one chosen reaches the device with the
+    ''' manual mode.
+    ''' </summary>
+    <Fact>
+    Public Sub TheManualSettingsDialogOffersTheDevicesTriggerLevelAndApplyReachesTheDevice()
+        ' The connection panel's view model refreshes WPF commands as it is built, which Mono cannot
+        ' load; both view models only listen to its property changes.
+        Dim connection = DirectCast(Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(YukonConnectionViewModel)), YukonConnectionViewModel)
+        Dim menuBar As MenuBarViewModel = Nothing
+        Dim manual As ManualSettingsViewModel = Nothing
+        DeviceUiThread.Run(Sub()
+                               menuBar = New MenuBarViewModel(New ConnectionTypeDefinitions(), New SettingsWrapper(New NativeSettings()), New FileSystem(), connection, New PostingDispatcher(), Messenger.Default, New ProcessStarter(), New Talbelia.Devices.TriggerSettingsConfigurationLoader(New FileSystem()), New Helpers.FileDialog.SaveFileDialogFactory(), New Helpers.FileDialog.OpenFileDialogFactory())
+                               manual = New ManualSettingsViewModel(Messenger.Default, connection)
+                           End Sub)
+        Try
+            StartUsbStandIn()
+            Dim triggerLevel = Function() DirectCast(manual.TriggerSettings.Single(Function(x) x.GroupId.Identifier Is ItemTypes.TriggerLevel), ComboBoxSettingsEntry)
+            WaitUntil(Function() triggerLevel().SelectedEntry.IsAvailable, "the device's trigger level in the manual settings")
+            Dim high = triggerLevel().Entries.Single(Function(x) x.Value Is YukonSettingsFactory.StandardTriggerLevelValues("High"))
+
+            DeviceUiThread.Run(Sub()
+                                   triggerLevel().SelectedEntry = high
+                                   manual.ApplyCommand.Execute(Nothing)
+                               End Sub)
+            WaitUntil(Function() _triggerModes.Contains(YukonTriggerMode.Manual), "the manual mode on the device")
+            Send(New RequestGetSettingsMessage())
+
+            WaitUntil(Function() _reportedSettings.Any(Function(x) x.Any(Function(s) s.Identifier Is ItemTypes.TriggerLevel AndAlso s.SelectedCase Is high.Value) AndAlso
+                                                           x.Any(Function(s) s.Identifier Is ItemTypes.MeasurementMode AndAlso CStr(s.SelectedCase.Data) = "Manual")), "the trigger level and manual mode read back")
+            ' The menu bar's WPF commands fail under Mono as they refresh; the settings handlers must not.
+            Assert.DoesNotContain(DeviceUiThread.Errors, Function(x) x.ToString().Contains(NameOf(ManualSettingsViewModel)))
+        Finally
+            DeviceUiThread.Run(Sub()
+                                   manual?.Cleanup()
+                                   menuBar?.Cleanup()
+                               End Sub)
+        End Try
     End Sub
 
     <Fact>
