@@ -20,7 +20,9 @@ Imports Newtonsoft.Json.Linq
 ''' leaves one measurement in the cache, its waves in the wave cache and its raw recording in a
 ''' file under YukonTcpServer.RawDataRecordingsDirectory, from which a reanalysis computes its
 ''' results again. After another calibration is selected (MsCalId) or the profile library is
-''' updated, the digitizer reads its calibration (Init) for one poll.
+''' updated, the digitizer reads its calibration (Init) for one poll. Its descriptors name it by
+''' ModuleType and ConnectionType, list its versions (the profile library's is the fileVersion of
+''' the library.json it last received) and report the Multi sensor as present.
 ''' </summary>
 Friend Class YukonDevice
 
@@ -32,6 +34,7 @@ Friend Class YukonDevice
     Private Const PreviewStep As Integer = 10
     Private Const SecondsFromSleepPendingToSleep As Integer = 60
     Private Const Serial As String = "YUKON-STAND-IN"
+    Private Const FirmwareVersion As String = "3.9.0"
 
     Private Enum Phase
         Offline
@@ -85,7 +88,11 @@ Friend Class YukonDevice
     Private _sleepPendingSince As DateTime?
     Private _transfer As FileTransfer
     Private _readingCalibration As Boolean
+    ''' <summary>The fileVersion of the library.json last received.</summary>
+    Private _profileLibraryVersion As String = "1.0"
 
+    Friend Property ModuleType As String = "PC"
+    Friend Property ConnectionType As String = "USB"
     Friend Property ZeroStabilizingDuration As TimeSpan = TimeSpan.FromSeconds(10)
     Friend Property IdlePollsUntilSleepPending As Integer = 200
 
@@ -138,7 +145,14 @@ Friend Class YukonDevice
             Case "GET /system/state"
                 Return PollState()
             Case "GET /system/descriptors"
-                Return New JObject From {{"Descriptors", New JObject From {{"DgNuggetVersion", "1.0.0"}, {"DgTypeAndSerial", Serial}, {"SysSerial", Serial}, {"DgCanSetEndDelaySeconds", True}, {"MsCalibrations", Calibrations.DeepClone()}}}}
+                Return New JObject From {{"Descriptors", New JObject From {
+                    {"DgNuggetVersion", "1.0.0"}, {"DgTypeAndSerial", Serial}, {"SysSerial", Serial},
+                    {"SysModuleType", ModuleType}, {"SysConnectionType", ConnectionType},
+                    {"DgFirmwareVersion", FirmwareVersion}, {"SysFirmwareVersion", FirmwareVersion},
+                    {"SysHardwareVersion", "1.0"}, {"SysImageVersion", "1.0.0"}, {"SysMeasurementKernelVersion", "1.0.0"},
+                    {"SysProfileLibraryVersion", _profileLibraryVersion},
+                    {"MsIsPresent", True}, {"MsSerial", "MS-STAND-IN"}, {"MsDescription", "Multi sensor"},
+                    {"DgCanSetEndDelaySeconds", True}, {"MsCalibrations", Calibrations.DeepClone()}}}}
             Case "GET /measuring/settings"
                 Return New JObject From {{"Settings", _settings.DeepClone()}}
             Case "PUT /measuring/settings"
@@ -443,9 +457,26 @@ Friend Class YukonDevice
         If transferType <> _transfer.TransferType Then Throw New DeviceErrorException(409, "The transfer in progress is " & _transfer.TransferType)
         Dim received As Long = _transfer.Files.Values.Sum(Function(x) CLng(x.Count))
         If received <> _transfer.ExpectedBytes Then Throw New DeviceErrorException(400, "Received " & received & " bytes, expected " & _transfer.ExpectedBytes)
+        If transferType = "library_json" AndAlso _transfer.Files.ContainsKey("library.json") Then
+            _profileLibraryVersion = If(ReadFileVersion(_transfer.Files("library.json").ToArray()), _profileLibraryVersion)
+        End If
         Dim result = New JObject From {{"transfer_type", transferType}, {"files", _transfer.Files.Count}, {"bytes", received}}
         _transfer = Nothing
         Return result
+    End Function
+
+    ''' <summary>
+    ''' The fileVersion in a library.json's header, where the program reads it too; Nothing when
+    ''' the content holds none.
+    ''' </summary>
+    Private Shared Function ReadFileVersion(content As Byte()) As String
+        Try
+            Using reader As New StreamReader(New MemoryStream(content))
+                Return CStr(JObject.Parse(reader.ReadToEnd()).SelectToken("payload.header.fileVersion"))
+            End Using
+        Catch ex As Newtonsoft.Json.JsonException
+            Return Nothing
+        End Try
     End Function
 
     ''' <summary>

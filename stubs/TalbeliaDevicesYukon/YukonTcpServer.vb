@@ -56,6 +56,32 @@ Public Class YukonTcpServer
     End Property
 
     ''' <summary>
+    ''' The module type the device reports (descriptor SysModuleType): "PC", the USB digitizer, by
+    ''' default; "T3" for the Touch device.
+    ''' </summary>
+    Public Property ModuleType As String
+        Get
+            Return _device.ModuleType
+        End Get
+        Set(value As String)
+            _device.ModuleType = value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' How the device reports it is reached (descriptor SysConnectionType): "USB" by default,
+    ''' "Wi-Fi" or "API Server".
+    ''' </summary>
+    Public Property ConnectionType As String
+        Get
+            Return _device.ConnectionType
+        End Get
+        Set(value As String)
+            _device.ConnectionType = value
+        End Set
+    End Property
+
+    ''' <summary>
     ''' Throws YukonTcpServerException when the port cannot be bound, as when another server
     ''' listens on it (001's start then tries the next port).
     ''' </summary>

@@ -50,20 +50,22 @@ Friend NotInheritable Class DeviceUiThread
     End Sub
 
     ''' <summary>
-    ''' The client's reports, raised again from the UI thread, one handler at a time. Its sequence
-    ''' thread hands them to 027's dispatchers, whose DispatcherHelper.CheckBeginInvokeOnUI calls
+    ''' The reports of the client and of the Wi-Fi decorator (which reports Connecting from the
+    ''' connecting thread), raised again from the UI thread, one handler at a time. Their threads
+    ''' hand them to 027's dispatchers, whose DispatcherHelper.CheckBeginInvokeOnUI calls
     ''' Dispatcher.BeginInvoke(Delegate, Object()), which Mono does not implement; from the UI
     ''' thread they run at once, as on Windows. Handlers added later (while connecting) stay as they are.
     ''' </summary>
     Public Shared Sub RaiseClientEventsOnUiThread(model As YukonDeviceModel)
         Const Flags = BindingFlags.NonPublic Or BindingFlags.Instance
-        Dim client = GetType(YukonDeviceModel).GetField("_yukonClient", Flags).GetValue(model)
         Dim wrap = GetType(DeviceUiThread).GetMethod(NameOf(OnUiThread), BindingFlags.NonPublic Or BindingFlags.Static)
-        For Each field In client.GetType().GetFields(Flags)
-            If Not field.FieldType.IsGenericType OrElse field.FieldType.GetGenericTypeDefinition() IsNot GetType(EventHandler(Of )) Then Continue For
-            Dim handlers = DirectCast(field.GetValue(client), [Delegate])
-            If handlers Is Nothing Then Continue For
-            field.SetValue(client, wrap.MakeGenericMethod(field.FieldType.GetGenericArguments()).Invoke(Nothing, {handlers}))
+        For Each source In {"_yukonClient", "_wifiYukonClientDecorator"}.Select(Function(x) GetType(YukonDeviceModel).GetField(x, Flags).GetValue(model)).Where(Function(x) x IsNot Nothing)
+            For Each field In source.GetType().GetFields(Flags)
+                If Not field.FieldType.IsGenericType OrElse field.FieldType.GetGenericTypeDefinition() IsNot GetType(EventHandler(Of )) Then Continue For
+                Dim handlers = DirectCast(field.GetValue(source), [Delegate])
+                If handlers Is Nothing Then Continue For
+                field.SetValue(source, wrap.MakeGenericMethod(field.FieldType.GetGenericArguments()).Invoke(Nothing, {handlers}))
+            Next
         Next
     End Sub
 

@@ -163,6 +163,71 @@ Public Class YukonDeviceModelTests
         Assert.Equal("YUKON-STAND-IN", _settingsWrapper.LastDeviceSerial)
     End Sub
 
+    ''' <summary>WPF's clipboard cannot run here: the text the dashboard copies.</summary>
+    Private Class RecordingClipboard
+        Implements IWrapTheClipboard
+        Public Text As String
+        Public Sub Clear() Implements IWrapTheClipboard.Clear
+            Text = Nothing
+        End Sub
+        Public Sub SetText(text As String) Implements IWrapTheClipboard.SetText
+            Me.Text = text
+        End Sub
+    End Class
+
+    ''' <summary>The device dashboard as the locator builds it, with the test's clipboard.</summary>
+    Private Shared Function NewDeviceDashboard(clipboard As IWrapTheClipboard) As DeviceDashboardViewModel
+        Dim dashboard As DeviceDashboardViewModel = Nothing
+        DeviceUiThread.Run(Sub() dashboard = New DeviceDashboardViewModel(Messenger.Default, clipboard, New FileSystem()))
+        Return dashboard
+    End Function
+
+    <Fact>
+    Public Sub TheDeviceDashboardListsTheUsbDigitizerWithItsSensorAndCopiesItsInfos()
+        Dim clipboard As New RecordingClipboard()
+        Dim dashboard = NewDeviceDashboard(clipboard)
+        Try
+            StartUsbStandIn()
+
+            WaitUntil(Function() dashboard.IsAgdmConnected, "the digitizer on the dashboard")
+            Assert.All(dashboard.CurrentDeviceInfos.InfoItems, Sub(i) Assert.NotEmpty(i.Value))
+            Assert.Equal("MS-STAND-IN", dashboard.CurrentSensorInfos.Single().SensorSerial.Value)
+            DeviceUiThread.Run(Sub() dashboard.CopyInfosToClipboardCommand.Execute(Nothing))
+            Assert.Contains(vbTab & "YUKON-STAND-IN", clipboard.Text)
+        Finally
+            DeviceUiThread.Run(Sub() dashboard.Cleanup())
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Over Wi-Fi to the stand-in as the Touch device (as the console runs it on the Wi-Fi port),
+    ''' whose profile library is older than the local library.json.
+    ''' </summary>
+    <Fact>
+    Public Sub TheDeviceDashboardOffersTheTouchDeviceTheNewerLocalProfileLibrary()
+        Dim libraryJson = IO.Path.Combine(ViewModels.Helpers.ResourcesPathHelper.YukonResourcesPath, "library.json")
+        Dim keptJson = libraryJson & "_" & Guid.NewGuid().ToString("N")
+        If IO.File.Exists(libraryJson) Then IO.File.Move(libraryJson, keptJson)
+        Dim outdated As New ConcurrentQueue(Of YukonDeviceProfileLibraryOutdatedMessage)
+        Messenger.Default.Register(Of YukonDeviceProfileLibraryOutdatedMessage)(Me, Sub(m) outdated.Enqueue(m))
+        Dim dashboard = NewDeviceDashboard(New RecordingClipboard())
+        Try
+            IO.Directory.CreateDirectory(ViewModels.Helpers.ResourcesPathHelper.YukonResourcesPath)
+            IO.File.WriteAllText(libraryJson, "{""payload"":{""header"":{""schemaVersion"":""1"",""fileVersion"":""2.0"",""releaseDate"":""2026-01-01""},""items"":{}}}")
+            _server = New YukonTcpServer With {.ModuleType = "T3", .ConnectionType = "Wi-Fi"}
+            _server.Start(48879)
+            Open(ConnectionInterfaceType.WifiAccessPoint, IPAddress.Loopback)
+
+            WaitUntil(Function() dashboard.IsAgTouch3Connected, "the Touch device on the dashboard")
+            Assert.True(DirectCast(dashboard.CurrentDeviceInfos, DeviceDashboardTouch3ViewModel).IsUpdateAvailable)
+            Assert.NotEmpty(outdated)
+        Finally
+            DeviceUiThread.Run(Sub() dashboard.Cleanup())
+            IO.File.Delete(libraryJson)
+            If IO.File.Exists(keptJson) Then IO.File.Move(keptJson, libraryJson)
+        End Try
+    End Sub
+
     ''' <summary>As the calibrations view model offers them and sends the one picked.</summary>
     <Fact>
     Public Sub TheCalibrationListArrivesAndAChosenCalibrationComesBackSelected()
