@@ -210,12 +210,12 @@ namespace Talbelia.Yukon.YukonClient.Contracts
     /// <summary>
     /// reading YukonSettings.Info File failed.
     /// </summary>
-    public class ProfileErrorLoadingFailed : OnlineErrorState {}
+    public class ProfileErrorLoadingFailed : ProfileErrorState {}
     
     /// <summary>
     /// YukonSettings.Info is test version
     /// </summary>
-    public class ProfileErrorProfileInvalid : OnlineErrorState {}
+    public class ProfileErrorProfileInvalid : ProfileErrorState {}
 
     /// <summary>
     /// A file transfer step did not succeed.
