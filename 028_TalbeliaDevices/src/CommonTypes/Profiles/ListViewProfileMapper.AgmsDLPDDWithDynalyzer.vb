@@ -24,9 +24,7 @@ Namespace CommonTypes.Profiles
             ' are the first entries, ahead of every sensor item.
             AddBasicDigitizerItems(profileData)
 
-            ' Items is cast to Collection so Add is available. If its runtime type is not a
-            ' Collection(Of MeasurementItemIdentifierTriple), CType throws InvalidCastException.
-            With CType(profileData.Items, Collection(Of MeasurementItemIdentifierTriple))
+            With profileData.Items
 
                 ' The same item type may appear again under another sensor (KVAverage here and
                 ' under Multi). The triple is keyed by sensor, so both entries are listed.
@@ -71,7 +69,7 @@ Namespace CommonTypes.Profiles
             Dim profileData As New ViewingProfileData(AutomaticProfileName, New Guid(AutomaticProfileGuid))
             AddBasicDigitizerItems(profileData)
 
-            With CType(profileData.Items, Collection(Of MeasurementItemIdentifierTriple))
+            With profileData.Items
 
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KVAverage, Sensors.Dynalyzer, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KiloVoltPeak, Sensors.Dynalyzer, DeviceType))
@@ -112,7 +110,7 @@ Namespace CommonTypes.Profiles
             Dim profileData As New ViewingProfileData(AutomaticProfileName, New Guid(AutomaticProfileGuid))
             AddBasicDigitizerItems(profileData)
 
-            With CType(profileData.Items, Collection(Of MeasurementItemIdentifierTriple))
+            With profileData.Items
 
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KVAverage, Sensors.Dynalyzer, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KiloVoltPeak, Sensors.Dynalyzer, DeviceType))
@@ -150,7 +148,7 @@ Namespace CommonTypes.Profiles
             Dim profileData As New ViewingProfileData(AutomaticProfileName, New Guid(AutomaticProfileGuid))
             AddBasicDigitizerItems(profileData)
 
-            With CType(profileData.Items, Collection(Of MeasurementItemIdentifierTriple))
+            With profileData.Items
 
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KVAverage, Sensors.Dynalyzer, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KiloVoltPeak, Sensors.Dynalyzer, DeviceType))
@@ -191,7 +189,7 @@ Namespace CommonTypes.Profiles
             Dim profileData As New ViewingProfileData(AutomaticProfileName, New Guid(AutomaticProfileGuid))
             AddBasicDigitizerItems(profileData)
 
-            With CType(profileData.Items, Collection(Of MeasurementItemIdentifierTriple))
+            With profileData.Items
 
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KVAverage, Sensors.Dynalyzer, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KiloVoltPeak, Sensors.Dynalyzer, DeviceType))
@@ -267,7 +265,7 @@ Namespace CommonTypes.Profiles
         ''' without clearing it, so it must be called once, on a fresh ViewingProfileData.
         ''' </summary>
         Private Sub AddBasicDigitizerItems(profile As ViewingProfileData)
-            With CType(profile.Items, Collection(Of MeasurementItemIdentifierTriple))
+            With profile.Items
                 ' The hierarchical index is not a reading from any sensor or device, so it uses
                 ' the framework's standard empty sensor and device types instead of Sensors and
                 ' DeviceType.

@@ -21,9 +21,7 @@ Namespace CommonTypes.Profiles
 
 			'This adds components common to most DigiPro profiles that are not shared with Pulse Power 
 			Me.AddBasicDigitizerItems(result)
-			' CType throws InvalidCastException unless Items really is a Collection(Of
-			' MeasurementItemIdentifierTriple). Every method in this class depends on that.
-			With CType(result.Items, Collection(Of MeasurementItemIdentifierTriple))
+			With result.Items
 				' These items go after the ones from AddBasicDigitizerItems, and the order of the
 				' Add calls is the order the list view shows.
 				.Add(New MeasurementItemIdentifierTriple(AGItemTypes.KVAverage, AGSensors.Dynalyzer, Me.DeviceType))
@@ -68,7 +66,7 @@ Namespace CommonTypes.Profiles
 
 			'This adds components common to most DigiPro profiles that are not shared with Pulse Power 
 			Me.AddBasicDigitizerItems(result)
-			With CType(result.Items, Collection(Of MeasurementItemIdentifierTriple))
+			With result.Items
 				.Add(New MeasurementItemIdentifierTriple(AGItemTypes.KVAverage, AGSensors.Dynalyzer, Me.DeviceType))
 				.Add(New MeasurementItemIdentifierTriple(AGItemTypes.KiloVoltPeak, AGSensors.Dynalyzer, Me.DeviceType))
 				.Add(New MeasurementItemIdentifierTriple(AGItemTypes.KVPPV, AGSensors.Dynalyzer, Me.DeviceType))
@@ -106,7 +104,7 @@ Namespace CommonTypes.Profiles
 
 			'This adds components common to most DigiPro profiles that are not shared with Pulse Power 
 			Me.AddBasicDigitizerItems(result)
-			With CType(result.Items, Collection(Of MeasurementItemIdentifierTriple))
+			With result.Items
 				.Add(New MeasurementItemIdentifierTriple(AGItemTypes.KVAverage, AGSensors.Dynalyzer, Me.DeviceType))
 				.Add(New MeasurementItemIdentifierTriple(AGItemTypes.KiloVoltPeak, AGSensors.Dynalyzer, Me.DeviceType))
 				.Add(New MeasurementItemIdentifierTriple(AGItemTypes.KVPPV, AGSensors.Dynalyzer, Me.DeviceType))
@@ -136,7 +134,7 @@ Namespace CommonTypes.Profiles
 			' The common digitizer items go in first here too, so they lead the list as in the
 			' other profiles.
 			Me.AddBasicDigitizerItems(result)
-			With CType(result.Items, Collection(Of MeasurementItemIdentifierTriple))
+			With result.Items
 				.Add(New MeasurementItemIdentifierTriple(AGItemTypes.KVAverage, AGSensors.Dynalyzer, Me.DeviceType))
 				.Add(New MeasurementItemIdentifierTriple(AGItemTypes.KiloVoltPeak, AGSensors.Dynalyzer, Me.DeviceType))
 				.Add(New MeasurementItemIdentifierTriple(AGItemTypes.KVPPV, AGSensors.Dynalyzer, Me.DeviceType))
@@ -166,7 +164,7 @@ Namespace CommonTypes.Profiles
 
 			'This adds components common to most DigiPro profiles that are not shared with Pulse Power 
 			Me.AddBasicDigitizerItems(result)
-			With CType(result.Items, Collection(Of MeasurementItemIdentifierTriple))
+			With result.Items
 				.Add(New MeasurementItemIdentifierTriple(AGItemTypes.KVAverage, AGSensors.Dynalyzer, Me.DeviceType))
 				.Add(New MeasurementItemIdentifierTriple(AGItemTypes.KiloVoltPeak, AGSensors.Dynalyzer, Me.DeviceType))
 				.Add(New MeasurementItemIdentifierTriple(AGItemTypes.KVPPV, AGSensors.Dynalyzer, Me.DeviceType))
@@ -198,7 +196,7 @@ Namespace CommonTypes.Profiles
 
 			'This adds components common to most DigiPro profiles that are not shared with Pulse Power 
 			Me.AddBasicDigitizerItems(result)
-			With CType(result.Items, Collection(Of MeasurementItemIdentifierTriple))
+			With result.Items
 				.Add(New MeasurementItemIdentifierTriple(AGItemTypes.KVAverage, AGSensors.Dynalyzer, Me.DeviceType))
 				.Add(New MeasurementItemIdentifierTriple(AGItemTypes.KiloVoltPeak, AGSensors.Dynalyzer, Me.DeviceType))
 				.Add(New MeasurementItemIdentifierTriple(AGItemTypes.KVPPV, AGSensors.Dynalyzer, Me.DeviceType))
@@ -225,7 +223,7 @@ Namespace CommonTypes.Profiles
 
 			'This adds components common to most DigiPro profiles that are not shared with Pulse Power 
 			Me.AddBasicDigitizerItems(result)
-			With CType(result.Items, Collection(Of MeasurementItemIdentifierTriple))
+			With result.Items
 				.Add(New MeasurementItemIdentifierTriple(AGItemTypes.KVAverage, AGSensors.Dynalyzer, Me.DeviceType))
 				.Add(New MeasurementItemIdentifierTriple(AGItemTypes.KiloVoltPeak, AGSensors.Dynalyzer, Me.DeviceType))
 				.Add(New MeasurementItemIdentifierTriple(AGItemTypes.KVPPV, AGSensors.Dynalyzer, Me.DeviceType))

@@ -17,10 +17,7 @@ Namespace CommonTypes.Profiles
 
             AddBasicDigitizerItems(data)
 
-            ' DirectCast throws InvalidCastException at run time if Items is not actually a
-            ' Collection(Of MeasurementItemIdentifierTriple). Every builder relies on this cast to
-            ' call Add.
-            With DirectCast(data.Items, Collection(Of MeasurementItemIdentifierTriple))
+            With data.Items
                 ' Items are appended after the basic digitizer items in the order of these calls,
                 ' so reordering the calls reorders the profile's item list.
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KiloVoltPeak, Sensors.Multi, DeviceType))
@@ -46,7 +43,7 @@ Namespace CommonTypes.Profiles
 
             AddBasicDigitizerItems(data)
 
-            With DirectCast(data.Items, Collection(Of MeasurementItemIdentifierTriple))
+            With data.Items
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KiloVoltPeak, Sensors.Multi, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KVAverage, Sensors.Multi, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.Dose, Sensors.Multi, DeviceType))
@@ -71,7 +68,7 @@ Namespace CommonTypes.Profiles
 
             AddBasicDigitizerItems(data)
 
-            With DirectCast(data.Items, Collection(Of MeasurementItemIdentifierTriple))
+            With data.Items
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseLengthProduct, Sensors.DLPChamber, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseLengthProductRate, Sensors.DLPChamber, DeviceType))
                 ' Temperature is taken from the DLP chamber, but the next item, air pressure, is
@@ -90,7 +87,7 @@ Namespace CommonTypes.Profiles
             Dim data = New ViewingProfileData(AutomaticProfileName, New Guid(AutomaticProfileGuid))
 
             AddBasicDigitizerItems(data)
-            With DirectCast(data.Items, Collection(Of MeasurementItemIdentifierTriple))
+            With data.Items
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseLengthProduct, Sensors.DLPChamber, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseLengthProductRate, Sensors.DLPChamber, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.Dose, Sensors.DoseDiode, DeviceType))
@@ -107,7 +104,7 @@ Namespace CommonTypes.Profiles
 
             AddBasicDigitizerItems(data)
 
-            With DirectCast(data.Items, Collection(Of MeasurementItemIdentifierTriple))
+            With data.Items
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseLengthProduct, Sensors.DLPChamber, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseLengthProductRate, Sensors.DLPChamber, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.CurrentRate, Sensors.mA, DeviceType))
@@ -126,7 +123,7 @@ Namespace CommonTypes.Profiles
 
             AddBasicDigitizerItems(data)
 
-            With DirectCast(data.Items, Collection(Of MeasurementItemIdentifierTriple))
+            With data.Items
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseLengthProduct, Sensors.DLPChamber, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseLengthProductRate, Sensors.DLPChamber, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.CurrentRate, Sensors.mA, DeviceType))
@@ -149,7 +146,7 @@ Namespace CommonTypes.Profiles
 
             AddBasicDigitizerItems(data)
 
-            With DirectCast(data.Items, Collection(Of MeasurementItemIdentifierTriple))
+            With data.Items
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseLengthProduct, Sensors.DLPChamber, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseLengthProductRate, Sensors.DLPChamber, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseLengthProductPerPulse, Sensors.DLPChamber, DeviceType))
@@ -165,7 +162,7 @@ Namespace CommonTypes.Profiles
             Dim data = New ViewingProfileData(AutomaticProfileName, New Guid(AutomaticProfileGuid))
 
             AddBasicDigitizerItems(data)
-            With DirectCast(data.Items, Collection(Of MeasurementItemIdentifierTriple))
+            With data.Items
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseLengthProduct, Sensors.DLPChamber, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseLengthProductRate, Sensors.DLPChamber, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.Dose, Sensors.DoseDiode, DeviceType))
@@ -188,7 +185,7 @@ Namespace CommonTypes.Profiles
 
             AddBasicDigitizerItems(data)
 
-            With DirectCast(data.Items, Collection(Of MeasurementItemIdentifierTriple))
+            With data.Items
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseLengthProduct, Sensors.DLPChamber, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseLengthProductRate, Sensors.DLPChamber, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseLengthProductPerPulse, Sensors.DLPChamber, DeviceType))
@@ -228,7 +225,7 @@ Namespace CommonTypes.Profiles
             Dim data = New ViewingProfileData(AutomaticProfileName, New Guid(AutomaticProfileGuid))
 
             AddBasicDigitizerItems(data)
-            With DirectCast(data.Items, Collection(Of MeasurementItemIdentifierTriple))
+            With data.Items
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseLengthProduct, Sensors.DLPChamber, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseLengthProductRate, Sensors.DLPChamber, DeviceType))
                 ' Dose-area product and its rate come from the DAPCheckPlus sensor. The DLP items

@@ -20,10 +20,7 @@ Namespace CommonTypes.Profiles
             ' precede the sensor items added below. Each call builds a fresh ViewingProfileData,
             ' so no state is shared between profiles or between repeated calls.
             AddBasicDigitizerItems(data)
-            ' The cast assumes Items is a Collection(Of MeasurementItemIdentifierTriple) at run
-            ' time. Any other implementation throws InvalidCastException here, before any item is
-            ' added.
-            Dim items = CType(data.Items, Collection(Of MeasurementItemIdentifierTriple))
+            Dim items = data.Items
             items.Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseLengthProduct, Sensors.DLPChamber, DeviceType))
             items.Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseLengthProductRate, Sensors.DLPChamber, DeviceType))
             items.Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProduct, Sensors.DAPCheckPlus, DeviceType))
@@ -47,7 +44,7 @@ Namespace CommonTypes.Profiles
             Dim data As ViewingProfileData = New ViewingProfileData(AutomaticProfileName, New Guid(AutomaticProfileGuid))
             AddBasicDigitizerItems(data)
 
-            Dim items = CType(data.Items, Collection(Of MeasurementItemIdentifierTriple))
+            Dim items = data.Items
             items.Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProduct, Sensors.DAPCheckPlus, DeviceType))
             items.Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProductRate, Sensors.DAPCheckPlus, DeviceType))
             items.Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseLengthProduct, Sensors.DLPChamber, DeviceType))
@@ -66,7 +63,7 @@ Namespace CommonTypes.Profiles
             Dim profile_data As ViewingProfileData = New ViewingProfileData(AutomaticProfileName, New Guid(AutomaticProfileGuid))
             AddBasicDigitizerItems(profile_data)
 
-            Dim items = CType(profile_data.Items, Collection(Of MeasurementItemIdentifierTriple))
+            Dim items = profile_data.Items
             items.Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProduct, Sensors.DAPCheckPlus, DeviceType))
             items.Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProductRate, Sensors.DAPCheckPlus, DeviceType))
             items.Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseLengthProduct, Sensors.DLPChamber, DeviceType))
@@ -89,7 +86,7 @@ Namespace CommonTypes.Profiles
 
             AddBasicDigitizerItems(profile_data)
 
-            Dim items = CType(profile_data.Items, Collection(Of MeasurementItemIdentifierTriple))
+            Dim items = profile_data.Items
             items.Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseLengthProduct, Sensors.DLPChamber, DeviceType))
             items.Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseLengthProductRate, Sensors.DLPChamber, DeviceType))
             items.Add(New MeasurementItemIdentifierTriple(ItemTypes.Dose, Sensors.DoseDiode, DeviceType))
@@ -115,7 +112,7 @@ Namespace CommonTypes.Profiles
 
             AddBasicDigitizerItems(data)
 
-            Dim items = CType(data.Items, Collection(Of MeasurementItemIdentifierTriple))
+            Dim items = data.Items
             items.Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProduct, Sensors.DAPCheckPlus, DeviceType))
             items.Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProductRate, Sensors.DAPCheckPlus, DeviceType))
             items.Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseLengthProduct, Sensors.DLPChamber, DeviceType))
@@ -137,7 +134,7 @@ Namespace CommonTypes.Profiles
 
             AddBasicDigitizerItems(data)
 
-            Dim items = CType(data.Items, Collection(Of MeasurementItemIdentifierTriple))
+            Dim items = data.Items
             items.Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProduct, Sensors.DAPCheckPlus, DeviceType))
             items.Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProductRate, Sensors.DAPCheckPlus, DeviceType))
             items.Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseLengthProduct, Sensors.DLPChamber, DeviceType))
@@ -159,7 +156,7 @@ Namespace CommonTypes.Profiles
 
             AddBasicDigitizerItems(data)
 
-            Dim items = CType(data.Items, Collection(Of MeasurementItemIdentifierTriple))
+            Dim items = data.Items
             items.Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProduct, Sensors.DAPCheckPlus, DeviceType))
             items.Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProductRate, Sensors.DAPCheckPlus, DeviceType))
             items.Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseLengthProduct, Sensors.DLPChamber, DeviceType))
@@ -186,7 +183,7 @@ Namespace CommonTypes.Profiles
 
             AddBasicDigitizerItems(data)
 
-            Dim items = CType(data.Items, Collection(Of MeasurementItemIdentifierTriple))
+            Dim items = data.Items
             items.Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProduct, Sensors.DAPCheckPlus, DeviceType))
             items.Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProductRate, Sensors.DAPCheckPlus, DeviceType))
             items.Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseLengthProduct, Sensors.DLPChamber, DeviceType))
@@ -215,7 +212,7 @@ Namespace CommonTypes.Profiles
             Dim data As ViewingProfileData = New ViewingProfileData(AutomaticProfileName, New Guid(AutomaticProfileGuid))
             AddBasicDigitizerItems(data)
 
-            Dim items = CType(data.Items, Collection(Of MeasurementItemIdentifierTriple))
+            Dim items = data.Items
             items.Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProduct, Sensors.DAPCheckPlus, DeviceType))
             items.Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProductRate, Sensors.DAPCheckPlus, DeviceType))
             items.Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseLengthProduct, Sensors.DLPChamber, DeviceType))

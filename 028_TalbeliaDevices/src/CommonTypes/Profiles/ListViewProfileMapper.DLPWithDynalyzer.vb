@@ -19,10 +19,9 @@ Namespace CommonTypes.Profiles
             ' The items here are appended after them in the order written.
             AddBasicDigitizerItems(automaticProfile)
 
-            ' DirectCast throws InvalidCastException at run time if Items is not a Collection(Of
-            ' MeasurementItemIdentifierTriple) or a type derived from it. Each triple pairs a
-            ' reading with the sensor that supplies it and this mapper's DeviceType.
-            With DirectCast(automaticProfile.Items, Collection(Of MeasurementItemIdentifierTriple))
+            ' Each triple pairs a reading with the sensor that supplies it and this mapper's
+            ' DeviceType.
+            With automaticProfile.Items
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KVAverage, Sensors.Dynalyzer, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KiloVoltPeak, Sensors.Dynalyzer, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KVPPV, Sensors.Dynalyzer, DeviceType))
@@ -49,7 +48,7 @@ Namespace CommonTypes.Profiles
 
             AddBasicDigitizerItems(automaticProfile)
 
-            With DirectCast(automaticProfile.Items, Collection(Of MeasurementItemIdentifierTriple))
+            With automaticProfile.Items
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KVAverage, Sensors.Dynalyzer, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KiloVoltPeak, Sensors.Dynalyzer, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KVPPV, Sensors.Dynalyzer, DeviceType))
@@ -73,7 +72,7 @@ Namespace CommonTypes.Profiles
 
             AddBasicDigitizerItems(automaticProfile)
 
-            With DirectCast(automaticProfile.Items, Collection(Of MeasurementItemIdentifierTriple))
+            With automaticProfile.Items
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KVAverage, Sensors.Dynalyzer, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KiloVoltPeak, Sensors.Dynalyzer, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KVPPV, Sensors.Dynalyzer, DeviceType))
@@ -98,7 +97,7 @@ Namespace CommonTypes.Profiles
 
             AddBasicDigitizerItems(automaticProfile)
 
-            With DirectCast(automaticProfile.Items, Collection(Of MeasurementItemIdentifierTriple))
+            With automaticProfile.Items
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KVAverage, Sensors.Dynalyzer, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KiloVoltPeak, Sensors.Dynalyzer, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KVPPV, Sensors.Dynalyzer, DeviceType))
@@ -124,7 +123,7 @@ Namespace CommonTypes.Profiles
 
             AddBasicDigitizerItems(automaticProfile)
 
-            With DirectCast(automaticProfile.Items, Collection(Of MeasurementItemIdentifierTriple))
+            With automaticProfile.Items
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KVAverage, Sensors.Dynalyzer, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KiloVoltPeak, Sensors.Dynalyzer, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KVPPV, Sensors.Dynalyzer, DeviceType))
@@ -149,7 +148,7 @@ Namespace CommonTypes.Profiles
 
             AddBasicDigitizerItems(automaticProfile)
 
-            With DirectCast(automaticProfile.Items, Collection(Of MeasurementItemIdentifierTriple))
+            With automaticProfile.Items
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KVAverage, Sensors.Dynalyzer, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KiloVoltPeak, Sensors.Dynalyzer, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KVPPV, Sensors.Dynalyzer, DeviceType))
@@ -177,7 +176,7 @@ Namespace CommonTypes.Profiles
 
             AddBasicDigitizerItems(automaticProfile)
 
-            With DirectCast(automaticProfile.Items, Collection(Of MeasurementItemIdentifierTriple))
+            With automaticProfile.Items
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KVAverage, Sensors.Dynalyzer, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KiloVoltPeak, Sensors.Dynalyzer, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KVPPV, Sensors.Dynalyzer, DeviceType))
@@ -207,7 +206,7 @@ Namespace CommonTypes.Profiles
 
             AddBasicDigitizerItems(automaticProfile)
 
-            With DirectCast(automaticProfile.Items, Collection(Of MeasurementItemIdentifierTriple))
+            With automaticProfile.Items
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KVAverage, Sensors.Dynalyzer, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KiloVoltPeak, Sensors.Dynalyzer, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KVPPV, Sensors.Dynalyzer, DeviceType))

@@ -15,10 +15,8 @@ Namespace CommonTypes.Profiles
             ' This runs before the With block, so whatever it adds comes ahead of every item
             ' listed here in display order.
             AddBasicDigitizerItems(profileData)
-            ' Add order is display order. The cast requires Items to be a Collection(Of
-            ' MeasurementItemIdentifierTriple) at run time, otherwise it throws
-            ' InvalidCastException.
-            With CType(profileData.Items, Collection(Of MeasurementItemIdentifierTriple))
+            ' Add order is display order.
+            With profileData.Items
                 ' Each row is keyed by item type, sensor and device type together. The same item
                 ' type can therefore appear once per sensor, as Dose does for the ion chamber and
                 ' the diode.
@@ -55,7 +53,7 @@ Namespace CommonTypes.Profiles
 
             Dim profileData As New ViewingProfileData(AutomaticProfileName, New Guid(AutomaticProfileGuid))
             AddBasicDigitizerItems(profileData)
-            With CType(profileData.Items, Collection(Of MeasurementItemIdentifierTriple))
+            With profileData.Items
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProduct, Sensors.DAPCheckPlus, Me.DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProductRate, Sensors.DAPCheckPlus, Me.DeviceType))
 
@@ -89,7 +87,7 @@ Namespace CommonTypes.Profiles
         Protected Overrides Function ProfileForDapDDAndClampFluro() As ViewingProfile
             Dim profileData As New ViewingProfileData(AutomaticProfileName, New Guid(AutomaticProfileGuid))
             AddBasicDigitizerItems(profileData)
-            With CType(profileData.Items, Collection(Of MeasurementItemIdentifierTriple))
+            With profileData.Items
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProduct, Sensors.DAPChamber, Me.DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProductRate, Sensors.DAPChamber, Me.DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProductPerPulse, Sensors.DAPChamber, Me.DeviceType))
@@ -122,7 +120,7 @@ Namespace CommonTypes.Profiles
         Protected Overrides Function ProfileForDapDDAndDapCheckFluro() As ViewingProfile
             Dim profileData As New ViewingProfileData(AutomaticProfileName, New Guid(AutomaticProfileGuid))
             AddBasicDigitizerItems(profileData)
-            With CType(profileData.Items, Collection(Of MeasurementItemIdentifierTriple))
+            With profileData.Items
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProduct, Sensors.DAPCheckPlus, Me.DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(
                         ItemTypes.DoseAreaProductRate, Sensors.DAPCheckPlus, Me.DeviceType))
@@ -155,7 +153,7 @@ Namespace CommonTypes.Profiles
         Protected Overrides Function ProfileForDapClampAndDapCheckFluro() As ViewingProfile
             Dim profileData As New ViewingProfileData(AutomaticProfileName, New Guid(AutomaticProfileGuid))
             AddBasicDigitizerItems(profileData)
-            With CType(profileData.Items, Collection(Of MeasurementItemIdentifierTriple))
+            With profileData.Items
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProduct, Sensors.DAPCheckPlus, Me.DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(
                         ItemTypes.DoseAreaProductRate, Sensors.DAPCheckPlus, Me.DeviceType))
@@ -184,7 +182,7 @@ Namespace CommonTypes.Profiles
 
             Dim profileData As New ViewingProfileData(AutomaticProfileName, New Guid(AutomaticProfileGuid))
             AddBasicDigitizerItems(profileData)
-            With CType(profileData.Items, Collection(Of MeasurementItemIdentifierTriple))
+            With profileData.Items
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProduct, Sensors.DAPCheckPlus, Me.DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(
                         ItemTypes.DoseAreaProductRate, Sensors.DAPCheckPlus, Me.DeviceType))
@@ -216,7 +214,7 @@ Namespace CommonTypes.Profiles
 
             Dim profileData As New ViewingProfileData(AutomaticProfileName, New Guid(AutomaticProfileGuid))
             AddBasicDigitizerItems(profileData)
-            With CType(profileData.Items, Collection(Of MeasurementItemIdentifierTriple))
+            With profileData.Items
                 .Add(New MeasurementItemIdentifierTriple(
                         ItemTypes.DoseAreaProduct, Sensors.DAPCheckPlus, Me.DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(

@@ -21,10 +21,9 @@ Partial Public Class ListViewProfileMapper
 		' This call must come before the With block so the basic digitizer items lead the list and
 		' the readings below are appended after them.
 		AddBasicDigitizerItems(LProfile)
-		' The cast assumes Items is a Collection of triples. Any other list type throws
-		' InvalidCastException here. Items added below follow whatever AddBasicDigitizerItems
-		' already put in, in the order added.
-		With DirectCast(LProfile.Items, Collection(Of MeasurementItemIdentifierTriple))
+		' Items added below follow whatever AddBasicDigitizerItems already put in, in the order
+		' added.
+		With LProfile.Items
 			'Add KV Values
 			.Add(New MeasurementItemIdentifierTriple(ItemTypes.KVAverage, Sensors.Dynalyzer, DeviceType))
 			.Add(New MeasurementItemIdentifierTriple(ItemTypes.KiloVoltPeak, Sensors.Dynalyzer, DeviceType))
@@ -57,7 +56,7 @@ Partial Public Class ListViewProfileMapper
 	Protected Overrides Function ProfileForDapClampAndDynalyzerFluro() As ViewingProfile
 		Dim LProfile As New ViewingProfileData(AutomaticProfileName, New Guid(AutomaticProfileGuid))
 		AddBasicDigitizerItems(LProfile)
-		With DirectCast(LProfile.Items, Collection(Of MeasurementItemIdentifierTriple))
+		With LProfile.Items
 			'Add KV Values
 			.Add(New MeasurementItemIdentifierTriple(ItemTypes.KVAverage, Sensors.Dynalyzer, DeviceType))
 			.Add(New MeasurementItemIdentifierTriple(ItemTypes.KiloVoltPeak, Sensors.Dynalyzer, DeviceType))
@@ -89,7 +88,7 @@ Partial Public Class ListViewProfileMapper
 	Protected Overrides Function ProfileForICDDAndDynalyzer() As ViewingProfile
 		Dim LProfile As New ViewingProfileData(AutomaticProfileName, New Guid(AutomaticProfileGuid))
 		AddBasicDigitizerItems(LProfile)
-		With DirectCast(LProfile.Items, Collection(Of MeasurementItemIdentifierTriple))
+		With LProfile.Items
 			'Add KV Values
 			.Add(New MeasurementItemIdentifierTriple(ItemTypes.KVAverage, Sensors.Dynalyzer, DeviceType))
 			.Add(New MeasurementItemIdentifierTriple(ItemTypes.KiloVoltPeak, Sensors.Dynalyzer, DeviceType))
@@ -120,7 +119,7 @@ Partial Public Class ListViewProfileMapper
 	Protected Overrides Function ProfileForICDDAndDynalyzerFluro() As ViewingProfile
 		Dim LProfile As New ViewingProfileData(AutomaticProfileName, New Guid(AutomaticProfileGuid))
 		AddBasicDigitizerItems(LProfile)
-		With DirectCast(LProfile.Items, Collection(Of MeasurementItemIdentifierTriple))
+		With LProfile.Items
 			'Add KV Values
 			.Add(New MeasurementItemIdentifierTriple(ItemTypes.KVAverage, Sensors.Dynalyzer, DeviceType))
 			.Add(New MeasurementItemIdentifierTriple(ItemTypes.KiloVoltPeak, Sensors.Dynalyzer, DeviceType))
@@ -154,7 +153,7 @@ Partial Public Class ListViewProfileMapper
 	Protected Overrides Function ProfileForDapDDAndDynalyzer() As ViewingProfile
 		Dim LProfile As New ViewingProfileData(AutomaticProfileName, New Guid(AutomaticProfileGuid))
 		AddBasicDigitizerItems(LProfile)
-		With DirectCast(LProfile.Items, Collection(Of MeasurementItemIdentifierTriple))
+		With LProfile.Items
 			'Add KV Values
 			.Add(New MeasurementItemIdentifierTriple(ItemTypes.KVAverage, Sensors.Dynalyzer, DeviceType))
 			.Add(New MeasurementItemIdentifierTriple(ItemTypes.KiloVoltPeak, Sensors.Dynalyzer, DeviceType))
@@ -183,7 +182,7 @@ Partial Public Class ListViewProfileMapper
 	Protected Overrides Function ProfileForDapDDAndDynalyzerFluro() As ViewingProfile
 		Dim LProfile As New ViewingProfileData(AutomaticProfileName, New Guid(AutomaticProfileGuid))
 		AddBasicDigitizerItems(LProfile)
-		With DirectCast(LProfile.Items, Collection(Of MeasurementItemIdentifierTriple))
+		With LProfile.Items
 			'Add KV Values
 			.Add(New MeasurementItemIdentifierTriple(ItemTypes.KVAverage, Sensors.Dynalyzer, DeviceType))
 			.Add(New MeasurementItemIdentifierTriple(ItemTypes.KiloVoltPeak, Sensors.Dynalyzer, DeviceType))
@@ -215,7 +214,7 @@ Partial Public Class ListViewProfileMapper
 	Protected Overrides Function ProfileForICDDClampAndDynalyzer() As ViewingProfile
 		Dim LProfile As New ViewingProfileData(AutomaticProfileName, New Guid(AutomaticProfileGuid))
 		AddBasicDigitizerItems(LProfile)
-		With DirectCast(LProfile.Items, Collection(Of MeasurementItemIdentifierTriple))
+		With LProfile.Items
 			'Add KV Values
 			.Add(New MeasurementItemIdentifierTriple(ItemTypes.KVAverage, Sensors.Dynalyzer, DeviceType))
 			.Add(New MeasurementItemIdentifierTriple(ItemTypes.KiloVoltPeak, Sensors.Dynalyzer, DeviceType))

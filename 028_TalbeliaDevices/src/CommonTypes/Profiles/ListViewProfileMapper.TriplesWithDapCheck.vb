@@ -20,11 +20,9 @@ Namespace CommonTypes.Profiles
             ' after the block would put them at the end.
             AddBasicDigitizerItems(dat)
 
-            ' DirectCast throws InvalidCastException if Items is not a Collection(Of
-            ' MeasurementItemIdentifierTriple). Add appends, so these entries follow whatever
-            ' AddBasicDigitizerItems put in first. Collection(Of T) does not reject duplicates, so
-            ' re-adding a triple gives two entries.
-            With DirectCast(dat.Items, Collection(Of MeasurementItemIdentifierTriple))
+            ' Add appends, so these entries follow whatever AddBasicDigitizerItems put in first.
+            ' Collection(Of T) does not reject duplicates, so re-adding a triple gives two entries.
+            With dat.Items
                 ' The third part of every triple is this mapper's DeviceType, the same for every
                 ' entry in every profile.
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProduct, Sensors.DAPCheckPlus, DeviceType))
@@ -61,7 +59,7 @@ Namespace CommonTypes.Profiles
             Dim dat As New ViewingProfileData(AutomaticProfileName, New Guid(AutomaticProfileGuid))
             AddBasicDigitizerItems(dat)
 
-            With DirectCast(dat.Items, Collection(Of MeasurementItemIdentifierTriple))
+            With dat.Items
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProduct, Sensors.DAPCheckPlus, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProductRate, Sensors.DAPCheckPlus, DeviceType))
 
@@ -95,7 +93,7 @@ Namespace CommonTypes.Profiles
             Dim dat As New ViewingProfileData(AutomaticProfileName, New Guid(AutomaticProfileGuid))
             AddBasicDigitizerItems(dat)
 
-            With DirectCast(dat.Items, Collection(Of MeasurementItemIdentifierTriple))
+            With dat.Items
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProduct, Sensors.DAPCheckPlus, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProductRate, Sensors.DAPCheckPlus, DeviceType))
 
@@ -126,7 +124,7 @@ Namespace CommonTypes.Profiles
             Dim dat As New ViewingProfileData(AutomaticProfileName, New Guid(AutomaticProfileGuid))
             AddBasicDigitizerItems(dat)
 
-            With DirectCast(dat.Items, Collection(Of MeasurementItemIdentifierTriple))
+            With dat.Items
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProduct, Sensors.DAPCheckPlus, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProductRate, Sensors.DAPCheckPlus, DeviceType))
 
@@ -157,7 +155,7 @@ Namespace CommonTypes.Profiles
             Dim dat As New ViewingProfileData(AutomaticProfileName, New Guid(AutomaticProfileGuid))
             AddBasicDigitizerItems(dat)
 
-            With DirectCast(dat.Items, Collection(Of MeasurementItemIdentifierTriple))
+            With dat.Items
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProduct, Sensors.DAPCheckPlus, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProductRate, Sensors.DAPCheckPlus, DeviceType))
 
@@ -192,7 +190,7 @@ Namespace CommonTypes.Profiles
             Dim dat As New ViewingProfileData(AutomaticProfileName, New Guid(AutomaticProfileGuid))
             AddBasicDigitizerItems(dat)
 
-            With DirectCast(dat.Items, Collection(Of MeasurementItemIdentifierTriple))
+            With dat.Items
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProduct, Sensors.DAPCheckPlus, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProductRate, Sensors.DAPCheckPlus, DeviceType))
 
@@ -229,7 +227,7 @@ Namespace CommonTypes.Profiles
             Dim dat As New ViewingProfileData(AutomaticProfileName, New Guid(AutomaticProfileGuid))
             AddBasicDigitizerItems(dat)
 
-            With DirectCast(dat.Items, Collection(Of MeasurementItemIdentifierTriple))
+            With dat.Items
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProduct, Sensors.DAPCheckPlus, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProductRate, Sensors.DAPCheckPlus, DeviceType))
 
@@ -258,7 +256,7 @@ Namespace CommonTypes.Profiles
             Dim dat As New ViewingProfileData(AutomaticProfileName, New Guid(AutomaticProfileGuid))
             AddBasicDigitizerItems(dat)
 
-            With DirectCast(dat.Items, Collection(Of MeasurementItemIdentifierTriple))
+            With dat.Items
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProduct, Sensors.DAPCheckPlus, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProductRate, Sensors.DAPCheckPlus, DeviceType))
 

@@ -23,10 +23,8 @@ Namespace CommonTypes.Profiles
         ''' </summary>
         Protected Overrides Function ProfileForDLPDDClampAndDynalyzer() As ViewingProfile
             Dim data As New ViewingProfileData(AutomaticProfileName, New Guid(AutomaticProfileGuid))
-            ' DirectCast throws InvalidCastException if Items is not a Collection(Of
-            ' MeasurementItemIdentifierTriple). Items go in display order, so each Add fixes one
-            ' slot of the grid.
-            With DirectCast(data.Items, Collection(Of MeasurementItemIdentifierTriple))
+            ' Items go in display order, so each Add fixes one slot of the grid.
+            With data.Items
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KVAverage, Sensors.Dynalyzer, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KiloVoltPeak, Sensors.Dynalyzer, DeviceType))
                 ' Exposure time and pulse count are read from the Digitizer, not the Dynalyzer,
@@ -61,7 +59,7 @@ Namespace CommonTypes.Profiles
         ''' </summary>
         Protected Overrides Function ProfileForDLPDDClampAndDynalyzerFluro() As ViewingProfile
             Dim data As New ViewingProfileData(AutomaticProfileName, New Guid(AutomaticProfileGuid))
-            With DirectCast(data.Items, Collection(Of MeasurementItemIdentifierTriple))
+            With data.Items
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KVAverage, Sensors.Dynalyzer, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KiloVoltPeak, Sensors.Dynalyzer, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.Duration, Sensors.Digitizer, DeviceType))
@@ -94,7 +92,7 @@ Namespace CommonTypes.Profiles
         ''' </summary>
         Protected Overrides Function ProfileForAgmsDLPAndDynalyzer() As ViewingProfile
             Dim data As New ViewingProfileData(AutomaticProfileName, New Guid(AutomaticProfileGuid))
-            With DirectCast(data.Items, Collection(Of MeasurementItemIdentifierTriple))
+            With data.Items
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KVAverage, Sensors.Dynalyzer, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KiloVoltPeak, Sensors.Dynalyzer, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.Duration, Sensors.Digitizer, DeviceType))
@@ -125,7 +123,7 @@ Namespace CommonTypes.Profiles
         ''' </summary>
         Protected Overrides Function ProfileForAgmsDLPAndDynalyzerFluro() As ViewingProfile
             Dim data As New ViewingProfileData(AutomaticProfileName, New Guid(AutomaticProfileGuid))
-            With DirectCast(data.Items, Collection(Of MeasurementItemIdentifierTriple))
+            With data.Items
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KVAverage, Sensors.Dynalyzer, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KiloVoltPeak, Sensors.Dynalyzer, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.Duration, Sensors.Digitizer, DeviceType))
@@ -162,7 +160,7 @@ Namespace CommonTypes.Profiles
         ''' </summary>
         Protected Overrides Function ProfileForAgmsDLPAndDynalyzerMammo() As ViewingProfile
             Dim data As New ViewingProfileData(AutomaticProfileName, New Guid(AutomaticProfileGuid))
-            With DirectCast(data.Items, Collection(Of MeasurementItemIdentifierTriple))
+            With data.Items
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KVAverage, Sensors.Dynalyzer, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KiloVoltPeak, Sensors.Dynalyzer, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.Duration, Sensors.Digitizer, DeviceType))
@@ -198,7 +196,7 @@ Namespace CommonTypes.Profiles
         ''' </summary>
         Protected Overrides Function ProfileForAgmsDLPClampAndDynalyzer() As ViewingProfile
             Dim data As New ViewingProfileData(AutomaticProfileName, New Guid(AutomaticProfileGuid))
-            With DirectCast(data.Items, Collection(Of MeasurementItemIdentifierTriple))
+            With data.Items
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KVAverage, Sensors.Dynalyzer, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KiloVoltPeak, Sensors.Dynalyzer, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.Duration, Sensors.Digitizer, DeviceType))

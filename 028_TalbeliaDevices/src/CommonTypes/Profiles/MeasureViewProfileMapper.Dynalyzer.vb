@@ -15,9 +15,7 @@ Namespace CommonTypes.Profiles
         ''' </summary>
         Protected Overrides Function ProfileForAgmsDapDDAndClampMammo() As ViewingProfile
             Dim profileData As New ViewingProfileData(AutomaticProfileName, New Guid(AutomaticProfileGuid))
-            ' CType works only while Items is a Collection(Of MeasurementItemIdentifierTriple) at
-            ' run time; any other type makes this cast throw InvalidCastException.
-            With CType(profileData.Items, Collection(Of MeasurementItemIdentifierTriple))
+            With profileData.Items
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProduct, Sensors.DAPChamber, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProductRate, Sensors.DAPChamber, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.Duration, Sensors.Digitizer, DeviceType))
@@ -47,7 +45,7 @@ Namespace CommonTypes.Profiles
         ''' </summary>
         Protected Overrides Function ProfileForDynalyzer() As ViewingProfile
             Dim profileData As New ViewingProfileData(AutomaticProfileName, New Guid(AutomaticProfileGuid))
-            With CType(profileData.Items, Collection(Of MeasurementItemIdentifierTriple))
+            With profileData.Items
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KVAverage, Sensors.Dynalyzer, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KiloVoltPeak, Sensors.Dynalyzer, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.Duration, Sensors.Digitizer, DeviceType))
@@ -67,7 +65,7 @@ Namespace CommonTypes.Profiles
         ''' </summary>
         Protected Overrides Function ProfileForClampAndDynalyzer() As ViewingProfile
             Dim profileData As New ViewingProfileData(AutomaticProfileName, New Guid(AutomaticProfileGuid))
-            With CType(profileData.Items, Collection(Of MeasurementItemIdentifierTriple))
+            With profileData.Items
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KVAverage, Sensors.Dynalyzer, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KiloVoltPeak, Sensors.Dynalyzer, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.Duration, Sensors.Digitizer, DeviceType))
@@ -92,7 +90,7 @@ Namespace CommonTypes.Profiles
         ''' </summary>
         Protected Overrides Function ProfileForDDAndDynalyzer() As ViewingProfile
             Dim profileData As New ViewingProfileData(AutomaticProfileName, New Guid(AutomaticProfileGuid))
-            With CType(profileData.Items, Collection(Of MeasurementItemIdentifierTriple))
+            With profileData.Items
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KVAverage, Sensors.Dynalyzer, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KiloVoltPeak, Sensors.Dynalyzer, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.Duration, Sensors.Digitizer, DeviceType))
@@ -117,7 +115,7 @@ Namespace CommonTypes.Profiles
         ''' </summary>
         Protected Overrides Function ProfileForDDAndDynalyzerFluro() As ViewingProfile
             Dim profileData As New ViewingProfileData(AutomaticProfileName, New Guid(AutomaticProfileGuid))
-            With CType(profileData.Items, Collection(Of MeasurementItemIdentifierTriple))
+            With profileData.Items
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KVAverage, Sensors.Dynalyzer, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KiloVoltPeak, Sensors.Dynalyzer, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.Duration, Sensors.Digitizer, DeviceType))
@@ -147,7 +145,7 @@ Namespace CommonTypes.Profiles
         ''' </summary>
         Protected Overrides Function ProfileForDDClampAndDynalyzer() As ViewingProfile
             Dim profileData As New ViewingProfileData(AutomaticProfileName, New Guid(AutomaticProfileGuid))
-            With CType(profileData.Items, Collection(Of MeasurementItemIdentifierTriple))
+            With profileData.Items
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KVAverage, Sensors.Dynalyzer, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KiloVoltPeak, Sensors.Dynalyzer, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.Duration, Sensors.Digitizer, DeviceType))
@@ -179,7 +177,7 @@ Namespace CommonTypes.Profiles
         ''' </summary>
         Protected Overrides Function ProfileForDDClampAndDynalyzerFluro() As ViewingProfile
             Dim profileData As New ViewingProfileData(AutomaticProfileName, New Guid(AutomaticProfileGuid))
-            With CType(profileData.Items, Collection(Of MeasurementItemIdentifierTriple))
+            With profileData.Items
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KVAverage, Sensors.Dynalyzer, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KiloVoltPeak, Sensors.Dynalyzer, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.Duration, Sensors.Digitizer, DeviceType))
@@ -214,7 +212,7 @@ Namespace CommonTypes.Profiles
         ''' </summary>
         Protected Overrides Function ProfileForIcAndDynalyzer() As ViewingProfile
             Dim profileData As New ViewingProfileData(AutomaticProfileName, New Guid(AutomaticProfileGuid))
-            With CType(profileData.Items, Collection(Of MeasurementItemIdentifierTriple))
+            With profileData.Items
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KVAverage, Sensors.Dynalyzer, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KiloVoltPeak, Sensors.Dynalyzer, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.Duration, Sensors.Digitizer, DeviceType))

@@ -13,10 +13,9 @@ Namespace CommonTypes.Profiles
         ''' </summary>
         Protected Overrides Function ProfileForAgmsDDAndDapCheckFluro() As ViewingProfile
             Dim data = New ViewingProfileData(AutomaticProfileName, New Guid(AutomaticProfileGuid))
-            ' The cast exposes Add and throws InvalidCastException if Items is backed by any other
-            ' type. The triples carry no cell position, so the order of these Add calls is the
-            ' only thing that places each reading in the grid.
-            With DirectCast(data.Items, Collection(Of MeasurementItemIdentifierTriple))
+            ' The triples carry no cell position, so the order of these Add calls is the only
+            ' thing that places each reading in the grid.
+            With data.Items
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProduct, Sensors.DAPCheckPlus, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProductRate, Sensors.DAPCheckPlus, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.Duration, Sensors.Digitizer, DeviceType))
@@ -51,7 +50,7 @@ Namespace CommonTypes.Profiles
         ''' </summary>
         Protected Overrides Function ProfileForAgmsClampAndDapCheckFluro() As ViewingProfile
             Dim data = New ViewingProfileData(AutomaticProfileName, New Guid(AutomaticProfileGuid))
-            With DirectCast(data.Items, Collection(Of MeasurementItemIdentifierTriple))
+            With data.Items
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProduct, Sensors.DAPCheckPlus, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProductRate, Sensors.DAPCheckPlus, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.Duration, Sensors.Digitizer, DeviceType))
@@ -83,7 +82,7 @@ Namespace CommonTypes.Profiles
         ''' </summary>
         Protected Overrides Function ProfileForICDDAndClampFluro() As ViewingProfile
             Dim data = New ViewingProfileData(AutomaticProfileName, New Guid(AutomaticProfileGuid))
-            With DirectCast(data.Items, Collection(Of MeasurementItemIdentifierTriple))
+            With data.Items
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.Dose, Sensors.IonChamber, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseRate, Sensors.IonChamber, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.Duration, Sensors.Digitizer, DeviceType))
@@ -114,7 +113,7 @@ Namespace CommonTypes.Profiles
         ''' </summary>
         Protected Overrides Function ProfileForICDDAndDapCheckFluro() As ViewingProfile
             Dim data = New ViewingProfileData(AutomaticProfileName, New Guid(AutomaticProfileGuid))
-            With DirectCast(data.Items, Collection(Of MeasurementItemIdentifierTriple))
+            With data.Items
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProduct, Sensors.DAPCheckPlus, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProductRate, Sensors.DAPCheckPlus, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.Duration, Sensors.Digitizer, DeviceType))
@@ -142,7 +141,7 @@ Namespace CommonTypes.Profiles
         ''' </summary>
         Protected Overrides Function ProfileForICClampAndDapCheckFluro() As ViewingProfile
             Dim data = New ViewingProfileData(AutomaticProfileName, New Guid(AutomaticProfileGuid))
-            With DirectCast(data.Items, Collection(Of MeasurementItemIdentifierTriple))
+            With data.Items
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProduct, Sensors.DAPCheckPlus, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProductRate, Sensors.DAPCheckPlus, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.Duration, Sensors.Digitizer, DeviceType))
@@ -169,7 +168,7 @@ Namespace CommonTypes.Profiles
         ''' </summary>
         Protected Overrides Function ProfileForDapDDAndClampFluro() As ViewingProfile
             Dim data = New ViewingProfileData(AutomaticProfileName, New Guid(AutomaticProfileGuid))
-            With DirectCast(data.Items, Collection(Of MeasurementItemIdentifierTriple))
+            With data.Items
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProduct, Sensors.DAPChamber, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProductRate, Sensors.DAPChamber, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProductPerPulse, Sensors.DAPChamber, DeviceType))
@@ -196,7 +195,7 @@ Namespace CommonTypes.Profiles
         ''' </summary>
         Protected Overrides Function ProfileForDapDDAndDapCheckFluro() As ViewingProfile
             Dim data = New ViewingProfileData(AutomaticProfileName, New Guid(AutomaticProfileGuid))
-            With DirectCast(data.Items, Collection(Of MeasurementItemIdentifierTriple))
+            With data.Items
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProduct, Sensors.DAPCheckPlus, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProductRate, Sensors.DAPCheckPlus, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.Duration, Sensors.Digitizer, DeviceType))

@@ -14,10 +14,7 @@ Partial Public Class MeasureViewProfileMapper
     Protected Overrides Function ProfileForDapClampAndDapCheckFluro() As ViewingProfile
         Dim viewingProfileData As ViewingProfileData
         viewingProfileData = New ViewingProfileData(AutomaticProfileName, New Guid(AutomaticProfileGuid))
-        ' Items is cast so Add can be called on it. The cast succeeds only if the runtime object
-        ' is a Collection(Of MeasurementItemIdentifierTriple); otherwise it throws an
-        ' InvalidCastException.
-        With DirectCast(viewingProfileData.Items, Collection(Of MeasurementItemIdentifierTriple))
+        With viewingProfileData.Items
             ' All six profiles begin with the DAPCheckPlus dose-area product and rate, followed by
             ' the Digitizer duration.
             .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProduct, Sensors.DAPCheckPlus,
@@ -54,7 +51,7 @@ Partial Public Class MeasureViewProfileMapper
     Protected Overrides Function ProfileForDDClampAndDapCheckFluro() As ViewingProfile
         Dim viewingProfileData As ViewingProfileData
         viewingProfileData = New ViewingProfileData(AutomaticProfileName, New Guid(AutomaticProfileGuid))
-        With DirectCast(viewingProfileData.Items, Collection(Of MeasurementItemIdentifierTriple))
+        With viewingProfileData.Items
             .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProduct, Sensors.DAPCheckPlus,
                                                      DeviceType))
             .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProductRate, Sensors.DAPCheckPlus,
@@ -86,7 +83,7 @@ Partial Public Class MeasureViewProfileMapper
     Protected Overrides Function ProfileForAgmsICDDAndDapCheckFluro() As ViewingProfile
         Dim viewingProfileData As ViewingProfileData
         viewingProfileData = New ViewingProfileData(AutomaticProfileName, New Guid(AutomaticProfileGuid))
-        With DirectCast(viewingProfileData.Items, Collection(Of MeasurementItemIdentifierTriple))
+        With viewingProfileData.Items
             .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProduct, Sensors.DAPCheckPlus,
                                                      DeviceType))
             .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProductRate, Sensors.DAPCheckPlus,
@@ -121,7 +118,7 @@ Partial Public Class MeasureViewProfileMapper
     Protected Overrides Function ProfileForAgmsICClampAndDapCheckFluro() As ViewingProfile
         Dim viewingProfileData As ViewingProfileData
         viewingProfileData = New ViewingProfileData(AutomaticProfileName, New Guid(AutomaticProfileGuid))
-        With DirectCast(viewingProfileData.Items, Collection(Of MeasurementItemIdentifierTriple))
+        With viewingProfileData.Items
             .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProduct, Sensors.DAPCheckPlus,
                                                      DeviceType))
             .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProductRate, Sensors.DAPCheckPlus,
@@ -155,7 +152,7 @@ Partial Public Class MeasureViewProfileMapper
     Protected Overrides Function ProfileForAgmsDapDDAndDapCheckFluro() As ViewingProfile
         Dim viewingProfileData As ViewingProfileData
         viewingProfileData = New ViewingProfileData(AutomaticProfileName, New Guid(AutomaticProfileGuid))
-        With DirectCast(viewingProfileData.Items, Collection(Of MeasurementItemIdentifierTriple))
+        With viewingProfileData.Items
             .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProduct, Sensors.DAPCheckPlus,
                                                      DeviceType))
             .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProductRate, Sensors.DAPCheckPlus,
@@ -191,7 +188,7 @@ Partial Public Class MeasureViewProfileMapper
     Protected Overrides Function ProfileForAgmsDapClampAndDapCheckFluro() As ViewingProfile
         Dim viewingProfileData As ViewingProfileData
         viewingProfileData = New ViewingProfileData(AutomaticProfileName, New Guid(AutomaticProfileGuid))
-        With DirectCast(viewingProfileData.Items, Collection(Of MeasurementItemIdentifierTriple))
+        With viewingProfileData.Items
             .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProduct, Sensors.DAPCheckPlus,
                                                      DeviceType))
             .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProductRate, Sensors.DAPCheckPlus,

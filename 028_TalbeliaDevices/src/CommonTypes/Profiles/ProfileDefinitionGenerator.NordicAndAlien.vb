@@ -17,9 +17,7 @@ Namespace CommonTypes.Profiles
             ' The GUID is a fixed literal, so every call yields the same identifier. Keep it
             ' distinct from the other layouts' GUIDs.
             Dim definition As New ViewingProfileData("Nordic IC", New Guid("269F8A8D-4C0C-4E4F-8D11-14FBAB0E0B44"))
-            ' CType throws InvalidCastException at run time unless Items really is a Collection(Of
-            ' MeasurementItemIdentifierTriple) or a subclass of it.
-            With CType(definition.Items, Collection(Of MeasurementItemIdentifierTriple))
+            With definition.Items
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.Dose, Sensors.IonChamber, _deviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseRate, Sensors.IonChamber, _deviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.Duration, Sensors.Digitizer, _deviceType))
@@ -58,7 +56,7 @@ Namespace CommonTypes.Profiles
             ' Guid parsing ignores hex case, so this lower-case literal reads the same as
             ' upper-case.
             Dim definition As New ViewingProfileData("Nordic MS+IC", New Guid("01b0235f-78e1-4257-a517-6e6d1f91045a"))
-            With CType(definition.Items, Collection(Of MeasurementItemIdentifierTriple))
+            With definition.Items
                 ' This layout is the Nordic IC list shifted down one place by KVAverage. HVL fills
                 ' the slot that is Empty there, giving 30 entries in all.
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KVAverage, Sensors.Multi, _deviceType))
@@ -100,7 +98,7 @@ Namespace CommonTypes.Profiles
 
         Public Shared Function CreateAlienProfile() As ViewingProfile
             Dim definition As New ViewingProfileData("Alien Export", New Guid("06AC33FB-57B2-43E9-A3AE-C39AF85876D0"))
-            With CType(definition.Items, Collection(Of MeasurementItemIdentifierTriple))
+            With definition.Items
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.KVAverage, Sensors.Multi, _deviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.Dose, Sensors.Multi, _deviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseRate, Sensors.Multi, _deviceType))
