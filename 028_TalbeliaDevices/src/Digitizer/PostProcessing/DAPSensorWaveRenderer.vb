@@ -28,7 +28,7 @@ Namespace Digitizer.PostProcessing
       ' writes only its own slot, so no locking is needed.
       Parallel.For(_WaveStartIndex, _WaveStopIndex + 1, Sub(waveIndex As Long)
                                                           Dim waveForGraphIndex As Long = waveIndex - _WaveStartIndex
-                                                          waveForGraph(waveForGraphIndex) = CType(_WaveBuffer(waveIndex, localPageIndex), Single) / 60
+                                                          waveForGraph(waveForGraphIndex) = _WaveBuffer(waveIndex, localPageIndex) / 60
                                                         End Sub)
       Return waveForGraph
     End Function
