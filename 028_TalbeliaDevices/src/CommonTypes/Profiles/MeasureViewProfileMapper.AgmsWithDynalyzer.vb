@@ -39,7 +39,7 @@ Partial Public Class MeasureViewProfileMapper
             .Add(New MeasurementItemIdentifierTriple(ItemTypes.HVL, Sensors.Multi, DeviceType)) 'line 3, col 3
             .Add(New MeasurementItemIdentifierTriple(ItemTypes.KVAverage, Sensors.Multi, DeviceType)) 'line 4, col 1. added 10/10/13
             .Add(New MeasurementItemIdentifierTriple(ItemTypes.TotalPulseCount, Sensors.Digitizer, DeviceType)) 'line 4, col 2
-            .Add(New MeasurementItemIdentifierTriple(ItemTypes.Filtration, Sensors.Multi, DeviceType)) 'line 4, col 3. Changed from KVFiltration (7/10/13) for FW ticket 5
+            .Add(New MeasurementItemIdentifierTriple(ItemTypes.Filtration, Sensors.Multi, DeviceType)) 'line 4, col 3. Changed from KVFiltration (7/10/13)
 
         End With
 
@@ -77,7 +77,7 @@ Partial Public Class MeasureViewProfileMapper
             .Add(New MeasurementItemIdentifierTriple(ItemTypes.DosePerPulse, Sensors.Multi, DeviceType)) 'line 4, col 1
             .Add(New MeasurementItemIdentifierTriple(ItemTypes.KVAverage, Sensors.Multi, DeviceType)) 'line 4, col 1. added 10/10/13
             .Add(New MeasurementItemIdentifierTriple(ItemTypes.TotalPulseCount, Sensors.Digitizer, DeviceType)) 'line 4, col 2
-            .Add(New MeasurementItemIdentifierTriple(ItemTypes.Filtration, Sensors.Multi, DeviceType)) 'line 4, col 3. Changed from KVFiltration (7/10/13) for FW ticket 5
+            .Add(New MeasurementItemIdentifierTriple(ItemTypes.Filtration, Sensors.Multi, DeviceType)) 'line 4, col 3. Changed from KVFiltration (7/10/13)
             .Add(New MeasurementItemIdentifierTriple(ItemTypes.PulseRate, Sensors.Digitizer, DeviceType)) 'line 4, col 3
         End With
 
