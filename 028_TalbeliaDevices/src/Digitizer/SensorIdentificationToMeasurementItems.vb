@@ -89,13 +89,12 @@ Namespace Digitizer
         End Sub
 
         Private Sub ConvertSimpleSensor(sensorType As SensorType, info As SimpleNativeSensor)
-            Dim data = info
-            ' For simple sensors, data.Type is stored both as SensorID and as Type. No lab, report
+            ' For simple sensors, info.Type is stored both as SensorID and as Type. No lab, report
             ' or serial items are written for them.
-            SetResult(ItemTypes.SensorID, sensorType, data.Type)
-            SetResult(ItemTypes.Type, sensorType, data.Type)
+            SetResult(ItemTypes.SensorID, sensorType, info.Type)
+            SetResult(ItemTypes.Type, sensorType, info.Type)
             SetResult(ItemTypes.CalibrationDate, sensorType, info.CalDate)
-            SetResult(ItemTypes.Description, sensorType, data.Descriptions)
+            SetResult(ItemTypes.Description, sensorType, info.Descriptions)
         End Sub
 
         Private Sub ConvertDoseDiode()
@@ -107,14 +106,13 @@ Namespace Digitizer
         End Sub
 
         Private Sub ConvertSensor(sensorType As SensorType, info As ExtendedNativeSensor)
-            Dim data = info
             ' Extended sensors also record calibration lab, calibration report and serial number.
             ' SensorID comes from Id, not Type.
-            SetResult(ItemTypes.CalibrationDate, sensorType, data.CalDate)
-            SetResult(ItemTypes.CalibrationLab, sensorType, data.CalLab)
-            SetResult(ItemTypes.CalibrationReport, sensorType, data.CalReport)
-            SetResult(ItemTypes.SensorID, sensorType, data.Id)
-            SetResult(ItemTypes.Serial, sensorType, data.Serial)
+            SetResult(ItemTypes.CalibrationDate, sensorType, info.CalDate)
+            SetResult(ItemTypes.CalibrationLab, sensorType, info.CalLab)
+            SetResult(ItemTypes.CalibrationReport, sensorType, info.CalReport)
+            SetResult(ItemTypes.SensorID, sensorType, info.Id)
+            SetResult(ItemTypes.Serial, sensorType, info.Serial)
         End Sub
 
         Private Sub ConvertIonChamber()
