@@ -137,12 +137,12 @@ Public Class TriggerSettingsConfigurationLoader
 
     ''' <summary>
     ''' Any setting the file leaves out keeps these marker values: NaN, Integer.MinValue, or the
-    ''' cast enum values.
+    ''' Undefined source and level on the Spare channel.
     ''' </summary>
     Private Function CreateEmptyTriggerSettings() As TriggerSettings
-        Dim result As New TriggerSettings With {.TriggerSource = CType(-1, TriggerSource),
-                                                .TriggerChannel = CType(7, DigitizerInput),
-                                                .TriggerLevel = CType(-1, TriggerLevel),
+        Dim result As New TriggerSettings With {.TriggerSource = TriggerSource.Undefined,
+                                                .TriggerChannel = DigitizerInput.Spare,
+                                                .TriggerLevel = TriggerLevel.Undefined,
                                                 .StartThreshold = Double.NaN,
                                                 .StopThreshold = Double.NaN,
                                                 .StartTimeFilterSamples = Integer.MinValue,
