@@ -37,7 +37,7 @@ Namespace YukonAdapters
         Private Shared Function Convert(data As YukonDataDictionary) As YukonTriggerMode
             ' The enum's zero value is the fallback for empty data, a missing DgTriggerMode entry,
             ' or text that does not parse.
-            Dim triggerMode As YukonTriggerMode = CType(0, YukonTriggerMode)
+            Dim triggerMode As YukonTriggerMode = YukonTriggerMode.Automatic
 
             If 0 = data.Count Then
                 Return triggerMode
@@ -51,7 +51,7 @@ Namespace YukonAdapters
             ' TryParse also accepts numeric text, such as "7", and returns that value even if no
             ' member is defined for it.
             If Not [Enum].TryParse(Of YukonTriggerMode)(CStr(resultOut(DgTriggerModeIdentifier).Result), triggerMode) Then
-                triggerMode = CType(0, YukonTriggerMode)
+                triggerMode = YukonTriggerMode.Automatic
             End If
             Return triggerMode
         End Function

@@ -38,7 +38,7 @@ Namespace ViewModels.AppMenu
         ''' Until the first YukonStateChangedMessage arrives, Apply and AreSettingsEnabled are
         ''' decided by whatever the state map gives for this initial value.
         ''' </summary>
-        Private _lastState As YukonState = CType(0, YukonState)
+        Private _lastState As YukonState = YukonState.Offline
 
 
         ''' <summary>
@@ -500,7 +500,7 @@ Namespace ViewModels.AppMenu
         ''' OnCalibrationsChangedMessage handles.
         ''' </summary>
         Private Sub OnSettingsChangedMessage(msg As YukonSettingsChangedMessage)
-            _log.Log(CType(600000, LogLevel), "Enter")
+            _log.Log(LogLevel.Trace, "Enter")
             _lastUpdatedSettings = msg.Content
 
             ' While pinned, the latest device data is still stored above. The next RebuildAll,
@@ -527,7 +527,7 @@ Namespace ViewModels.AppMenu
         ''' is refreshed to point at the new instance.
         ''' </summary>
         Private Sub OnCalibrationsChangedMessage(msg As YukonCalibrationsChangedMessage)
-            _log.Log(CType(600000, LogLevel), "Enter")
+            _log.Log(LogLevel.Trace, "Enter")
             _lastUpdatedCalibrations = msg.Calibrations.ToList()
             _lastUpdatedSelectedCalibration = msg.SelectedCalibration
 

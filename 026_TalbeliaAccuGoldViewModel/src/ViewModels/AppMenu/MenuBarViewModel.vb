@@ -148,7 +148,7 @@ Public Class MenuBarViewModel
     ''' Until the first YukonStateChangedMessage arrives, AreSettingsEnabled depends on how state 0
     ''' is mapped.
     ''' </summary>
-    Private _lastState As YukonState = 0
+    Private _lastState As YukonState = YukonState.Offline
 
     Private _lastSettings As IReadOnlyList(Of YukonSetting)
 

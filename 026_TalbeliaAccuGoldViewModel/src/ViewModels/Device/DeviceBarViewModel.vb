@@ -277,7 +277,7 @@ Namespace ViewModels.Device
         End Sub
 
         Private Sub OnConnect()
-            _log.Log(CType(600000, LogLevel), "Enter")
+            _log.Log(LogLevel.Trace, "Enter")
             ' The connection starts only inside the callback of this message. If no recipient
             ' invokes it, nothing connects and no error is raised.
             MessengerInstance.Send(New GetTrialModeMessage(Sub(trialMode) StartConnection(trialMode)))

@@ -40,7 +40,7 @@ Public Class DoseScalingSettingsEntry
 
     Private Sub SetDoseScalingToNone()
         ' Scaling.None passes the zero MetricPrefix value through the same fixed-prefix path.
-        SetDoseScaling(CType(0, MetricPrefix))
+        SetDoseScaling(MetricPrefix.None)
         MessengerInstance.Send(New Messages.UnitFormatChangedMessage)
         If SettingsWrapper.SelectedScaling = Scaling.None Then Exit Sub
 
