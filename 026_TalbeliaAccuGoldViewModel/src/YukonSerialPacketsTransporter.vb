@@ -102,12 +102,12 @@ Public Class YukonSerialPacketsTransporter
     Private Sub TrySendPacket(text As String)
         Dim length As Integer = text.Length
         ' For example, "HELLO" gives the prefix "000005" and 11 bytes in total.
-        Dim totalLength As Integer = 6 + length 'prefix and payload length
+        Dim totalLength As Integer = PrefixSize + length 'prefix and payload length
         Dim data As Byte() = New Byte(totalLength - 1) {}
         Dim prefix As String = length.ToString("X6", CultureInfo.InvariantCulture)
         'put prefix, than payload into array
-        Array.Copy(System.Text.Encoding.ASCII.GetBytes(prefix), 0, data, 0, 6)
-        Array.Copy(System.Text.Encoding.ASCII.GetBytes(text), 0, data, 6, length)
+        Array.Copy(System.Text.Encoding.ASCII.GetBytes(prefix), 0, data, 0, PrefixSize)
+        Array.Copy(System.Text.Encoding.ASCII.GetBytes(text), 0, data, PrefixSize, length)
         _stream.Write(data, 0, totalLength)
         ' Each send keeps the caller waiting 500 ms after the write.
         Thread.Sleep(500)
@@ -127,7 +127,7 @@ Public Class YukonSerialPacketsTransporter
     End Function
 
     Private Function ReadPrefix() As String
-        Dim readBuffer = TryReadNumberOfBytes(6)
+        Dim readBuffer = TryReadNumberOfBytes(PrefixSize)
         Return System.Text.Encoding.ASCII.GetString(readBuffer)
     End Function
 
