@@ -336,7 +336,7 @@ Namespace ViewModels.AppMenu
             If selected Is Nothing Then Return False
             ' Data is compared by reference, so a case counts as selected only if its Data is the
             ' same instance as the selected value's Data.
-            Return CBool(selected.Data Is item.Data)
+            Return selected.Data Is item.Data
         End Function
 
         Private Shared Function CanChangeSettings(state As YukonState) As Boolean

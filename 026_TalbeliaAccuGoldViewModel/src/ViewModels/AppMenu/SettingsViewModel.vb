@@ -145,7 +145,7 @@ Namespace ViewModels.AppMenu
 				' SendChangeDisplayLanguageMessage reads _selectedLanguage rather than value.
 				[Set](NameOf(SelectedLanguage), _selectedLanguage, value)
 				SendChangeDisplayLanguageMessage()
-				Telemetry.Current.TrackEvent("App Setting Changed", "DisplayLanguage", CStr(value.LanguageCode))
+				Telemetry.Current.TrackEvent("App Setting Changed", "DisplayLanguage", value.LanguageCode)
 			End Set
 		End Property
 		Private ReadOnly _UnitSettings As New ObservableCollection(Of SettingsEntry)

@@ -66,7 +66,7 @@ Namespace ViewModels.ReanalyzeWizard
         ''' item or a non-boolean result gives False.
         ''' </summary>
         Private Function MeasurementContainsChildren() As Boolean
-            Dim hasProfileRoi = TryCast(_resultMeasurement.MeasurementItemCollection.Items(Definitions.ItemTypes.HasProfileRoi).FirstOrDefault(), MeasurementItem)
+            Dim hasProfileRoi = _resultMeasurement.MeasurementItemCollection.Items(Definitions.ItemTypes.HasProfileRoi).FirstOrDefault()
             If (hasProfileRoi Is Nothing) Then
                 Return False
             End If

@@ -148,7 +148,7 @@ Public Class KlondikeSettingsViewModel
         If IsFullResolutionWaveAutoDownloadSetting(setting) Then
             ' Expects a ValueOfBoolean; any other value type makes CType throw. The local
             ' preference is stored before the request is sent.
-            Dim isAutoWaveDownloadEnabled As Boolean = CBool(CType(value, ValueOfBoolean).Data)
+            Dim isAutoWaveDownloadEnabled As Boolean = CType(value, ValueOfBoolean).Data
             _log.Log(LogLevel.Info, "Auto wave download enabled setting changed to {0}", isAutoWaveDownloadEnabled)
             _appSettings.IsAutoWaveDownloadEnabled = isAutoWaveDownloadEnabled
         End If

@@ -202,7 +202,7 @@ Public Class BandwidthFilterViewModel
 
     Private Function GetBandwidthFilterHertz() As Integer
         ' The item's Result must be a ValueOfInteger, or the cast fails.
-        Return CType(CType(_measurement.MeasurementItemCollection(BandwidthFilterTriple).Result, ValueOfInteger).Data, Integer)
+        Return CType(_measurement.MeasurementItemCollection(BandwidthFilterTriple).Result, ValueOfInteger).Data
     End Function
 
     Private Sub ResetFilterSetting()

@@ -14,8 +14,8 @@ Namespace ViewModels.MeasurementViewModels.Wave
             Dim postInterval = TryCast(_measurement?.MeasurementItemCollection?.Items(ItemTypes.PostMainSignalInterval)?.FirstOrDefault()?.Result, ValueOfTimeInterval)
             If preInterval Is Nothing OrElse postInterval Is Nothing Then Return CalculateFullWaveViewport()
 
-            Dim min As Double = CType(preInterval.Data, TimeIntervalData).EndTime
-            Dim max As Double = CType(postInterval.Data, TimeIntervalData).StartTime
+            Dim min As Double = preInterval.Data.EndTime
+            Dim max As Double = postInterval.Data.StartTime
             Dim margin As Double = 0.1 * (max - min)
 
             Return New Range(Of Double)(min - margin, max + margin)
