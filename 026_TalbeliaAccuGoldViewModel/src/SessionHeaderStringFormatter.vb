@@ -25,7 +25,7 @@ Public Class SessionHeaderStringFormatter
         Dim result As New List(Of Object)
 
         For Each triple In triples
-            result.Add(CType(triple.ItemType, AbstractType).LabelResource.Label)
+            result.Add(triple.ItemType.LabelResource.Label)
             'The TextItem class has returns usually an Empty unit, but may sometimes, in History View, give a unit if an exceptional value (eg "cal" or ">"+scaling factor) was seen (so as to decode the little Real field it uses to store measurement on DAC), hence the test.
             If (IsUnitColumnAvailable(triple.ItemType)) Then
                 ' Blank cell that keeps this row aligned with the unit column.
@@ -42,7 +42,7 @@ Public Class SessionHeaderStringFormatter
         Dim result As New List(Of Object)
 
         For Each triple In triples
-            result.Add(CType(triple.SensorType, AbstractType).LabelResource.LabelShort)
+            result.Add(triple.SensorType.LabelResource.LabelShort)
             'The TextItem class has returns usually an Empty unit, but may sometimes, in History View, give a unit if an exceptional value (eg "cal" or ">"+scaling factor) was seen (so as to decode the little Real field it uses to store measurement on DAC), hence the test.
             If (IsUnitColumnAvailable(triple.ItemType)) Then
                 result.Add("")

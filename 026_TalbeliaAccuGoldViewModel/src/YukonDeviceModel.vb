@@ -513,13 +513,11 @@ Public Class YukonDeviceModel
 
     Private Sub DisposeYukonClient()
         If _rawReplayYukonClientDecorator IsNot Nothing Then
-            ' The field types are interfaces that don't expose Dispose, hence the cast. CType
-            ' raises InvalidCastException if an implementation is not IDisposable.
-            CType(_rawReplayYukonClientDecorator, IDisposable).Dispose()
+            _rawReplayYukonClientDecorator.Dispose()
             _rawReplayYukonClientDecorator = Nothing
         End If
         If _measurementStartYukonClientDecorator IsNot Nothing Then
-            CType(_measurementStartYukonClientDecorator, IDisposable).Dispose()
+            _measurementStartYukonClientDecorator.Dispose()
             _measurementStartYukonClientDecorator = Nothing
         End If
         ' These references are only cleared. The client and sequence factory are not disposed

@@ -45,7 +45,7 @@ Public Class AsyncRelayCommand
                 Await Task.Run(_action)
             End If
         Catch ex As Exception
-            CType(Log, Obdedex.LogWrapper.Base.Logger).Warn("Could not execute command.", ex)
+            Log.Warn("Could not execute command.", ex)
         Finally
             ' Runs on every exit path, so the command is re-enabled after a failure too.
             _updateInProgress = False

@@ -93,8 +93,8 @@ Public Class RawReplayModeEnabledYukonClientDecorator
     ''' </summary>
     Private Protected Shared Function MergeYukonDataDictionary(item1 As YukonDataDictionary, item2 As YukonDataDictionary) As YukonDataDictionary
         Dim settingsToApply = New YukonDataDictionary()
-        item1.ToList().ForEach(Sub(x) CType(settingsToApply, Dictionary(Of String, Object)).Add(x.Key, x.Value))
-        item2.ToList().ForEach(Sub(x) CType(settingsToApply, Dictionary(Of String, Object)).Add(x.Key, x.Value))
+        item1.ToList().ForEach(Sub(x) settingsToApply.Add(x.Key, x.Value))
+        item2.ToList().ForEach(Sub(x) settingsToApply.Add(x.Key, x.Value))
         Return settingsToApply
     End Function
 

@@ -56,15 +56,15 @@ Namespace Helpers.Tracking
                 Dim typename As String = String.Format(CultureInfo.InvariantCulture, "{0}", sensorType.LabelResource.Identifier)
                 ' The cast throws InvalidCastException if the tracker does not implement
                 ' IHaveAFeatureTracker.
-                CType(_tracker, IHaveAFeatureTracker).FeatureTracker().RegisterFeature("MeasuringSensor", typename)
+                _tracker.FeatureTracker().RegisterFeature("MeasuringSensor", typename)
             Next
-            CType(_tracker, IHaveAFeatureTracker).FeatureTracker().RegisterFeature("Measuring", "MeasurementDone")
+            _tracker.FeatureTracker().RegisterFeature("Measuring", "MeasurementDone")
         End Sub
 
         Private Sub OnCurrentMeasurementRenewed(message As CurrentMeasurementRenewed)
             ' Marked on every renewal, before the measurement has finished and even when the
             ' content is Nothing.
-            CType(_tracker, IHaveAFeatureTracker).FeatureTracker().SetFeatureUsed("Measuring", "MeasurementDone")
+            _tracker.FeatureTracker().SetFeatureUsed("Measuring", "MeasurementDone")
 
             SetCurrentMeasurement(message)
             HandleCurrentMeasurement()
@@ -149,7 +149,7 @@ Namespace Helpers.Tracking
             ' InitializeFeatureTracking. Other sensors are only logged.
             If RealSensors.Contains(sensorType) Then
                 Dim typename As String = String.Format(CultureInfo.InvariantCulture, "{0}", sensorType.LabelResource.Identifier)
-                CType(_tracker, IHaveAFeatureTracker).FeatureTracker().SetFeatureUsed("MeasuringSensor", typename)
+                _tracker.FeatureTracker().SetFeatureUsed("MeasuringSensor", typename)
                 Log.Trace("Tracked sensor: {0}", sensorType)
             Else
                 Log.Trace("Tried to track 'unreal' sensor: {0}", sensorType)

@@ -375,7 +375,7 @@ Public Class ReanalyzeWizardChangeSettingsStep
         If TypeOf value Is ValueOfSensorType Then
             Dim sensorTypeValue As ValueOfSensorType = CType(value, ValueOfSensorType)
 
-            Return DirectCast(sensorTypeValue.Data, AbstractType).LabelResource
+            Return sensorTypeValue.Data.LabelResource
         ElseIf TypeOf value Is ValueOfBoolean Then
             Dim booleanValue As ValueOfBoolean = CType(value, ValueOfBoolean)
             Dim labelResourceManager As FixedLabelResourceManager = New FixedLabelResourceManager

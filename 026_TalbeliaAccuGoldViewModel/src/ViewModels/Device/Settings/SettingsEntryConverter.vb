@@ -42,7 +42,7 @@ Namespace ViewModels.Device.Settings
         Friend Shared Function GetLabelResource(value As ValueBase) As LabelResource
             If TypeOf value Is Values.ValueOfSensorType Then
                 ' Sensor types bring their own label resource.
-                Return CType(CType(value, Values.ValueOfSensorType).Data, AbstractType).LabelResource
+                Return CType(value, Values.ValueOfSensorType).Data.LabelResource
             ElseIf TypeOf value Is ValueOfBoolean Then
                 Dim boolValue = CType(value, ValueOfBoolean)
                 Dim labelManager = New FixedLabelResourceManager()
