@@ -190,8 +190,8 @@ Public Class MeasurementRecorderAdapter
 
       ' A wave translator is only created when at least one wave result exists.
       If updatedWaveResults.Count > 0 Then
-        Dim transalot = _measurementWaveResultTranslatorFactory.Create(_currentMeasurement)
-        transalot.UpdateWaveResults(updatedDrcResults, updatedWaveResults)
+        Dim translator = _measurementWaveResultTranslatorFactory.Create(_currentMeasurement)
+        translator.UpdateWaveResults(updatedDrcResults, updatedWaveResults)
       End If
     End If
   End Sub

@@ -204,8 +204,8 @@ Public Class UpdateChecker
         ' update check is not running anymore
         UpdateCheckIsRunning = False
         ' check version
-        Dim me1 As Version = Reflection.Assembly.GetExecutingAssembly().GetName().Version
-        If _updater.IsNewerVersionAvailable(me1) Then
+        Dim runningVersion As Version = Reflection.Assembly.GetExecutingAssembly().GetName().Version
+        If _updater.IsNewerVersionAvailable(runningVersion) Then
             ' ApplicationIsUpToDate stays false on this path. This class sets both flags only to
             ' true, never back to false.
             UpdateNewerVersionIsAvailable = True

@@ -16,11 +16,11 @@ Public Class FilesFromDirectoryProvider
         Return New FilePathsList(GetFilesFromDirectory("*.agp", dirPath, fileSystem)).WhereFilesExists(fileSystem).ToFileItems(fileSystem)
     End Function
 
-    Private Function GetFilesFromDirectory(v As String, folderPath As String, fileSystem As IFileSystem) As IEnumerable(Of String)
+    Private Function GetFilesFromDirectory(searchPattern As String, folderPath As String, fileSystem As IFileSystem) As IEnumerable(Of String)
         Dim presetFilesFromDirectory As IEnumerable(Of String) = Enumerable.Empty(Of String)()
 
         If fileSystem.Directory.Exists(folderPath) Then
-            presetFilesFromDirectory = fileSystem.Directory.EnumerateFiles(folderPath, v)
+            presetFilesFromDirectory = fileSystem.Directory.EnumerateFiles(folderPath, searchPattern)
         End If
 
         Return presetFilesFromDirectory

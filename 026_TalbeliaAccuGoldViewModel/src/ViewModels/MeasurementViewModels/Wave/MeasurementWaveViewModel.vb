@@ -407,14 +407,14 @@ Namespace ViewModels.MeasurementViewModels.Wave
 		Private Sub SetWaveValues(time As Double)
 			If RenderedWaves Is Nothing Then Return
 
-			Dim mesuritems = New List(Of MeasurementItemAndColor)()
+			Dim itemsAndColors = New List(Of MeasurementItemAndColor)()
 			Dim allValuesAtCurrentTime = RenderedWaves.GetValuesByTime(time)
 
 			For Each renderedItem In RenderedWaves.Items
-				AddItemAndColor(renderedItem, allValuesAtCurrentTime, mesuritems)
+				AddItemAndColor(renderedItem, allValuesAtCurrentTime, itemsAndColors)
 			Next
 
-			SetWaveValuesForCurrentXPosition(mesuritems)
+			SetWaveValuesForCurrentXPosition(itemsAndColors)
 		End Sub
 
 		Private Shared Sub AddItemAndColor(currentItem As IGraphRenderable, waveValues As MeasurementItemCollection, collection As List(Of MeasurementItemAndColor))
