@@ -594,8 +594,7 @@ Partial Public Class ViewModelLocator
         ' Waits synchronously for the scan. An empty result gives Nothing, so the caller moves
         ' on to the host name lookup.
         Dim addresses = deviceScanner.ScanAsync().GetAwaiter().GetResult()
-        Dim foundIp = addresses.ElementAtOrDefault(0)
-        Return foundIp
+        Return addresses.ElementAtOrDefault(0)
     End Function
 
     Private Function GetIpByHost(hostName As String) As IPAddress
@@ -603,8 +602,7 @@ Partial Public Class ViewModelLocator
             ' Any resolution error becomes Nothing. The first listed address is used,
             ' whichever address family the resolver puts first.
             Dim addresses = Dns.GetHostEntry(hostName).AddressList
-            Dim foundIp = addresses.FirstOrDefault()
-            Return foundIp
+            Return addresses.FirstOrDefault()
         Catch ex As Exception
             Return Nothing
         End Try

@@ -92,9 +92,7 @@ Public Class MeasurementToSensorInfoDialogItems
     ''' <returns>CCollection of all SensorInfoDialogItems for a certain sensor.</returns>
     Private Shared Function FilterAndConvertByGroup(measurement As SingleMeasurement, sensorType As SensorType, itemTypes As List(Of ItemType)) As IEnumerable(Of SensorInfoDialogItem)
         Dim filteredItems = FilterByInclusion(measurement, sensorType, itemTypes)
-        Dim infoDialogItems = ConvertToInfoItem(filteredItems)
-
-        Return infoDialogItems
+        Return ConvertToInfoItem(filteredItems)
     End Function
 
     ''' <summary>

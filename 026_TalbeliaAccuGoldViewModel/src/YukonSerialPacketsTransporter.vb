@@ -122,8 +122,7 @@ Public Class YukonSerialPacketsTransporter
         ' closes the port.
         Dim prefix = ReadPrefix()
         Dim payloadLength = TryToParseAndCheckPayloadLength(prefix)
-        Dim payload = ReadPayload(payloadLength)
-        Return payload
+        Return ReadPayload(payloadLength)
     End Function
 
     Private Function ReadPrefix() As String

@@ -87,8 +87,7 @@ Namespace YukonAdapters
             Dim measWaveTranslator As MeasurementWaveResultTranslatorBase = New MeasurementFullWaveResultTranslator(totalMeas)
             measWaveTranslator.UpdateWaveResults(metaResultItems, waveRawResultItems)
 
-            Dim measuredItems As MeasurementItemCollection = totalMeas.MeasurementItemCollection
-            Return measuredItems
+            Return totalMeas.MeasurementItemCollection
         End Function
 
         Private Sub OnFullResolutionWaveMissing(sender As Object, e As FullResolutionWaveMissingEventArgs)

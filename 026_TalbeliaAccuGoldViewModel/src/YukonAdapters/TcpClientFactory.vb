@@ -133,8 +133,7 @@ Namespace YukonAdapters
             Try
                 ' TcpClient.GetStream throws InvalidOperationException when not connected, and
                 ' that exception passes through unwrapped.
-                Dim stream As IO.Stream = _tcpClient.GetStream()
-                Return stream
+                Return _tcpClient.GetStream()
             Catch e As SocketException
                 Throw New WrappedSocketException(e.Message, e.ErrorCode, e)
             Catch e As IO.IOException

@@ -116,8 +116,7 @@ Namespace Helpers.Session
         End Sub
 
         Private Function RestoreMeasurements() As IEnumerable(Of SingleMeasurement)
-            Dim restoredMeasurements = BackupAutoSaver.GetAndAppendOldMeasurementsToSession()
-            Return restoredMeasurements
+            Return BackupAutoSaver.GetAndAppendOldMeasurementsToSession()
         End Function
 
         Private Sub DeleteFilesInBackupDirectory()

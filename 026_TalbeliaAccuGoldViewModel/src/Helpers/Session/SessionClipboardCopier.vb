@@ -44,8 +44,7 @@ Public NotInheritable Class SessionClipboardCopier
         ' using the same culture.
         Dim culture = Threading.Thread.CurrentThread.CurrentCulture 'in the Clipboard we place numbers with the requested culture/userculture
         Dim seperator = vbTab
-        Dim exportText As String = ConvertTableToString(table.Convert(True, culture), seperator)
-        Return exportText
+        Return ConvertTableToString(table.Convert(True, culture), seperator)
     End Function
 
     Private Shared Sub ClipboardExport(text As String)

@@ -37,8 +37,7 @@ Public NotInheritable Class SessionImporter
         If result Is Nothing OrElse result = False Then
             Throw New OperationCanceledException
         End If
-        Dim fileName = ofd.FileName
-        Return fileName
+        Return ofd.FileName
     End Function
 
     Private Shared Function ImportSessionIntoCurrentSession(oldSession As MeasurementSession, importSession As MeasurementSession) As MeasurementSession

@@ -124,13 +124,11 @@ Namespace Helpers.Session
             ' Only an exact MeasurementSessionException whose direct inner exception is exactly
             ' OutOfMemoryException matches; subclasses and deeper nesting fall through to the
             ' generic message.
-            Dim result = exception.[GetType]() Is GetType(MeasurementSessionException) AndAlso exception.InnerException IsNot Nothing AndAlso exception.InnerException.GetType() Is GetType(OutOfMemoryException)
-            Return result
+            Return exception.[GetType]() Is GetType(MeasurementSessionException) AndAlso exception.InnerException IsNot Nothing AndAlso exception.InnerException.GetType() Is GetType(OutOfMemoryException)
         End Function
 
         Private Shared Function IsRawDataNotFoundException(exception As Exception) As Boolean
-            Dim result = exception.[GetType]() Is GetType(MeasurementSessionException) AndAlso exception.InnerException IsNot Nothing AndAlso exception.InnerException.GetType() Is GetType(RawDataNotFoundException)
-            Return result
+            Return exception.[GetType]() Is GetType(MeasurementSessionException) AndAlso exception.InnerException IsNot Nothing AndAlso exception.InnerException.GetType() Is GetType(RawDataNotFoundException)
         End Function
 
         Private Shared Sub ShowSaveFailedWithOutOfMemory()
@@ -239,8 +237,7 @@ Namespace Helpers.Session
 
         Public Shared Async Function SaveSessionOrCancelAsync(session As MeasurementSession) As Task(Of Boolean)
             ' This overload always uses the real file system.
-            Dim success As Boolean = Await SaveSessionOrCancelAsync(New FileSystem, session)
-            Return success
+            Return Await SaveSessionOrCancelAsync(New FileSystem, session)
         End Function
 
         Public Shared Async Function SaveSessionOrCancelAsync(fileSystem As IFileSystem, session As MeasurementSession) As Task(Of Boolean)
@@ -255,8 +252,7 @@ Namespace Helpers.Session
         End Function
 
         Public Shared Async Function SaveSessionAsOrCancelAsync(session As MeasurementSession, Optional targetFileName As String = "") As Task(Of Boolean)
-            Dim successful As Boolean = Await SaveSessionAsOrCancelAsync(New FileSystem, session, targetFileName)
-            Return successful
+            Return Await SaveSessionAsOrCancelAsync(New FileSystem, session, targetFileName)
         End Function
 
         Public Shared Async Function SaveSessionAsOrCancelAsync(fileSystem As IFileSystem, session As MeasurementSession, Optional targetFileName As String = "") As Task(Of Boolean)
@@ -274,9 +270,7 @@ Namespace Helpers.Session
                 fileName = saveDialog.FileName
             End If
 
-            Dim successful As Boolean = Await TrySaveSession(fileSystem, session, fileName)
-
-            Return successful
+            Return Await TrySaveSession(fileSystem, session, fileName)
         End Function
     End Class
 End Namespace

@@ -348,8 +348,7 @@ Namespace ViewModels.AppMenu
 		Public ReadOnly Property Label As String
 			Get
 				' ResourceManager.GetString returns Nothing when the key is missing.
-				Dim labelText = _resourceManager.GetString(_resourceKey, System.Globalization.CultureInfo.CurrentUICulture)
-				Return labelText
+				Return _resourceManager.GetString(_resourceKey, System.Globalization.CultureInfo.CurrentUICulture)
 			End Get
 		End Property
 
@@ -358,8 +357,7 @@ Namespace ViewModels.AppMenu
 		''' localized name.
 		''' </summary>
 		Public Overrides Function ToString() As String
-			Dim labelText = _resourceManager.GetString(_resourceKey, System.Globalization.CultureInfo.CurrentUICulture)
-			Return labelText
+			Return _resourceManager.GetString(_resourceKey, System.Globalization.CultureInfo.CurrentUICulture)
 		End Function
 
 		Private Sub OnDisplayLanguageChangedMessage(obj As DisplayLanguageChangedMessage)

@@ -31,8 +31,7 @@ Public Class ProfileTreeProvider
 
         Dim json As String = fileSystem.File.ReadAllText(libraryJsonPath)
         Dim converter As New ProfileTreeConverter
-        Dim profileTree As ProfileTree = converter.Convert(json)
-        Return profileTree
+        Return converter.Convert(json)
     End Function
 
     ''' <summary>

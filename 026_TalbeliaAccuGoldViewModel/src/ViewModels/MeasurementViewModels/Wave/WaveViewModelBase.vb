@@ -828,8 +828,7 @@ Namespace ViewModels.MeasurementViewModels.Wave
 
         Private Function GetWaveWarningMessage() As String
             Try
-                Dim message As String = TryGetWarningTextFromResource(TryGetWaveWarningMessageIdFromMeasurement())
-                Return message
+                Return TryGetWarningTextFromResource(TryGetWaveWarningMessageIdFromMeasurement())
             Catch e As Exception
                 Return ""
             End Try
