@@ -267,14 +267,14 @@ Public Class YukonSettingsConverter
         Return mergedSensors
     End Function
 
-    Private Shared Function GetMeasurementItems(klondikeData As YukonDataDictionary) As MeasurementItemCollection
+    Private Shared Function GetMeasurementItems(yukonData As YukonDataDictionary) As MeasurementItemCollection
         Dim dataConverter = New YukonDataToRawResultsConverter
         Dim singleMeasurement = New SingleMeasurement
         ' Clearing first leaves the collection holding only the items parsed from this data.
         singleMeasurement.MeasurementItemCollection.Clear()
         Dim measurementResultTranslator = New MeasurementResultTranslator(singleMeasurement)
         ' A new measurement on each call keeps settings and descriptors from mixing.
-        measurementResultTranslator.UpdateResults(dataConverter.Convert(klondikeData))
+        measurementResultTranslator.UpdateResults(dataConverter.Convert(yukonData))
 
         Return singleMeasurement.MeasurementItemCollection
     End Function
