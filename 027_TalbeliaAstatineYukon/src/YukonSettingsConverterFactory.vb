@@ -9,15 +9,15 @@ Public Class YukonSettingsConverterFactory
 
     End Sub
 
-    Public Shared Function Create(klondikeDescriptors As YukonDataDictionary) As YukonSettingsConverter
+    Public Shared Function Create(yukonDescriptors As YukonDataDictionary) As YukonSettingsConverter
         Dim versionThreshold As New Version(1, 15, 0)
-        Dim klondikeVersion As Version = ExtractKlondikeVersion(klondikeDescriptors)
+        Dim yukonVersion As Version = ExtractYukonVersion(yukonDescriptors)
 
         Dim output As New YukonSettingsConverter
 
         ' With no reported version the converter keeps EndOfExposureDelaySettings as constructed.
         ' Only a parsed version below 1.15.0 swaps in the legacy delay list.
-        If Not klondikeVersion Is Nothing AndAlso klondikeVersion < versionThreshold Then
+        If Not yukonVersion Is Nothing AndAlso yukonVersion < versionThreshold Then
             output.EndOfExposureDelaySettings = YukonSettingsFactory.LegacyEndOfExposureDelayValues
         End If
 
@@ -28,7 +28,7 @@ Public Class YukonSettingsConverterFactory
     ''' Returns Nothing when the key is absent. A value that is not a version string makes the
     ''' Version constructor throw, so Create throws too.
     ''' </summary>
-    Private Shared Function ExtractKlondikeVersion(descriptors As YukonDataDictionary) As Version
+    Private Shared Function ExtractYukonVersion(descriptors As YukonDataDictionary) As Version
         If Not descriptors.ContainsKey("DgNuggetVersion") Then
             Return Nothing
         End If
