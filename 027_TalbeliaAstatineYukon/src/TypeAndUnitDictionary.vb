@@ -357,7 +357,7 @@ Public NotInheritable Class TypeAndUnitDictionary
         ' map is copied from it once. Anything added later through the public inherited
         ' Add(String, TypeAndUnit) never reaches the reverse map, so GetItemTypeKey cannot
         ' find it.
-        _singleton.PopulateKeyForSensorDictionary()
+        _singleton.PopulateItemKeyFromItemTypeDictionary()
     End Sub
 
     ''' <summary>
@@ -392,7 +392,7 @@ Public NotInheritable Class TypeAndUnitDictionary
     ''' ArgumentException. Only the first field name for a type could ever be returned in any
     ''' case.
     ''' </summary>
-    Private Sub PopulateKeyForSensorDictionary()
+    Private Sub PopulateItemKeyFromItemTypeDictionary()
         ' Enumerates the forward table, so the reverse map ends up holding exactly the same
         ' pairs that the table held at this moment.
         For Each entry In Me
