@@ -159,8 +159,8 @@ Public MustInherit Class MeasurementResultTranslatorBase
         ' Both halves must be known. Otherwise the key is logged and Nothing is returned.
         If TypeAndUnitDictionary.[Default].ContainsKey(typeKey) AndAlso SensorDictionary.[Default].ContainsKey(sensorKey) Then
             Dim sensor = SensorDictionary.[Default](sensorKey)
-            Dim asu = TypeAndUnitDictionary.[Default](typeKey)
-            Return New Tuple(Of TypeAndUnit, SensorType)(asu, sensor)
+            Dim typeAndUnit = TypeAndUnitDictionary.[Default](typeKey)
+            Return New Tuple(Of TypeAndUnit, SensorType)(typeAndUnit, sensor)
         End If
 
         Log.Warn(
