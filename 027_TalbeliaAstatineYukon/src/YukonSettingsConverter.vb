@@ -36,10 +36,10 @@ Public Class YukonSettingsConverter
         ' overload.
         Dim convertedSettings = Convert(settings, New YukonDataDictionary)
         If settings.Any(Function(x) x.Key = "MsCalId") Then
-            Dim valueData As KeyValuePair(Of String, Object) = New KeyValuePair(Of String, Object)("MsCalId", New ValueOfString(settings("MsCalId").ToString()))
+            Dim calibrationId As New ValueOfString(settings("MsCalId").ToString())
             ' The calibration id is offered with an empty choice list, so its current value is
             ' the only one.
-            convertedSettings.Add(New YukonSetting(ItemTypes.CalibrationGuid, New List(Of ValueBase), CType(valueData.Value, ValueOfString)))
+            convertedSettings.Add(New YukonSetting(ItemTypes.CalibrationGuid, New List(Of ValueBase), calibrationId))
         End If
 
 
