@@ -33,17 +33,17 @@ Public Class AutoUpdateAvailableMessageControl
     Private Sub YesButton_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles YesButton.Click
         ' Each button passes its own distinct result code to the message, then hides the
         ' prompt.
-        _viewModel.Execute(6)
+        _viewModel.Execute(MsgBoxResult.Yes)
         CloseMessage()
     End Sub
 
     Private Sub CancelButton_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles CancelButton.Click
-        _viewModel.Execute(2)
+        _viewModel.Execute(MsgBoxResult.Cancel)
         CloseMessage()
     End Sub
 
     Private Sub NoButton_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles NoButton.Click
-        _viewModel.Execute(7)
+        _viewModel.Execute(MsgBoxResult.No)
         CloseMessage()
     End Sub
 End Class
