@@ -62,8 +62,8 @@ factory.SetValue(System.Windows.Controls.Border.BorderBrushProperty, System.Wind
         _thumb = New Thumb With {
             .Cursor = Cursor,
             .Background = New SolidColorBrush(_borderColor),
-            .Height = 6,
-            .Width = 6,
+            .Height = ThumbSize,
+            .Width = ThumbSize,
             .Template = New ControlTemplate(GetType(Thumb)) With {
                 .VisualTree = factory
             }
