@@ -90,7 +90,7 @@ Public Class CompanionView
         ' SizeChanged fires repeatedly while resizing, so GoToState is called only when the
         ' state actually changes.
         If Me.LowHeightVisualStateGroup.CurrentState IsNot state Then
-            VisualStateManager.GoToState(DirectCast(Me, FrameworkElement), state.Name, True)
+            VisualStateManager.GoToState(Me, state.Name, True)
         End If
     End Sub
 
