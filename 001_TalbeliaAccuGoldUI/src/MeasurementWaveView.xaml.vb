@@ -47,7 +47,7 @@ Inherits TrackingUserControl
     End Sub
 
     Private Sub ReportVisibilityChanged(isVisible As Boolean)
-        DirectCast(_viewModel, WaveViewModelBase).IsVisibleChanged(isVisible)
+        _viewModel.IsVisibleChanged(isVisible)
     End Sub
 
     Private Sub LinkViewModelWaveTarget()
