@@ -24,7 +24,7 @@ Public Class ReanalyzeWizard
     ''' Runs on Loaded because the tab template is applied by then. FindName returns Nothing if
     ''' the template has no HeaderPanel.
     ''' </summary>
-    Private Sub ActivationWizard_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
+    Private Sub ReanalyzeWizard_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
         Dim headerPanel = TryCast(TabControl.Template.FindName("HeaderPanel", TabControl), TabPanel)
         If headerPanel IsNot Nothing Then
             ' Disabled headers stop the user from jumping between wizard steps by clicking
@@ -37,7 +37,7 @@ Public Class ReanalyzeWizard
         Close()
     End Sub
 
-    Private Sub UsageStatisticsDialogWindowMouseDown(sender As Object, e As MouseButtonEventArgs) Handles Me.MouseDown
+    Private Sub ReanalyzeWizardWindowMouseDown(sender As Object, e As MouseButtonEventArgs) Handles Me.MouseDown
         Try
             ' An exception from DragMove, such as when the button is already up, is discarded.
             If e.ChangedButton = MouseButton.Left Then Me.DragMove()
