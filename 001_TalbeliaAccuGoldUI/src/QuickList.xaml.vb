@@ -42,10 +42,8 @@ Public Class QuickList
             If NavMeasurements.SelectedItem IsNot Nothing Then
                 Dim selectedMeasurement As Object = NavMeasurements.SelectedItem
 
-                Dim s = msg.Session
-
                 ' Alle Messungen bis zur aktuell angezeigten suchen
-                Dim allPreceding = New FilterSessionForAllChildrenOfMeasurementConverter().Convert(s, Nothing, selectedMeasurement, Nothing)
+                Dim allPreceding = New FilterSessionForAllChildrenOfMeasurementConverter().Convert(msg.Session, Nothing, selectedMeasurement, Nothing)
 
                 ' The selected item goes to the converter as its parameter. If the converter
                 ' returns any single measurements, the last one is scrolled into view; otherwise
