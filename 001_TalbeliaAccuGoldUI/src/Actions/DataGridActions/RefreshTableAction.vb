@@ -40,7 +40,7 @@ Namespace Actions.DataGridActions
         End Sub
 
         Private Shared Sub RefreshColumnCells(dataGrid As DataGrid, column As DataGridTemplateColumn)
-            For Each item In CType(dataGrid.Items, IEnumerable)
+            For Each item In dataGrid.Items
 
                 ' Only realized rows have cell content. Virtualized items return Nothing and are
                 ' skipped, so they pick up new values when they are generated.
