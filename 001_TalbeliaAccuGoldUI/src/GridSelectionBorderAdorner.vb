@@ -95,7 +95,7 @@ thumbPoint.Offset(-4, -4)
 
     Protected Overrides Sub OnRender(drawingContext As DrawingContext)
         MyBase.OnRender(drawingContext)
-AddOuterBlackBorder(drawingContext)
+AddOuterBorder(drawingContext)
 End Sub
 
 Private Sub AddInnerWhiteBorder(drawingContext As DrawingContext)
@@ -126,12 +126,12 @@ End Sub
 ''' For Rect(10,10,100,50) the corner is (109,59), so the path runs from (109,56) round to
 ''' (106,59).
 ''' </summary>
-Private Sub AddOuterBlackBorder(drawingContext As DrawingContext)
+Private Sub AddOuterBorder(drawingContext As DrawingContext)
 Dim interiorBrush As New SolidColorBrush(_borderColor)
-Dim innerPen As New Pen(interiorBrush, 2.0)
-innerPen.Freeze()
+Dim outerPen As New Pen(interiorBrush, 2.0)
+outerPen.Freeze()
 ' Half the pen width places the guidelines on the pen's centre line.
-Dim offset = innerPen.Thickness / 2
+Dim offset = outerPen.Thickness / 2
 Dim targetRect = _rect
 targetRect.Offset(-1.0, -1.0)
 Dim startPoint = targetRect.BottomRight
@@ -141,7 +141,7 @@ endPoint.Offset(-3.0, 0.0)
 Dim guidelines = CreateGuidelines(targetRect, startPoint, endPoint, offset)
 Dim geometry = CreateGeometry(targetRect, startPoint, endPoint)
 drawingContext.PushGuidelineSet(guidelines)
-drawingContext.DrawGeometry(Nothing, innerPen, geometry)
+drawingContext.DrawGeometry(Nothing, outerPen, geometry)
 drawingContext.[Pop]()
 End Sub
 
