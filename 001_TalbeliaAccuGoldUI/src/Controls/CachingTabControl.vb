@@ -79,13 +79,13 @@ Namespace Controls
             End If
 
             ' SelectedItem must itself be a TabItem; any other item type throws here.
-            Dim tvi = DirectCast(selectedItem, TabItem)
+            Dim selectedTabItem = DirectCast(selectedItem, TabItem)
 
-            If tvi Is Nothing Then
-                tvi = DirectCast(ItemContainerGenerator.ContainerFromIndex(SelectedIndex), TabItem)
+            If selectedTabItem Is Nothing Then
+                selectedTabItem = DirectCast(ItemContainerGenerator.ContainerFromIndex(SelectedIndex), TabItem)
             End If
 
-            Return tvi
+            Return selectedTabItem
         End Function
 
         ''' <summary>
