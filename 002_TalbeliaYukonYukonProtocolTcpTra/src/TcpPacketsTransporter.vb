@@ -186,18 +186,15 @@ Public NotInheritable Class TcpPacketsTransporter
 #End Region
 
 	Public Sub Cancel() Implements Contracts.ITransportSizedPackets.Cancel
-		' The chunk reader must implement ICanBeCanceled, or DirectCast throws
-		' InvalidCastException.
-		DirectCast(_chunkReader, Contracts.ICanBeCanceled).Cancel()
+		_chunkReader.Cancel()
 	End Sub
 
 	Private Sub AttachToProgressChangedEvent()
-		' The chunk reader must implement IReportProgress.
-		AddHandler DirectCast(_chunkReader, Contracts.IReportProgress).ProgressChanged, AddressOf OnFixSizeChunkedStreamReaderProgressChanged
+		AddHandler _chunkReader.ProgressChanged, AddressOf OnFixSizeChunkedStreamReaderProgressChanged
 	End Sub
 
 	Private Sub DettachFromProgressChangedEvent()
-		RemoveHandler DirectCast(_chunkReader, Contracts.IReportProgress).ProgressChanged, AddressOf OnFixSizeChunkedStreamReaderProgressChanged
+		RemoveHandler _chunkReader.ProgressChanged, AddressOf OnFixSizeChunkedStreamReaderProgressChanged
 	End Sub
 
 	Private Sub OnFixSizeChunkedStreamReaderProgressChanged(sender As Object, e As Contracts.ProgressChangedEventArgs)
