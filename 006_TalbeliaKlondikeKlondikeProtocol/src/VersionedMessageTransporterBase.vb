@@ -73,16 +73,15 @@ Public MustInherit Class VersionedMessageTransporterBase
     ''' Adds the event handler for the transporter progress change event
     ''' </summary>
     Protected Sub AttachToProgressChangedEvent()
-        ' Throws InvalidCastException if the transporter does not implement IReportProgress.
         ' Each call adds another handler, so attaching twice raises every event twice.
-        AddHandler CType(Transporter, IReportProgress).ProgressChanged, AddressOf OnTransporterProgressChangedEvent
+        AddHandler Transporter.ProgressChanged, AddressOf OnTransporterProgressChangedEvent
     End Sub
 
     ''' <summary>
     ''' Removes the event handler for the transporter progress change event
     ''' </summary>
     Protected Sub DetachFromProgressChangedEvent()
-        RemoveHandler CType(Transporter, IReportProgress).ProgressChanged, AddressOf OnTransporterProgressChangedEvent
+        RemoveHandler Transporter.ProgressChanged, AddressOf OnTransporterProgressChangedEvent
     End Sub
 
     ''' <summary>

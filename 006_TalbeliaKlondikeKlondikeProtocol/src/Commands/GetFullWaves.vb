@@ -16,9 +16,7 @@ Public Class GetFullWaves
     Public Event ProgressChanged As EventHandler(Of ProgressChangedEventArgs) Implements IReportProgress.ProgressChanged
 
     Public Sub Cancel() Implements ICanBeCanceled.Cancel
-        ' The transporter must also implement ICanBeCanceled, or this cast throws
-        ' InvalidCastException.
-        CType(CommandTransporter, ICanBeCanceled).Cancel()
+        CommandTransporter.Cancel()
     End Sub
 
     Public Function Execute(measurementId As Integer) As IdTupleDictionary Implements IGetTheFullWavesOfAMeasurement.Execute
@@ -39,12 +37,11 @@ Public Class GetFullWaves
     End Function
 
     Private Sub AttachToProgressChangedEvent()
-        ' The transporter must implement IReportProgress, or this cast throws.
-        AddHandler CType(CommandTransporter, IReportProgress).ProgressChanged, AddressOf OnCommandTransporterProgressChangedEvent
+        AddHandler CommandTransporter.ProgressChanged, AddressOf OnCommandTransporterProgressChangedEvent
     End Sub
 
     Private Sub DettachFromProgressChangedEvent()
-        RemoveHandler CType(CommandTransporter, IReportProgress).ProgressChanged, AddressOf OnCommandTransporterProgressChangedEvent
+        RemoveHandler CommandTransporter.ProgressChanged, AddressOf OnCommandTransporterProgressChangedEvent
     End Sub
 
     Private Sub OnCommandTransporterProgressChangedEvent(sender As Object, e As ProgressChangedEventArgs)
