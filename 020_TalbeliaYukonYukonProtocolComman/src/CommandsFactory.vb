@@ -31,8 +31,7 @@ Public NotInheritable Class CommandsFactory
         ' Every command gets the same transporter, and all but CloseConnection get the same
         ' parser. Closing through one entry therefore affects all the others. Keys are the
         ' contract interfaces callers look up; a key listed twice throws ArgumentException
-        ' when the dictionary is built. GetFullWaves casts the transporter without checking,
-        ' so the transporter must also implement IReportProgress and ICanBeCanceled.
+        ' when the dictionary is built.
         Return New Dictionary(Of Type, IExecuteACommand) From {
             {GetType(IOpenTheConnection), New OpenConnection(commandTransporter, replyParser)},
             {GetType(ICloseTheConnection), New CloseConnection(commandTransporter)},

@@ -15,9 +15,7 @@ Public Class GetFullWaves
     End Sub
 
     Public Sub Cancel() Implements IGetTheFullWavesOfAMeasurement.Cancel
-        ' The transporter must implement ICanBeCanceled; otherwise DirectCast throws
-        ' InvalidCastException.
-        DirectCast(CommandTransporter, ICanBeCanceled).Cancel()
+        CommandTransporter.Cancel()
     End Sub
 
     ''' <summary>
@@ -44,11 +42,11 @@ Public Class GetFullWaves
     End Function
 
     Private Sub AttachToProgressChangedEvent()
-        AddHandler DirectCast(CommandTransporter, IReportProgress).ProgressChanged, AddressOf OnCommandTransporterProgressChangedEvent
+        AddHandler CommandTransporter.ProgressChanged, AddressOf OnCommandTransporterProgressChangedEvent
     End Sub
 
     Private Sub DettachFromProgressChangedEvent()
-        RemoveHandler DirectCast(CommandTransporter, IReportProgress).ProgressChanged, AddressOf OnCommandTransporterProgressChangedEvent
+        RemoveHandler CommandTransporter.ProgressChanged, AddressOf OnCommandTransporterProgressChangedEvent
     End Sub
 
     Private Sub OnCommandTransporterProgressChangedEvent(ByVal sender As Object, ByVal e As ProgressChangedEventArgs)
