@@ -98,71 +98,70 @@ Public Class LoopSequence
     End Sub
 
     ''' <summary>
-    ''' Each command is forwarded directly whether or not Execute is running. If the body does not
-    ''' implement the interface, the cast throws InvalidCastException.
+    ''' Each command is forwarded directly whether or not Execute is running.
     ''' </summary>
     Public Sub SetSettings(settings As YukonDataDictionary) Implements ICanSetYukonSettings.SetSettings
-        CType(_loopBody, ICanSetYukonSettings).SetSettings(settings)
+        _loopBody.SetSettings(settings)
     End Sub
 
     Public Sub GetSettings() Implements ICanGetYukonSettings.GetSettings
-        CType(_loopBody, ICanGetYukonSettings).GetSettings()
+        _loopBody.GetSettings()
     End Sub
 
     Public Sub SkipZeroStabilizing() Implements ICanSkipZeroStabilizing.SkipZeroStabilizing
-        CType(_loopBody, ICanSkipZeroStabilizing).SkipZeroStabilizing()
+        _loopBody.SkipZeroStabilizing()
     End Sub
 
     Public Sub DownloadWave(measurementId As Integer) Implements ICanDownloadFullResolutionWaves.DownloadWave
-        CType(_loopBody, ICanDownloadFullResolutionWaves).DownloadWave(measurementId)
+        _loopBody.DownloadWave(measurementId)
     End Sub
 
     Public Sub CancelWaveDownload() Implements ICanDownloadFullResolutionWaves.CancelWaveDownload
-        CType(_loopBody, ICanDownloadFullResolutionWaves).CancelWaveDownload()
+        _loopBody.CancelWaveDownload()
     End Sub
 
     Public Sub CancelPendingSleep() Implements ICanCancelPendingSleep.CancelPendingSleep
-        CType(_loopBody, ICanCancelPendingSleep).CancelPendingSleep()
+        _loopBody.CancelPendingSleep()
     End Sub
 
     Public Sub StartManualRecording() Implements ICanManualRecordMeasurements.StartManualRecording
-        CType(_loopBody, ICanManualRecordMeasurements).StartManualRecording()
+        _loopBody.StartManualRecording()
     End Sub
 
     Public Sub StopManualRecording() Implements ICanManualRecordMeasurements.StopManualRecording
-        CType(_loopBody, ICanManualRecordMeasurements).StopManualRecording()
+        _loopBody.StopManualRecording()
     End Sub
 
     Public Sub StartRecording() Implements IRecordMeasurements.StartRecording
-        CType(_loopBody, IRecordMeasurements).StartRecording()
+        _loopBody.StartRecording()
     End Sub
 
     Public Sub StopRecording() Implements IRecordMeasurements.StopRecording
-        CType(_loopBody, IRecordMeasurements).StopRecording()
+        _loopBody.StopRecording()
     End Sub
 
     Public Sub ReanalizeRawData(settings As YukonDataDictionary) Implements ICanReanalizeRawData.ReanalizeRawData
-        CType(_loopBody, ICanReanalizeRawData).ReanalizeRawData(settings)
+        _loopBody.ReanalizeRawData(settings)
     End Sub
 
     Public Sub UpdateMeasurementProfileLibrary() Implements ICanUpdateMeasurementProfileLibrary.UpdateMeasurementProfileLibrary
-        CType(_loopBody, ICanUpdateMeasurementProfileLibrary).UpdateMeasurementProfileLibrary()
+        _loopBody.UpdateMeasurementProfileLibrary()
     End Sub
 
     Public Sub InitializeFileTransfer(parameters As YukonDataDictionary) Implements ICanInitializeFileTransfer.InitializeFileTransfer
-        CType(_loopBody, ICanInitializeFileTransfer).InitializeFileTransfer(parameters)
+        _loopBody.InitializeFileTransfer(parameters)
     End Sub
 
     Public Sub TransferFile(parameters As YukonDataDictionary) Implements ICanTransferAFile.TransferFile
-        CType(_loopBody, ICanTransferAFile).TransferFile(parameters)
+        _loopBody.TransferFile(parameters)
     End Sub
 
     Public Sub FinalizeFileTransfer(parameters As YukonDataDictionary) Implements ICanFinalizeFileTransfer.FinalizeFileTransfer
-        CType(_loopBody, ICanFinalizeFileTransfer).FinalizeFileTransfer(parameters)
+        _loopBody.FinalizeFileTransfer(parameters)
     End Sub
 
     Public Sub AbortFileTransfer() Implements ICanAbortFileTransfer.AbortFileTransfer
-        CType(_loopBody, ICanAbortFileTransfer).AbortFileTransfer()
+        _loopBody.AbortFileTransfer()
     End Sub
 
     ''' <summary>
@@ -172,8 +171,7 @@ Public Class LoopSequence
     Public Sub Execute() Implements ICanBeExecuted.Execute
         Try
             ' Handlers are attached only for the length of Execute, so the body's events are
-            ' forwarded only while the loop runs. The body must implement every interface cast to
-            ' here, or the cast throws before the first cycle.
+            ' forwarded only while the loop runs.
             RegisterForLoopBodyEvents()
             ' The body is reset before the first cycle, so each Execute starts it from its reset
             ' state.
@@ -190,30 +188,28 @@ Public Class LoopSequence
             ' Clearing the flag on the way out lets the same instance be executed again after a
             ' cancel or an exception.
             _cancelationPending = False
-            ' Unregistering casts to the same interfaces as registering. If a cast failed while
-            ' registering, this one fails too and its exception replaces the first.
             UnregisterFromLoopBodyEvents()
         End Try
     End Sub
 
     Private Sub RegisterForLoopBodyEvents()
-        AddHandler CType(_loopBody, IReportAYukonState).StateChanged, AddressOf OnLoopBodyStateChangedEvent
-        AddHandler CType(_loopBody, IRecordMeasurements).NewExposureStarted, AddressOf OnLoopBodyNewExposureStartedEvent
-        AddHandler CType(_loopBody, IRecordMeasurements).RealTimeValuesUpdated, AddressOf OnLoopBodyRealTimeValuesUpdatedEvent
-        AddHandler CType(_loopBody, IRecordMeasurements).FinishedMeasurement, AddressOf OnLoopBodyFinishedMeasurementEvent
-        AddHandler CType(_loopBody, IReportYukonSettings).SettingsChanged, AddressOf OnLoopBodySettingsChangedEvent
-        AddHandler CType(_loopBody, IReportFullResolutionWaves).FullResolutionWaveAvailable, AddressOf OnLoopBodyFullResolutionWaveAvailableEvent
-        AddHandler CType(_loopBody, IReportFullResolutionWaves).FullResolutionWaveMissing, AddressOf OnLoopBodyFullResolutionWaveMissingEvent
-        AddHandler CType(_loopBody, IReportFullResolutionWaves).FullResolutionWaveDownloadProgressChanged, AddressOf OnLoopBodyFullResolutionWaveDownloadProgressChangedEvent
-        AddHandler CType(_loopBody, IReportBatteryData).BatteryDataChanged, AddressOf OnLoopBodyBatteryDataChangedEvent
-        AddHandler CType(_loopBody, IReportPendingSleepTimeData).PendingSleepTimeDataChanged, AddressOf OnLoopBodySleepTimeChangedEvent
-        AddHandler CType(_loopBody, IReportTriggerModeData).TriggerModeDataChanged, AddressOf OnLoopBodyTriggerModeDataChangedEvent
-        AddHandler CType(_loopBody, IReportZeroStabilizingCountdownDurationData).ZeroStabilizingCountdownDurationDataChanged, AddressOf OnZeroStabilizingCountdownDurationDataChangedEvent
-        AddHandler CType(_loopBody, ICanReanalizeRawData).ReanalizingRawDataFinished, AddressOf OnReanalizingRawDataFinishedEvent
-        AddHandler CType(_loopBody, ICanInitializeFileTransfer).FileTransferInitialized, AddressOf OnFileTransferInitialized
-        AddHandler CType(_loopBody, ICanTransferAFile).FileTransferred, AddressOf OnFileTransferred
-        AddHandler CType(_loopBody, ICanFinalizeFileTransfer).FileTransferFinalized, AddressOf OnFileTranferFinalized
-        AddHandler CType(_loopBody, ICanAbortFileTransfer).FileTransferAborted, AddressOf OnFileTransferAborted
+        AddHandler _loopBody.StateChanged, AddressOf OnLoopBodyStateChangedEvent
+        AddHandler _loopBody.NewExposureStarted, AddressOf OnLoopBodyNewExposureStartedEvent
+        AddHandler _loopBody.RealTimeValuesUpdated, AddressOf OnLoopBodyRealTimeValuesUpdatedEvent
+        AddHandler _loopBody.FinishedMeasurement, AddressOf OnLoopBodyFinishedMeasurementEvent
+        AddHandler _loopBody.SettingsChanged, AddressOf OnLoopBodySettingsChangedEvent
+        AddHandler _loopBody.FullResolutionWaveAvailable, AddressOf OnLoopBodyFullResolutionWaveAvailableEvent
+        AddHandler _loopBody.FullResolutionWaveMissing, AddressOf OnLoopBodyFullResolutionWaveMissingEvent
+        AddHandler _loopBody.FullResolutionWaveDownloadProgressChanged, AddressOf OnLoopBodyFullResolutionWaveDownloadProgressChangedEvent
+        AddHandler _loopBody.BatteryDataChanged, AddressOf OnLoopBodyBatteryDataChangedEvent
+        AddHandler _loopBody.PendingSleepTimeDataChanged, AddressOf OnLoopBodySleepTimeChangedEvent
+        AddHandler _loopBody.TriggerModeDataChanged, AddressOf OnLoopBodyTriggerModeDataChangedEvent
+        AddHandler _loopBody.ZeroStabilizingCountdownDurationDataChanged, AddressOf OnZeroStabilizingCountdownDurationDataChangedEvent
+        AddHandler _loopBody.ReanalizingRawDataFinished, AddressOf OnReanalizingRawDataFinishedEvent
+        AddHandler _loopBody.FileTransferInitialized, AddressOf OnFileTransferInitialized
+        AddHandler _loopBody.FileTransferred, AddressOf OnFileTransferred
+        AddHandler _loopBody.FileTransferFinalized, AddressOf OnFileTranferFinalized
+        AddHandler _loopBody.FileTransferAborted, AddressOf OnFileTransferAborted
     End Sub
 
     ''' <summary>
@@ -221,23 +217,23 @@ Public Class LoopSequence
     ''' by event and method, so the order has no effect.
     ''' </summary>
     Private Sub UnregisterFromLoopBodyEvents()
-        RemoveHandler CType(_loopBody, IRecordMeasurements).FinishedMeasurement, AddressOf OnLoopBodyFinishedMeasurementEvent
-        RemoveHandler CType(_loopBody, IRecordMeasurements).RealTimeValuesUpdated, AddressOf OnLoopBodyRealTimeValuesUpdatedEvent
-        RemoveHandler CType(_loopBody, IRecordMeasurements).NewExposureStarted, AddressOf OnLoopBodyNewExposureStartedEvent
-        RemoveHandler CType(_loopBody, IReportAYukonState).StateChanged, AddressOf OnLoopBodyStateChangedEvent
-        RemoveHandler CType(_loopBody, IReportYukonSettings).SettingsChanged, AddressOf OnLoopBodySettingsChangedEvent
-        RemoveHandler CType(_loopBody, IReportFullResolutionWaves).FullResolutionWaveAvailable, AddressOf OnLoopBodyFullResolutionWaveAvailableEvent
-        RemoveHandler CType(_loopBody, IReportFullResolutionWaves).FullResolutionWaveMissing, AddressOf OnLoopBodyFullResolutionWaveMissingEvent
-        RemoveHandler CType(_loopBody, IReportFullResolutionWaves).FullResolutionWaveDownloadProgressChanged, AddressOf OnLoopBodyFullResolutionWaveDownloadProgressChangedEvent
-        RemoveHandler CType(_loopBody, IReportBatteryData).BatteryDataChanged, AddressOf OnLoopBodyBatteryDataChangedEvent
-        RemoveHandler CType(_loopBody, IReportPendingSleepTimeData).PendingSleepTimeDataChanged, AddressOf OnLoopBodySleepTimeChangedEvent
-        RemoveHandler CType(_loopBody, IReportTriggerModeData).TriggerModeDataChanged, AddressOf OnLoopBodyTriggerModeDataChangedEvent
-        RemoveHandler CType(_loopBody, IReportZeroStabilizingCountdownDurationData).ZeroStabilizingCountdownDurationDataChanged, AddressOf OnZeroStabilizingCountdownDurationDataChangedEvent
-        RemoveHandler CType(_loopBody, ICanReanalizeRawData).ReanalizingRawDataFinished, AddressOf OnReanalizingRawDataFinishedEvent
-        RemoveHandler CType(_loopBody, ICanInitializeFileTransfer).FileTransferInitialized, AddressOf OnFileTransferInitialized
-        RemoveHandler CType(_loopBody, ICanTransferAFile).FileTransferred, AddressOf OnFileTransferred
-        RemoveHandler CType(_loopBody, ICanFinalizeFileTransfer).FileTransferFinalized, AddressOf OnFileTranferFinalized
-        RemoveHandler CType(_loopBody, ICanAbortFileTransfer).FileTransferAborted, AddressOf OnFileTransferAborted
+        RemoveHandler _loopBody.FinishedMeasurement, AddressOf OnLoopBodyFinishedMeasurementEvent
+        RemoveHandler _loopBody.RealTimeValuesUpdated, AddressOf OnLoopBodyRealTimeValuesUpdatedEvent
+        RemoveHandler _loopBody.NewExposureStarted, AddressOf OnLoopBodyNewExposureStartedEvent
+        RemoveHandler _loopBody.StateChanged, AddressOf OnLoopBodyStateChangedEvent
+        RemoveHandler _loopBody.SettingsChanged, AddressOf OnLoopBodySettingsChangedEvent
+        RemoveHandler _loopBody.FullResolutionWaveAvailable, AddressOf OnLoopBodyFullResolutionWaveAvailableEvent
+        RemoveHandler _loopBody.FullResolutionWaveMissing, AddressOf OnLoopBodyFullResolutionWaveMissingEvent
+        RemoveHandler _loopBody.FullResolutionWaveDownloadProgressChanged, AddressOf OnLoopBodyFullResolutionWaveDownloadProgressChangedEvent
+        RemoveHandler _loopBody.BatteryDataChanged, AddressOf OnLoopBodyBatteryDataChangedEvent
+        RemoveHandler _loopBody.PendingSleepTimeDataChanged, AddressOf OnLoopBodySleepTimeChangedEvent
+        RemoveHandler _loopBody.TriggerModeDataChanged, AddressOf OnLoopBodyTriggerModeDataChangedEvent
+        RemoveHandler _loopBody.ZeroStabilizingCountdownDurationDataChanged, AddressOf OnZeroStabilizingCountdownDurationDataChangedEvent
+        RemoveHandler _loopBody.ReanalizingRawDataFinished, AddressOf OnReanalizingRawDataFinishedEvent
+        RemoveHandler _loopBody.FileTransferInitialized, AddressOf OnFileTransferInitialized
+        RemoveHandler _loopBody.FileTransferred, AddressOf OnFileTransferred
+        RemoveHandler _loopBody.FileTransferFinalized, AddressOf OnFileTranferFinalized
+        RemoveHandler _loopBody.FileTransferAborted, AddressOf OnFileTransferAborted
     End Sub
 
     ''' <summary>
