@@ -30,12 +30,11 @@ Namespace Sequences
 
         ''' <summary>
         ''' The flag is set first so the loop stops after the current chunk. Cancelling the running
-        ''' command then ends the transfer early; the command must implement the protocol
-        ''' ICanBeCanceled or the cast throws.
+        ''' command then ends the transfer early.
         ''' </summary>
         Public Sub Cancel() Implements Talbelia.Yukon.YukonClient.Contracts.ICanBeCanceled.Cancel
             Me.IsExecutionCanceled = True
-            DirectCast(Me.GetWaveCommand, Talbelia.Yukon.YukonProtocol.Contracts.ICanBeCanceled).Cancel()
+            Me.GetWaveCommand.Cancel()
         End Sub
 
         Protected Property TotalChunks As Integer

@@ -34,11 +34,11 @@ Namespace Sequences
         End Sub
 
         Private Sub AttachToCommandProgressChangedEvent()
-            AddHandler DirectCast(MyBase.GetWaveCommand, IReportProgress).ProgressChanged, AddressOf Me.OnCommandProgressChanged
+            AddHandler MyBase.GetWaveCommand.ProgressChanged, AddressOf Me.OnCommandProgressChanged
         End Sub
 
         Private Sub DettachFromCommandProgressChangedEvent()
-            RemoveHandler DirectCast(MyBase.GetWaveCommand, IReportProgress).ProgressChanged, AddressOf Me.OnCommandProgressChanged
+            RemoveHandler MyBase.GetWaveCommand.ProgressChanged, AddressOf Me.OnCommandProgressChanged
         End Sub
 
         Private Sub OnCommandProgressChanged(sender As Object, e As ProgressChangedEventArgs)
