@@ -148,51 +148,49 @@ Public Class KlondikeClient : Implements IControlAKlondikeSession, IReportAKlond
     End Sub
 
     Private Sub RegisterForLoopSequenceEvents()
-        ' Each CType here requires the loop sequence to implement that interface. If it does
-        ' not, an InvalidCastException is thrown.
-        AddHandler CType(_loopSequence, IReportAKlondikeState).StateChanged,
+        AddHandler _loopSequence.StateChanged,
                    AddressOf OnLoopSequenceStateChangedEvent
-        AddHandler CType(_loopSequence, IRecordKlondikeMeasurements).NewExposureStarted,
+        AddHandler _loopSequence.NewExposureStarted,
                    AddressOf OnLoopSequenceNewExposureStartedEvent
-        AddHandler CType(_loopSequence, IRecordKlondikeMeasurements).RealTimeValuesUpdated,
+        AddHandler _loopSequence.RealTimeValuesUpdated,
                    AddressOf OnLoopSequenceRealTimeValuesUpdatedEvent
-        AddHandler CType(_loopSequence, IRecordKlondikeMeasurements).FinishedMeasurement,
+        AddHandler _loopSequence.FinishedMeasurement,
                    AddressOf OnLoopSequenceFinishedMeasurementEvent
-        AddHandler CType(_loopSequence, IReportKlondikeSettings).SettingsChanged,
+        AddHandler _loopSequence.SettingsChanged,
                    AddressOf OnLoopSequenceSettingsChangedEvent
-        AddHandler CType(_loopSequence, IReportFullResolutionWaves).FullResolutionWaveAvailable,
+        AddHandler _loopSequence.FullResolutionWaveAvailable,
                    AddressOf OnLoopSequenceFullResolutionWaveAvailableEvent
-        AddHandler CType(_loopSequence, IReportFullResolutionWaves).FullResolutionWaveMissing,
+        AddHandler _loopSequence.FullResolutionWaveMissing,
                    AddressOf OnLoopSequenceFullResolutionWaveMissingEvent
-        AddHandler CType(_loopSequence, IReportFullResolutionWaves).FullResolutionWaveDownloadProgressChanged,
+        AddHandler _loopSequence.FullResolutionWaveDownloadProgressChanged,
                    AddressOf OnLoopSequenceFullResolutionWaveDownloadProgressChangedEvent
-        AddHandler CType(_loopSequence, IReportBatteryData).BatteryDataChanged, AddressOf OnLoopSequenceBatteryDataChangedEvent
-        AddHandler CType(_loopSequence, IReportPendingSleepTimeData).PendingSleepTimeDataChanged, AddressOf OnLoopSequencePendingSleepTimeChangedEvent
-        AddHandler CType(_loopSequence, IReportTriggerModeData).TriggerModeDataChanged, AddressOf OnLoopSequenceTriggerModeDataChangedEvent
+        AddHandler _loopSequence.BatteryDataChanged, AddressOf OnLoopSequenceBatteryDataChangedEvent
+        AddHandler _loopSequence.PendingSleepTimeDataChanged, AddressOf OnLoopSequencePendingSleepTimeChangedEvent
+        AddHandler _loopSequence.TriggerModeDataChanged, AddressOf OnLoopSequenceTriggerModeDataChangedEvent
     End Sub
 
     Private Sub UnregisterFromLoopSequenceEvents()
-        RemoveHandler CType(_loopSequence, IRecordKlondikeMeasurements).FinishedMeasurement,
+        RemoveHandler _loopSequence.FinishedMeasurement,
                       AddressOf OnLoopSequenceFinishedMeasurementEvent
-        RemoveHandler CType(_loopSequence, IRecordKlondikeMeasurements).RealTimeValuesUpdated,
+        RemoveHandler _loopSequence.RealTimeValuesUpdated,
                       AddressOf OnLoopSequenceRealTimeValuesUpdatedEvent
-        RemoveHandler CType(_loopSequence, IRecordKlondikeMeasurements).NewExposureStarted,
+        RemoveHandler _loopSequence.NewExposureStarted,
                       AddressOf OnLoopSequenceNewExposureStartedEvent
-        RemoveHandler CType(_loopSequence, IReportAKlondikeState).StateChanged,
+        RemoveHandler _loopSequence.StateChanged,
                       AddressOf OnLoopSequenceStateChangedEvent
-        RemoveHandler CType(_loopSequence, IReportKlondikeSettings).SettingsChanged,
+        RemoveHandler _loopSequence.SettingsChanged,
                       AddressOf OnLoopSequenceSettingsChangedEvent
-        RemoveHandler CType(_loopSequence, IReportFullResolutionWaves).FullResolutionWaveAvailable,
+        RemoveHandler _loopSequence.FullResolutionWaveAvailable,
                       AddressOf OnLoopSequenceFullResolutionWaveAvailableEvent
-        RemoveHandler CType(_loopSequence, IReportFullResolutionWaves).FullResolutionWaveMissing,
+        RemoveHandler _loopSequence.FullResolutionWaveMissing,
                       AddressOf OnLoopSequenceFullResolutionWaveMissingEvent
-        RemoveHandler CType(_loopSequence, IReportFullResolutionWaves).FullResolutionWaveDownloadProgressChanged,
+        RemoveHandler _loopSequence.FullResolutionWaveDownloadProgressChanged,
                       AddressOf OnLoopSequenceFullResolutionWaveDownloadProgressChangedEvent
-        RemoveHandler CType(_loopSequence, IReportBatteryData).BatteryDataChanged,
+        RemoveHandler _loopSequence.BatteryDataChanged,
                       AddressOf OnLoopSequenceBatteryDataChangedEvent
-        RemoveHandler CType(_loopSequence, IReportPendingSleepTimeData).PendingSleepTimeDataChanged,
+        RemoveHandler _loopSequence.PendingSleepTimeDataChanged,
                       AddressOf OnLoopSequencePendingSleepTimeChangedEvent
-        RemoveHandler CType(_loopSequence, IReportTriggerModeData).TriggerModeDataChanged,
+        RemoveHandler _loopSequence.TriggerModeDataChanged,
                       AddressOf OnLoopSequenceTriggerModeDataChangedEvent
     End Sub
 
@@ -383,7 +381,7 @@ Public Class KlondikeClient : Implements IControlAKlondikeSession, IReportAKlond
         ' later on the thread blocked in Start, once the loop sequence returns.
         ' DisconnectingState is set first, so listeners see it before the loop winds down.
         State = New DisconnectingState
-        CType(_loopSequence, Contracts.ICanBeCanceled).Cancel()
+        _loopSequence.Cancel()
     End Sub
 
 #End Region 'Operation
@@ -397,7 +395,7 @@ Public Class KlondikeClient : Implements IControlAKlondikeSession, IReportAKlond
             Throw New CommandNotAllowedException("SetSettings", State.GetType().Name)
         End If
 
-        CType(_loopSequence, ISetKlondikeSettings).SetSettings(settings)
+        _loopSequence.SetSettings(settings)
     End Sub
 
 #End Region 'Settings
@@ -407,19 +405,19 @@ Public Class KlondikeClient : Implements IControlAKlondikeSession, IReportAKlond
     Public Sub SkipZeroStabilizing() Implements ICanSkipZeroStabilizing.SkipZeroStabilizing
         ' Unlike SetSettings and the recording calls, there is no state check here. The call
         ' goes straight to the loop sequence in any state.
-        CType(_loopSequence, ICanSkipZeroStabilizing).SkipZeroStabilizing()
+        _loopSequence.SkipZeroStabilizing()
     End Sub
 
     Public Sub DownloadWave(measurementId As Integer) Implements ICanDownloadFullResolutionWaves.DownloadWave
-        CType(_loopSequence, ICanDownloadFullResolutionWaves).DownloadWave(measurementId)
+        _loopSequence.DownloadWave(measurementId)
     End Sub
 
     Public Sub CancelWaveDownload() Implements ICanDownloadFullResolutionWaves.CancelWaveDownload
-        CType(_loopSequence, ICanDownloadFullResolutionWaves).CancelWaveDownload()
+        _loopSequence.CancelWaveDownload()
     End Sub
 
     Public Sub CancelSleepPending() Implements ICanCancelPendingSleep.CancelSleepPending
-        CType(_loopSequence, ICanCancelPendingSleep).CancelSleepPending()
+        _loopSequence.CancelSleepPending()
     End Sub
 
 #End Region 'Actions
@@ -429,7 +427,7 @@ Public Class KlondikeClient : Implements IControlAKlondikeSession, IReportAKlond
             Throw New CommandNotAllowedException("StartRecording", State.GetType().Name)
         End If
 
-        CType(_loopSequence, ICanManualRecordMeasurements).StartRecording()
+        _loopSequence.StartRecording()
     End Sub
 
     Public Sub StopRecording() Implements ICanManualRecordMeasurements.StopRecording
@@ -437,7 +435,7 @@ Public Class KlondikeClient : Implements IControlAKlondikeSession, IReportAKlond
             Throw New CommandNotAllowedException("StopRecording", State.GetType().Name)
         End If
 
-        CType(_loopSequence, ICanManualRecordMeasurements).StopRecording()
+        _loopSequence.StopRecording()
     End Sub
 
 End Class
