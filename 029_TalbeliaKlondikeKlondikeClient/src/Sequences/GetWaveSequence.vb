@@ -34,7 +34,7 @@ Namespace Sequences
         ''' is caught below, so Execute returns an empty result instead of throwing.
         ''' </summary>
         Public Sub Cancel() Implements Contracts.ICanBeCanceled.Cancel
-            DirectCast(GetWaveCommand, KlondikeProtocol.Contracts.ICanBeCanceled).Cancel()
+            GetWaveCommand.Cancel()
         End Sub
 
         Public Overloads Function Execute(ByVal measurementId As Long) As IdTupleDictionary Implements ICanBeExecutedWithParameterAndResult(Of Long, IdTupleDictionary).Execute

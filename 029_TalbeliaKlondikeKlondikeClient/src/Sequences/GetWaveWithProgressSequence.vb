@@ -46,11 +46,11 @@ Namespace Sequences
         End Sub
 
         Private Sub AttachToCommandProgressChangedEvent()
-            AddHandler DirectCast(GetWaveCommand, IReportProgress).ProgressChanged, AddressOf OnCommandProgressChanged
+            AddHandler GetWaveCommand.ProgressChanged, AddressOf OnCommandProgressChanged
         End Sub
 
         Private Sub DettachFromCommandProgressChangedEvent()
-            RemoveHandler DirectCast(GetWaveCommand, IReportProgress).ProgressChanged, AddressOf OnCommandProgressChanged
+            RemoveHandler GetWaveCommand.ProgressChanged, AddressOf OnCommandProgressChanged
         End Sub
 
         Private Sub OnCommandProgressChanged(sender As Object, e As ProgressChangedEventArgs)
