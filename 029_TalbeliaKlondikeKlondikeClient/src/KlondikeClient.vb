@@ -85,21 +85,21 @@ Public Class KlondikeClient : Implements IControlAKlondikeSession, IReportAKlond
         Catch ex As IOException
             ' The hash code tags each entry with this instance, so that several clients can be
             ' told apart in one log.
-            Log.Log(CType(300, LogLevel), GetHashCode() & "::Exception occurred while connecting:", ex)
+            Log.Log(LogLevel.Warn, GetHashCode() & "::Exception occurred while connecting:", ex)
             HandleIoException(ex)
         Catch ex As WrappedSocketException
-            Log.Log(CType(300, LogLevel), GetHashCode() & "::Exception occurred while connecting:", ex)
+            Log.Log(LogLevel.Warn, GetHashCode() & "::Exception occurred while connecting:", ex)
             HandleSocketException(ex)
         Catch ex As TimeoutException
             ' A timeout while connecting is reported as ConnectionAbortedState, without
             ' running the stop sequence.
-            Log.Log(CType(300, LogLevel), GetHashCode() & "::Exception occurred while connecting:", ex)
+            Log.Log(LogLevel.Warn, GetHashCode() & "::Exception occurred while connecting:", ex)
             State = New ConnectionAbortedState
         Catch ex As DigitizerErrorException
-            Log.Log(CType(300, LogLevel), GetHashCode() & "::Exception occurred while connecting:", ex)
+            Log.Log(LogLevel.Warn, GetHashCode() & "::Exception occurred while connecting:", ex)
             StopWithState(ex.State)
         Catch ex As MeasurementProtocolException
-            Log.Log(CType(300, LogLevel), GetHashCode() & "::Exception occurred while connecting:", ex)
+            Log.Log(LogLevel.Warn, GetHashCode() & "::Exception occurred while connecting:", ex)
             HandleKlondikeProtocolException(ex)
         End Try
     End Sub
@@ -116,31 +116,31 @@ Public Class KlondikeClient : Implements IControlAKlondikeSession, IReportAKlond
             RegisterForLoopSequenceEvents()
             _loopSequence.Execute()
         Catch ex As DigitizerErrorException
-            Log.Log(CType(300, LogLevel), "Exception occurred while connected:", ex)
+            Log.Log(LogLevel.Warn, "Exception occurred while connected:", ex)
             StopWithState(ex.State)
         Catch ex As OfflineAfterRawReplayFinishedException
-            Log.Log(CType(300, LogLevel), "Exception occurred while connected:", ex)
+            Log.Log(LogLevel.Warn, "Exception occurred while connected:", ex)
             StopWithState(New OfflineAfterRawReplayFinishedState)
         Catch ex As OfflineAfterProfileMeasurementCountReachedException
-            Log.Log(CType(300, LogLevel), "Exception occurred while connected:", ex)
+            Log.Log(LogLevel.Warn, "Exception occurred while connected:", ex)
             StopWithState(New OfflineAfterProfileMeasurementCountReachedState)
         Catch ex As ApplyingSettingsFailedException
-            Log.Log(CType(300, LogLevel), "Exception occurred while connected:", ex)
+            Log.Log(LogLevel.Warn, "Exception occurred while connected:", ex)
             StopWithState(New ApplyingSettingsFailedState)
         Catch ex As MeasurementProtocolException
-            Log.Log(CType(300, LogLevel), "Exception occurred while connected:", ex)
+            Log.Log(LogLevel.Warn, "Exception occurred while connected:", ex)
             HandleKlondikeProtocolException(ex)
         Catch ex As KlondikeHostIsSwitchedOffByUserException
-            Log.Log(CType(300, LogLevel), "Exception occurred while connected:", ex)
+            Log.Log(LogLevel.Warn, "Exception occurred while connected:", ex)
             StopWithState(New NuggetIsSwitchedOffState)
         Catch ex As KlondikeHostIsEnteringSleepModeException
-            Log.Log(CType(300, LogLevel), "Exception occurred while connected:", ex)
+            Log.Log(LogLevel.Warn, "Exception occurred while connected:", ex)
             StopWithState(New SleepImminentState)
         Catch ex As KlondikeHostIsPoweringDownException
-            Log.Log(CType(300, LogLevel), "Exception occurred while connected:", ex)
+            Log.Log(LogLevel.Warn, "Exception occurred while connected:", ex)
             StopWithState(New NuggetIsPoweringDownState)
         Catch ex As FullResolutionWaveDownloadFailedException
-            Log.Log(CType(300, LogLevel), "Exception occurred while connected:", ex)
+            Log.Log(LogLevel.Warn, "Exception occurred while connected:", ex)
             StopWithState(New DownloadingWaveFailedState)
         Finally
             UnregisterFromLoopSequenceEvents()
@@ -211,7 +211,7 @@ Public Class KlondikeClient : Implements IControlAKlondikeSession, IReportAKlond
             _stopSequence.Execute()
             State = New OfflineState
         Catch ex As Exception
-            Log.Log(CType(300, LogLevel), "Exception occurred while disconnecting:", ex)
+            Log.Log(LogLevel.Warn, "Exception occurred while disconnecting:", ex)
             State = New DisconnectingFailedState
         End Try
     End Sub
@@ -221,7 +221,7 @@ Public Class KlondikeClient : Implements IControlAKlondikeSession, IReportAKlond
         Try
             _stopSequence.Execute()
         Catch ex As Exception
-            Log.Log(CType(300, LogLevel), "Exception during handling first exception:", ex)
+            Log.Log(LogLevel.Warn, "Exception during handling first exception:", ex)
         Finally
             State = offlineState
         End Try
@@ -334,7 +334,7 @@ Public Class KlondikeClient : Implements IControlAKlondikeSession, IReportAKlond
         Try
             _stopSequence.Execute()
         Catch ex As Exception
-            Log.Log(CType(300, LogLevel), "Exception during handling first exception:", ex)
+            Log.Log(LogLevel.Warn, "Exception during handling first exception:", ex)
         Finally
             State = errorState
         End Try
@@ -360,7 +360,7 @@ Public Class KlondikeClient : Implements IControlAKlondikeSession, IReportAKlond
 #End Region 'HandleException
 
     Public Sub [Stop]() Implements IControlAKlondikeSession.Stop
-        Log.Log(CType(600000, LogLevel), "Enter")
+        Log.Log(LogLevel.Trace, "Enter")
 
         ' Calling Stop when already offline only logs a warning. No state change is raised.
         If TypeOf (State) Is OfflineState Then
