@@ -363,11 +363,11 @@ Public Class YukonClient
     Private Sub HandleSocketException(ex As WrappedSocketException)
         ' These are Windows Sockets error codes. Any other code falls back to
         ' ConnectionErrorState.
-        If ex.ErrorCode = 10061 Then ' Connection refused
+        If ex.ErrorCode = SocketError.ConnectionRefused Then ' Connection refused
             State = New ConnectionRefusedErrorState
-        ElseIf ex.ErrorCode = 10060 Then ' Connection timed out
+        ElseIf ex.ErrorCode = SocketError.TimedOut Then ' Connection timed out
             State = New ConnectionTimedOutErrorState
-        ElseIf ex.ErrorCode = 10053 Then ' Connection aborted
+        ElseIf ex.ErrorCode = SocketError.ConnectionAborted Then ' Connection aborted
             State = New ConnectionAbortedErrorState
         Else
             State = New ConnectionErrorState

@@ -1,5 +1,6 @@
 Imports System.Diagnostics.CodeAnalysis
 Imports System.IO
+Imports System.Net.Sockets
 Imports Obdedex.LogWrapper
 Imports Talbelia.Klondike.KlondikeClient.Contracts
 Imports Talbelia.Klondike.KlondikeClient.Contracts.Exceptions
@@ -304,11 +305,11 @@ Public Class KlondikeClient : Implements IControlAKlondikeSession, IReportAKlond
     Private Sub HandleSocketException(ex As WrappedSocketException)
         ' Each recognised error code maps to its own state. Any other code falls through to
         ' ConnectionErrorState.
-        If ex.ErrorCode = 10061 Then
+        If ex.ErrorCode = SocketError.ConnectionRefused Then
             State = New HostNotFoundErrorState
-        ElseIf ex.ErrorCode = 10060 Then
+        ElseIf ex.ErrorCode = SocketError.TimedOut Then
             State = New NuggetNotFoundErrorState
-        ElseIf ex.ErrorCode = 10053 Then
+        ElseIf ex.ErrorCode = SocketError.ConnectionAborted Then
             State = New ConnectionAbortedState
         Else
             State = New ConnectionErrorState
