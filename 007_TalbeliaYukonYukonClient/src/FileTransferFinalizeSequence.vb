@@ -14,17 +14,17 @@ Public Class FileTransferFinalizeSequence
 
 #Region "Fields"
 
-    Private ReadOnly _parameters As Dictionary(Of Type, IExecuteACommand)
+    Private ReadOnly _commands As Dictionary(Of Type, IExecuteACommand)
     Private Shared ReadOnly Log As Logger = New Logger(GetType(FileTransferFinalizeSequence).FullName)
 
 #End Region
 
 #Region "Constructor"
 
-    Public Sub New(parameters As Dictionary(Of Type, IExecuteACommand))
+    Public Sub New(commands As Dictionary(Of Type, IExecuteACommand))
 
         ' The dictionary is kept by reference, so later changes to it are seen by Execute.
-        _parameters = parameters
+        _commands = commands
 
     End Sub
 
@@ -44,7 +44,7 @@ Public Class FileTransferFinalizeSequence
 
             ' The command must be registered under GetType(IFinalizeFileTransfer). A missing
             ' key throws KeyNotFoundException, which is not wrapped.
-            Dim result = CType(_parameters(GetType(IFinalizeFileTransfer)), IFinalizeFileTransfer).Execute(data)
+            Dim result = CType(_commands(GetType(IFinalizeFileTransfer)), IFinalizeFileTransfer).Execute(data)
 
             Return YukonDataDictionary.Convert(result)
 

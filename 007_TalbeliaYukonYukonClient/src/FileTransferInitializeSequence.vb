@@ -14,18 +14,18 @@ Public Class FileTransferInitializeSequence
 
 #Region "Fields"
 
-    Private ReadOnly _parameters As Dictionary(Of Type, IExecuteACommand)
+    Private ReadOnly _commands As Dictionary(Of Type, IExecuteACommand)
     Private Shared ReadOnly Log As Logger = New Logger(GetType(FileTransferInitializeSequence).FullName)
 
 #End Region
 
 #Region "Constructor"
 
-    Public Sub New(parameters As Dictionary(Of Type, IExecuteACommand))
+    Public Sub New(commands As Dictionary(Of Type, IExecuteACommand))
 
         ' The dictionary is kept by reference, so commands registered in it later are still
         ' found.
-        _parameters = parameters
+        _commands = commands
 
     End Sub
 
@@ -41,7 +41,7 @@ Public Class FileTransferInitializeSequence
 
             ' A missing IInitializeFileTransfer key throws KeyNotFoundException, and that is
             ' not wrapped.
-            Dim result = CType(_parameters(GetType(IInitializeFileTransfer)), IInitializeFileTransfer).Execute(data)
+            Dim result = CType(_commands(GetType(IInitializeFileTransfer)), IInitializeFileTransfer).Execute(data)
             Return YukonDataDictionary.Convert(result)
         Catch e As CommandErrorInReplyException
             ' Only a command error reported in the reply becomes a FileTransferException, with

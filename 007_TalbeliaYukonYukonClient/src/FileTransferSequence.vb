@@ -15,7 +15,7 @@ Public Class FileTransferSequence
 
 #Region "Fields"
 
-    Private ReadOnly _parameters As Dictionary(Of Type, IExecuteACommand)
+    Private ReadOnly _commands As Dictionary(Of Type, IExecuteACommand)
     Private Shared ReadOnly Log As Logger = New Logger(GetType(FileTransferSequence).FullName)
 
 #End Region
@@ -23,10 +23,10 @@ Public Class FileTransferSequence
 #Region "Constructor"
 
 
-    Public Sub New(parameters As Dictionary(Of Type, IExecuteACommand))
+    Public Sub New(commands As Dictionary(Of Type, IExecuteACommand))
 
         ' The dictionary is kept by reference, so later changes to it are seen by Execute.
-        _parameters = parameters
+        _commands = commands
 
     End Sub
 
@@ -46,7 +46,7 @@ Public Class FileTransferSequence
 
             ' The command must be registered under GetType(ITransferAFile). A missing key
             ' throws KeyNotFoundException, which is not wrapped.
-            Dim result = CType(_parameters(GetType(ITransferAFile)), ITransferAFile).Execute(data)
+            Dim result = CType(_commands(GetType(ITransferAFile)), ITransferAFile).Execute(data)
             Return YukonDataDictionary.Convert(result)
 
         Catch e As CommandErrorInReplyException
