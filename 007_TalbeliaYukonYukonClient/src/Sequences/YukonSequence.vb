@@ -673,9 +673,7 @@ Namespace Sequences
                 Dim newTuples As New IdTupleDictionary
                 newTuples.Add(SecondsUntilSleepingToken, secondsUntilSleeping)
 
-                Dim newTuple = newTuples
-
-                RaiseEvent PendingSleepTimeDataChanged(Me, New YukonDataEventArgs(YukonDataDictionary.Convert(newTuple)))
+                RaiseEvent PendingSleepTimeDataChanged(Me, New YukonDataEventArgs(YukonDataDictionary.Convert(newTuples)))
             End If
         End Sub
 
