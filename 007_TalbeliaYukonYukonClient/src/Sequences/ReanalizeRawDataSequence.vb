@@ -24,8 +24,8 @@ Namespace Sequences
         ''' results replace it, and the cached wave results for its DgId are merged in.
         ''' </summary>
         Public Function Execute(data As YukonDataDictionary) As YukonDataDictionary Implements ICanBeExecutedWithParameterAndResult(Of YukonDataDictionary, YukonDataDictionary).Execute
-            Dim asyncCommand = TryCast(_commands(GetType(IReanalizeRawData)), IReanalizeRawData)
-            Dim result = asyncCommand.Execute(data)
+            Dim reanalizeCommand = TryCast(_commands(GetType(IReanalizeRawData)), IReanalizeRawData)
+            Dim result = reanalizeCommand.Execute(data)
 
             If result.ContainsKey(ResultsToken) Then
                 ' From here on, result is the nested dictionary, and the outer reply entries are
