@@ -42,8 +42,8 @@ Public Class KlondikeClient : Implements IControlAKlondikeSession, IReportAKlond
 
         ' The loop sequence built by the factory is wrapped in a LoopSequence. Start and stop
         ' come straight from the factory, and all three share the same commands.
-        Dim kcs = commandsFactory.GetCommands(commandsTransporter)
-        Dim factory As New KlondikeSequenceFactory(kcs, DependencyFactory.GetDependency(Of ICanSleep)())
+        Dim commands = commandsFactory.GetCommands(commandsTransporter)
+        Dim factory As New KlondikeSequenceFactory(commands, DependencyFactory.GetDependency(Of ICanSleep)())
         Dim loopSequence = factory.CreateKlondikeSequence()
         _startSequence = factory.StartSequence
         _loopSequence = New LoopSequence(loopSequence, DependencyFactory.GetDependency(Of ICanSleep)())
