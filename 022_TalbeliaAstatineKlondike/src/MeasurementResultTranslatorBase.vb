@@ -119,8 +119,7 @@ Public MustInherit Class MeasurementResultTranslatorBase
         ' A full-key entry wins over the split lookup. Otherwise "DgSamplesPerSecond" is
         ' looked up as sensor "Dg" and type "SamplesPerSecond".
         If TypeAndUnitAndSensorDictionary.Default.ContainsKey(key) Then
-            Dim v = TypeAndUnitAndSensorDictionary.Default(key)
-            Return v
+            Return TypeAndUnitAndSensorDictionary.Default(key)
         ElseIf TypeAndUnitDictionary.Default.ContainsKey(typeKey) AndAlso SensorDictionary.Default.ContainsKey(sensorKey) Then
             Dim sensorType = SensorDictionary.Default(sensorKey)
             Dim typeAndUnit = TypeAndUnitDictionary.Default(typeKey)
