@@ -351,7 +351,7 @@ Public NotInheritable Class TypeAndUnitDictionary
         End With
         ' This must run after every Add above, because the reverse map is only filled from the
         ' entries present at this point.
-        _singleton.PopulateKeyForSensorDictionary()
+        _singleton.PopulateItemKeyFromItemTypeDictionary()
     End Sub
 
     Public Function GetItemTypeKey(ByVal itemType As ItemType) As String
@@ -368,7 +368,7 @@ Public NotInheritable Class TypeAndUnitDictionary
         MyBase.Add(key, typeAndUnit)
     End Sub
 
-    Private Sub PopulateKeyForSensorDictionary()
+    Private Sub PopulateItemKeyFromItemTypeDictionary()
         For Each typeAndUnitEntry In Me
             ' Add throws ArgumentException if two keys share one ItemType, so each ItemType
             ' may appear only once in the table.
