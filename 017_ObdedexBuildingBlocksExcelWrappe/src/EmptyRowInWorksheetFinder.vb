@@ -30,28 +30,28 @@ Public Class EmptyRowInWorksheetFinder
     ''' Otherwise it scans below the used range. Non-positive values mean not found.
     ''' </summary>
     Private Shared Function GetFirstBlankRow(ByVal worksheet As Microsoft.Office.Interop.Excel.Worksheet) As Long
-        Dim dummy As Long = -2
+        Dim emptyRowNumber As Long = -2
         Dim usedRange = worksheet.UsedRange
 
         If ThereIsAnEmptyCellInTheFirstColumn(usedRange) Then
-            dummy = GoThroughAllRowsWhereInTheFirstColumnIsAEmptyCell(worksheet)
+            emptyRowNumber = GoThroughAllRowsWhereInTheFirstColumnIsAEmptyCell(worksheet)
         End If
 
-        If dummy <= 0L Then
+        If emptyRowNumber <= 0L Then
             ' An empty sheet still reports a used range of A1, so cell A1 is checked as well.
             If SheetIsAVirgin(worksheet) Then
-                dummy = 1
+                emptyRowNumber = 1
             Else
                 Dim rangeAfterUsedRange As Microsoft.Office.Interop.Excel.Range = GetRangeAfterUsedRange(worksheet, usedRange)
-                dummy = GetFirstEmptyRowInRange(worksheet, rangeAfterUsedRange)
+                emptyRowNumber = GetFirstEmptyRowInRange(worksheet, rangeAfterUsedRange)
             End If
         End If
 
         ' Neither search found a row; the sentinel value is put in the message.
-        If dummy <= 0L Then
-            Throw New EmptyRowFinderException(String.Format("Could not find an empty row. There are no blank rows available. ({0})", dummy))
+        If emptyRowNumber <= 0L Then
+            Throw New EmptyRowFinderException(String.Format("Could not find an empty row. There are no blank rows available. ({0})", emptyRowNumber))
         End If
-        Return dummy
+        Return emptyRowNumber
     End Function
 
     Private Shared Function GetRangeAfterUsedRange(ByVal worksheet As Microsoft.Office.Interop.Excel.Worksheet, ByVal usedRange As Microsoft.Office.Interop.Excel.Range) As Microsoft.Office.Interop.Excel.Range
@@ -59,9 +59,9 @@ Public Class EmptyRowInWorksheetFinder
         Dim columns As Integer = worksheet.Cells.Columns.Count
         ' First row below the used range. A range starting at row 3 and spanning 8 rows gives row
         ' 11.
-        Dim Item = worksheet.Cells(usedRange.Row + usedRange.Rows.Count, 1)
-        Dim cellS = worksheet.Cells(rows, columns)
-        Return worksheet.Range(Item, cellS)
+        Dim firstCellBelowUsedRange = worksheet.Cells(usedRange.Row + usedRange.Rows.Count, 1)
+        Dim lastCell = worksheet.Cells(rows, columns)
+        Return worksheet.Range(firstCellBelowUsedRange, lastCell)
     End Function
 
     Private Shared Function ThereIsAnEmptyCellInTheFirstColumn(ByVal usedRange As Microsoft.Office.Interop.Excel.Range) As Boolean
@@ -77,18 +77,18 @@ Public Class EmptyRowInWorksheetFinder
     End Function
 
     Private Shared Function GetFirstEmptyRowInRange(ByVal worksheet As Microsoft.Office.Interop.Excel.Worksheet, ByVal range As Microsoft.Office.Interop.Excel.Range) As Long
-        Dim dummy As Long = -4
+        Dim emptyRowNumber As Long = -4
 
         For Each currentRange As Microsoft.Office.Interop.Excel.Range In range
             ' CountA of zero means no cell in the entire row holds anything, including columns
             ' outside the used range.
             If worksheet.Application.WorksheetFunction.CountA(currentRange.EntireRow) = 0 Then
-                dummy = currentRange.Row
+                emptyRowNumber = currentRange.Row
                 Exit For
             End If
         Next
 
-        Return dummy
+        Return emptyRowNumber
     End Function
 
     Private Shared Function SheetIsAVirgin(ByVal worksheet As Microsoft.Office.Interop.Excel.Worksheet) As Boolean
