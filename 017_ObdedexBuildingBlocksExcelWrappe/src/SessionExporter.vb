@@ -28,10 +28,10 @@ Friend Class SessionExporter
         ' Item2 to Item2 + cells.Count - 1. For example, start (2,1) with 3 records gives format 0
         ' on (2,1)-(2,3) and format 1 on (3,1)-(3,3).
         For i As Integer = 0 To columnFormats.Count - 1
-            Dim startRow = startCell.Item1 + i
-            Dim startColumn = startCell.Item2
-            Dim targetStartCell = ExcelAddressTranslator.Translate(startRow, startColumn)
-            Dim targetEndCell = ExcelAddressTranslator.Translate(startRow, startColumn + maxRowCount - 1)
+            Dim column = startCell.Item1 + i
+            Dim startRow = startCell.Item2
+            Dim targetStartCell = ExcelAddressTranslator.Translate(column, startRow)
+            Dim targetEndCell = ExcelAddressTranslator.Translate(column, startRow + maxRowCount - 1)
             Dim range As IAmARange = worksheet.GetRange(targetStartCell, targetEndCell)
             SetNumberFormat(columnFormats(i), range)
         Next
