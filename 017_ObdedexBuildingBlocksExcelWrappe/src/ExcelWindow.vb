@@ -84,11 +84,11 @@ Partial Public Class ExcelWindow
                 Dim heightDelta As Double = (newPosition.Height - _oldPosition.Height)
                 'Factor 1.333333 will convert points to pixels.
                 'In Windows (DPI function gives you points to pixel (dots) conversion at 96 dots per inch (dpi).
-                Const pointsToCms As Double = 1.333333
+                Const pointsToPixels As Double = 1.333333
                 ' Example: a width change from 600 to 630 points gives a delta of 30, reported
                 ' as about 40 pixels.
-                widthDelta *= pointsToCms
-                heightDelta *= pointsToCms
+                widthDelta *= pointsToPixels
+                heightDelta *= pointsToPixels
                 RaiseEvent WindowSizeChanged(Me, New ExcelWindowSizeChangedEventArgs(widthDelta, heightDelta))
             End If
             ' Runs after every normal-state resize, whether or not the event fired, so the
