@@ -137,7 +137,7 @@ Public Class WindowResizeMonitor
         Else
             ' Without an injected dispatcher, a new wrapper over the companion's dispatcher is
             ' built on each call.
-            Return DirectCast(New DispatcherWrapper(_companionWindow.Dispatcher), IDispatcherWrapper)
+            Return New DispatcherWrapper(_companionWindow.Dispatcher)
         End If
     End Function
 
