@@ -39,7 +39,7 @@ Public Class IndexFileHelper
                              ' "index_123.json" splits into {"index", "123", "json"}. A
                              ' non-numeric middle part makes the conversion below throw.
                              Dim parts = f.Name.Split("_"c, "."c)
-                             Dim idx As Long = CType(0, Long)
+                             Dim idx As Long = 0
                              If parts.Length = 3 Then
                                idx = CType(parts(1), Long)
                              End If
