@@ -29,7 +29,7 @@ Public Class SessionInfoFileHandler
       Dim lines As String() = infoContent.Split(New String() {Environment.NewLine}, StringSplitOptions.RemoveEmptyEntries)
       For i As Integer = 0 To lines.Length - 1
         If lines(i).EndsWith(TitleIdentifier) Then
-          lines(i) = $"{title}{Chr(9)}{TitleIdentifier}"
+          lines(i) = $"{title}{vbTab}{TitleIdentifier}"
           Exit For
         End If
       Next
