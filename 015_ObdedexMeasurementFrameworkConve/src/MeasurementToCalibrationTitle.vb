@@ -20,10 +20,10 @@ Public Class MeasurementToCalibrationTitle
 		If value Is Nothing Then Return ""
 		Dim item As MeasurementItem = MeasurementItemFilter.Filter(value, Talbelia.Devices.AccuGold.Definitions.ItemTypes.CalibrationTitle)
 		If item Is Nothing Then Return ""
-		Dim measurementProfile As ValueOfString = TryCast(item.Result, ValueOfString)
-		If measurementProfile Is Nothing Then Return ""
+		Dim calibrationTitle As ValueOfString = TryCast(item.Result, ValueOfString)
+		If calibrationTitle Is Nothing Then Return ""
 		' A result of "Dose" displays as "Dose Calibration".
-		Return measurementProfile.Data & " Calibration"
+		Return calibrationTitle.Data & " Calibration"
 	End Function
 
 	Public Function ConvertBack(value As Object, targetType As Type, parameter As Object, culture As CultureInfo) As Object Implements IValueConverter.ConvertBack

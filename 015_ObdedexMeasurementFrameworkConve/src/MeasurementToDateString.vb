@@ -20,12 +20,12 @@ Public Class MeasurementToDateString
 		If value Is Nothing Then Return ""
 		Dim item As MeasurementItem = MeasurementItemFilter.Filter(value, Talbelia.Devices.AccuGold.Definitions.ItemTypes.StartTime)
 		If item Is Nothing Then Return ""
-		Dim measurementProfile As ValueOfDateTime = TryCast(item.Result, ValueOfDateTime)
-		If measurementProfile Is Nothing Then Return ""
+		Dim startTime As ValueOfDateTime = TryCast(item.Result, ValueOfDateTime)
+		If startTime Is Nothing Then Return ""
 
 		' ToShortDateString uses the thread's current culture, not the culture passed to
 		' Convert.
-		Return measurementProfile.Data.ToShortDateString()
+		Return startTime.Data.ToShortDateString()
 	End Function
 
 	Public Function ConvertBack(value As Object, targetType As Type, parameter As Object, culture As CultureInfo) As Object Implements IValueConverter.ConvertBack

@@ -21,12 +21,12 @@ Public Class MeasurementToTimeString
 		Dim ShortTimeNotApplicable As String = String.Empty
 		Dim item As MeasurementItem = MeasurementItemFilter.Filter(value, Talbelia.Devices.AccuGold.Definitions.ItemTypes.StartTime)
 		If item Is Nothing Then Return ShortTimeNotApplicable
-		Dim measurementProfile As ValueOfDateTime = TryCast(item.Result, ValueOfDateTime)
-		If measurementProfile Is Nothing Then Return ShortTimeNotApplicable
+		Dim startTime As ValueOfDateTime = TryCast(item.Result, ValueOfDateTime)
+		If startTime Is Nothing Then Return ShortTimeNotApplicable
 
 		' ToShortTimeString uses the thread's current culture, not the culture passed to
 		' Convert.
-		Return measurementProfile.Data.ToShortTimeString
+		Return startTime.Data.ToShortTimeString
 	End Function
 
 	Public Function ConvertBack(value As Object, targetType As Type, parameter As Object, culture As CultureInfo) As Object Implements IValueConverter.ConvertBack
