@@ -22,12 +22,12 @@ Public Class MeasurementToErrorMessage
 		Dim item As MeasurementItem = MeasurementItemFilter.Filter(value, ItemTypes.ErrorMessage)
 		If item Is Nothing Then Return ""
 		' Always uses the standard formats, whatever the binding parameter is.
-		Dim dummyFormat As Format = StandardFormatFactory.StandardFormats.Format(item)
+		Dim format As Format = StandardFormatFactory.StandardFormats.Format(item)
 		' A format without a string representation gives an empty message.
-		If Not dummyFormat.SupportsStringRepresentation Then Return ""
+		If Not format.SupportsStringRepresentation Then Return ""
 		' Formats with the thread's current culture rather than the culture argument, and
 		' returns only the value part without a unit.
-		Dim valueData As String = dummyFormat.FormatToStringRepresentation(item, Thread.CurrentThread.CurrentCulture).Value
+		Dim valueData As String = format.FormatToStringRepresentation(item, Thread.CurrentThread.CurrentCulture).Value
 		Return valueData
 	End Function
 
