@@ -27,8 +27,7 @@ Public Class MeasurementToErrorMessage
 		If Not format.SupportsStringRepresentation Then Return ""
 		' Formats with the thread's current culture rather than the culture argument, and
 		' returns only the value part without a unit.
-		Dim valueData As String = format.FormatToStringRepresentation(item, Thread.CurrentThread.CurrentCulture).Value
-		Return valueData
+		Return format.FormatToStringRepresentation(item, Thread.CurrentThread.CurrentCulture).Value
 	End Function
 
 	Public Function ConvertBack(value As Object, targetType As Type, parameter As Object, culture As CultureInfo) As Object Implements IValueConverter.ConvertBack
