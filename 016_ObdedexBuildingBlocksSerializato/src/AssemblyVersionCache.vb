@@ -19,8 +19,7 @@ Public Class AssemblyVersionCache
     ''' Keyed on name alone, so different versions of one library share a single entry.
     ''' </summary>
     Protected Function GetKeyForItem(ByVal i As AssemblyNameParts) As String
-        Dim key As String = i.Name
-        Return key
+        Return i.Name
     End Function
 
     Public Overloads Function Contains(ByVal i As AssemblyNameParts) As Boolean
