@@ -30,7 +30,7 @@ namespace Obdedex.LogWrapper
             // A null loggerName makes the dictionary throw ArgumentNullException.
             if(!_loggerMap.ContainsKey(loggerName))
             {
-                _loggerMap.Add(loggerName, (IWriteLogs)_createLogWriter(loggerName, _output));
+                _loggerMap.Add(loggerName, _createLogWriter(loggerName, _output));
             }
 
             return _loggerMap[loggerName];
