@@ -15,7 +15,7 @@ Namespace Algorithms
 
         Public Function Calculate(inputs As AlgorithmInputs) As ValueBase Implements IAlgorithmBase.Calculate
             If inputs Is Nothing Then Return Nothing
-            Dim numbers = inputs.Values.OfType(Of ValueOfDouble)().Select(Function(v) CDbl(v.Data)).ToList()
+            Dim numbers = inputs.Values.OfType(Of ValueOfDouble)().Select(Function(v) v.Data).ToList()
             Select Case numbers.Count
                 Case 0
                     Return Nothing
