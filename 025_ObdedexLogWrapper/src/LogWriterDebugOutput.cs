@@ -19,8 +19,7 @@ namespace Obdedex.LogWrapper
 			// outermost wrapper frame is the caller.
 			var frame = new StackFrame(frameCountToWrapper + 1);
 			var methodbase = frame.GetMethod();
-			var methodFullName = methodbase.DeclaringType.FullName + "." + methodbase.Name;
-			return methodFullName;
+			return methodbase.DeclaringType.FullName + "." + methodbase.Name;
 		}
 
 

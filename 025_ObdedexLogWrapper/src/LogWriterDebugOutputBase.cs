@@ -70,8 +70,7 @@ namespace Obdedex.LogWrapper
         protected static string FormatMessage(LogLevel level, string loggerName, string logStatement,
             string methodName)
         {
-            var message = level.ToString() + " " + loggerName + "." + methodName + Separator + logStatement;
-            return message;
+            return level.ToString() + " " + loggerName + "." + methodName + Separator + logStatement;
         }  
     }
 }
