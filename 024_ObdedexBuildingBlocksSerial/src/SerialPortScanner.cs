@@ -75,12 +75,12 @@ public abstract class SerialPortScanner : ISerialPortScanner
         if (!availablePortNames.Any())
             throw new DirectoryNotFoundException("No serial device found. No serial ports are available.");
 
-        var connectedPorts = TestAllPortsUntilFirstHit(availablePortNames);
+        var connectedPort = TestAllPortsUntilFirstHit(availablePortNames);
         // The default SerialPortInfo has no port name, which is how "nothing found" is detected.
-        if (string.IsNullOrEmpty(connectedPorts.PortName))
+        if (string.IsNullOrEmpty(connectedPort.PortName))
             throw new DirectoryNotFoundException("No connected serial device found.");
 
-        return connectedPorts;
+        return connectedPort;
     }
 
     private SerialPortInfo TestAllPortsUntilFirstHit(
