@@ -97,8 +97,7 @@ Public Class MeasuringSettingsJsonStorage
     ''' <returns>Task to await</returns>
     Public Async Function Delete(item As MeasuringSettingsSet) As Task Implements IEntityRepository(Of MeasuringSettingsSet).Delete
         ' The repository receives the full JSON form of the item, not just its Id.
-        Dim x As MeasuringSettingsJsonSchema = Me.Convert(item)
-        Await Me._repository.DeleteItemAsync(x)
+        Await Me._repository.DeleteItemAsync(Me.Convert(item))
     End Function
 
     Public Function DeleteAll() As Task Implements IEntityRepository(Of MeasuringSettingsSet).DeleteAll
