@@ -741,7 +741,7 @@ Public Class MeasurementLoop
     End Function
 
     Protected Sub EndMeasurementCycle()
-        Log.Log(CType(4000, LogLevel), "Measurement ended with {0}.", _runInfo(5))
+        Log.Log(LogLevel.Info, "Measurement ended with {0}.", _runInfo(5))
         _signalMeasurementCycleEnd = True
     End Sub
 
