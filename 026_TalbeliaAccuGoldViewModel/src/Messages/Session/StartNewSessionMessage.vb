@@ -3,21 +3,11 @@ Imports GalaSoft.MvvmLight.Messaging
 Namespace Messages.Session
 
     ''' <summary>
-    ''' Content is the file name; both classes share this shape but register separately.
+    ''' No payload; a separate type from StartNewJournalSessionMessage, so each registers
+    ''' independently.
     ''' </summary>
-    Public Class SessionOpenedMessage
-        Inherits GenericMessage(Of String)
-
-        Public Sub New(filename As String)
-            MyBase.New(filename)
-        End Sub
+    Public Class StartNewSessionMessage
+        Inherits MessageBase
     End Class
 
-    Public Class SessionSavedMessage
-        Inherits GenericMessage(Of String)
-
-        Public Sub New(filename As String)
-            MyBase.New(filename)
-        End Sub
-    End Class
 End Namespace
