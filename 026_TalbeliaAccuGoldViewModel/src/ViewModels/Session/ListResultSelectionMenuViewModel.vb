@@ -197,9 +197,8 @@ Namespace ViewModels.Session
             Dim items = New List(Of ResultSelectionMenuItem)
             items.Add(BuildResultSelectionItem(sensor, ItemTypes.DoseLengthProduct,
                                          New ItemType() {ItemTypes.DoseLengthProduct, ItemTypes.DoseLengthProductRoi1, ItemTypes.DoseLengthProductRoi2, ItemTypes.DoseLengthProductRoi3}))
-            ' This fifth variant is the overall dose area product rate item type, as written.
             items.Add(BuildResultSelectionItem(sensor, ItemTypes.DoseLengthProductRate,
-                                         New ItemType() {ItemTypes.DoseLengthProductRate, ItemTypes.DoseLengthProductRateRoi1, ItemTypes.DoseLengthProductRateRoi2, ItemTypes.DoseLengthProductRateRoi3, ItemTypes.OverallDoseAreaProductRate}))
+                                         New ItemType() {ItemTypes.DoseLengthProductRate, ItemTypes.DoseLengthProductRateRoi1, ItemTypes.DoseLengthProductRateRoi2, ItemTypes.DoseLengthProductRateRoi3, ItemTypes.OverallDoseLengthProductRate}))
             items.Add(BuildResultSelectionItem(sensor, ItemTypes.DoseLengthProductPerPulse,
                                          New ItemType() {ItemTypes.DoseLengthProductPerPulse, ItemTypes.DoseLengthProductPerPulseRoi1, ItemTypes.DoseLengthProductPerPulseRoi2, ItemTypes.DoseLengthProductPerPulseRoi3}))
             items.Add(BuildResultSelectionItem(sensor, ItemTypes.DoseLengthProductPermAs,
