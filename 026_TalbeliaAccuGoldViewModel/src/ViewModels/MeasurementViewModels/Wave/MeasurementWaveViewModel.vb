@@ -375,11 +375,10 @@ Namespace ViewModels.MeasurementViewModels.Wave
 		End Sub
 
 		Private Sub UpdateYCursorValues(mouseY As Double)
-			' Operator precedence makes this read as (waves present and no earlier reading) OrElse
-			' moved more than 1 DIP. While the old value is NaN the difference is NaN and fails
-			' the second test, so only the first test can start the readouts.
-			If (RenderedWaves IsNot Nothing AndAlso Double.IsNaN(_oldMouseYValue)) OrElse
-					Math.Abs(mouseY - _oldMouseYValue) > 1 Then
+			' With waves present, the readouts start at the first reading and then follow moves of
+			' more than 1 DIP.
+			If RenderedWaves IsNot Nothing AndAlso (Double.IsNaN(_oldMouseYValue) OrElse
+					Math.Abs(mouseY - _oldMouseYValue) > 1) Then
 				YCursorValues = RenderedWaves.GetValuesByMouseYDip(mouseY, 4)
 				_oldMouseYValue = mouseY
 			End If
