@@ -10,10 +10,10 @@ Public Class MeasurementCreatorConfigurationTests
 
     ''' <summary>
     ''' Five pulses of 20 ms every 100 ms at 1 Gy/s, sampled every ms: the pulse average duration is
-    ''' the pulses' width, not their period.
+    ''' the pulses' width, and the pulse repetition period their period.
     ''' </summary>
     <Fact>
-    Public Sub PulseAverageDurationIsThePulseWidth()
+    Public Sub PulseAverageDurationIsTheWidthAndPulseRepetitionPeriodThePeriod()
         Dim samples = Enumerable.Range(0, 500).Select(Function(i) If(i Mod 100 < 20, 1.0F, 0.0F)).ToArray()
         Dim items = {Item(ItemTypes.DoseRateWave, Sensors.IonChamber, New ValueOfWave(New WaveData(samples, 0.0, 0.001), 4, StandardUnits.GrayPerSecond)),
                      Item(ItemTypes.TriggerSensor, Sensors.Digitizer, New ValueOfSensorType(Sensors.IonChamber)),
@@ -23,6 +23,8 @@ Public Class MeasurementCreatorConfigurationTests
 
         Dim duration = results.Single(Function(i) i.IdentifierTriple.ItemType.Equals(ItemTypes.PulseAverageDuration))
         Assert.Equal(0.02, CDbl(duration.Result.Data), 6)
+        Dim period = results.Single(Function(i) i.IdentifierTriple.ItemType.Equals(ItemTypes.PulseRepetitionPeriod))
+        Assert.Equal(0.1, CDbl(period.Result.Data), 6)
     End Sub
 
 End Class

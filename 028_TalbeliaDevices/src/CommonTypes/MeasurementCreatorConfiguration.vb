@@ -436,7 +436,7 @@ Namespace CommonTypes
 
             ' The period duration is also passed to AddPulseFrequency, so the frequency is derived
             ' from this instance.
-            AddPulseAlgorithm(pulsePeriodDuration, ItemTypes.PulseAverageDuration, GetInputFactoryForTriggerWave)
+            AddPulseAlgorithm(pulsePeriodDuration, ItemTypes.PulseRepetitionPeriod, GetInputFactoryForTriggerWave)
 
             AddPulseFrequency(pulsePeriodDuration)
 

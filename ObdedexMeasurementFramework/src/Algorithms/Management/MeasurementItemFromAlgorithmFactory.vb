@@ -38,18 +38,17 @@ Namespace Algorithms.Management
 
         ''' <summary>
         ''' Runs the entries in their order over the items. Each result joins the items the later
-        ''' entries see (replacing an input item of the same triple), so an entry can use what an
-        ''' earlier one computed (e.g. the main signal interval). Where two entries give the same
-        ''' triple, the earlier one's result stands. Returns the result items.
+        ''' entries see (replacing an item of the same triple), so an entry can use what an earlier
+        ''' one computed (e.g. the main signal interval). Returns the result items.
         ''' </summary>
         Public Shared Function CreateMeasurementItems(factories As IEnumerable(Of MeasurementItemFromAlgorithmFactory), items As IEnumerable(Of MeasurementItem)) As IList(Of MeasurementItem)
             Dim working = items.ToList()
             Dim results As New List(Of MeasurementItem)
             For Each factory In factories
                 For Each result In factory.CreateMeasurementItems(working)
-                    If results.Any(Function(i) i.IdentifierTriple.Equals(result.IdentifierTriple)) Then Continue For
                     working.RemoveAll(Function(i) i.IdentifierTriple.Equals(result.IdentifierTriple))
                     working.Add(result)
+                    results.RemoveAll(Function(i) i.IdentifierTriple.Equals(result.IdentifierTriple))
                     results.Add(result)
                 Next
             Next
