@@ -145,7 +145,7 @@ Namespace CommonTypes.Profiles
                 .Add(New Types.MeasurementItemIdentifierTriple(ItemTypes.DoseLengthProductRate, Sensors.DLPChamber, Me.DeviceType))
 
                 .Add(New Types.MeasurementItemIdentifierTriple(ItemTypes.DosePerPulse, Sensors.Multi, Me.DeviceType))
-                .Add(New Types.MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProductPerPulse, Sensors.IonChamber, Me.DeviceType))
+                .Add(New Types.MeasurementItemIdentifierTriple(ItemTypes.DoseLengthProductPerPulse, Sensors.DLPChamber, Me.DeviceType))
 
                 .Add(New Types.MeasurementItemIdentifierTriple(ItemTypes.PulseRate, Sensors.Digitizer, Me.DeviceType))
                 .Add(New Types.MeasurementItemIdentifierTriple(ItemTypes.TotalPulseCount, Sensors.Digitizer, Me.DeviceType))
@@ -160,7 +160,7 @@ Namespace CommonTypes.Profiles
         End Function
 
         ''' <summary>
-        ''' Unlike ProfileForAgmsDLPFluro, this adds DoseLengthProductPerPulse, Filtration and three
+        ''' Unlike ProfileForAgmsDLPFluro, this adds Filtration and three
         ''' mA items: Current, CurrentRate and CurrentPerPulse. It adds 16 items after the basic
         ''' ones, with the pulse counts placed directly after KiloVoltPeak.
         ''' </summary>
@@ -259,11 +259,11 @@ Namespace CommonTypes.Profiles
 
                 .Add(New Types.MeasurementItemIdentifierTriple(ItemTypes.KiloVoltPeak, Sensors.Multi, Me.DeviceType))
                 .Add(New Types.MeasurementItemIdentifierTriple(ItemTypes.Dose, Sensors.Multi, Me.DeviceType))
-                .Add(New Types.MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProduct, Sensors.DLPChamber, Me.DeviceType))
+                .Add(New Types.MeasurementItemIdentifierTriple(ItemTypes.DoseLengthProduct, Sensors.DLPChamber, Me.DeviceType))
                 .Add(New Types.MeasurementItemIdentifierTriple(ItemTypes.KVAverage, Sensors.Multi, Me.DeviceType))
                 .Add(New Types.MeasurementItemIdentifierTriple(ItemTypes.HVL, Sensors.Multi, Me.DeviceType))
                 .Add(New Types.MeasurementItemIdentifierTriple(ItemTypes.DoseRate, Sensors.Multi, Me.DeviceType))
-                .Add(New Types.MeasurementItemIdentifierTriple(ItemTypes.DoseAreaProductRate, Sensors.DLPChamber, Me.DeviceType))
+                .Add(New Types.MeasurementItemIdentifierTriple(ItemTypes.DoseLengthProductRate, Sensors.DLPChamber, Me.DeviceType))
                 .Add(New Types.MeasurementItemIdentifierTriple(ItemTypes.KVPPV, Sensors.Multi, Me.DeviceType))
                 .Add(New Types.MeasurementItemIdentifierTriple(ItemTypes.Filtration, Sensors.Multi, Me.DeviceType))
                 ' The pulse count is placed after the kV and dose readings, just before the
