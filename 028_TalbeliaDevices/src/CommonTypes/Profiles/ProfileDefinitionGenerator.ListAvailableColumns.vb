@@ -226,7 +226,7 @@ Namespace CommonTypes.Profiles
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseLengthProductPermAsRoi3, Sensors.DLPChamber, _deviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.Temperature, Sensors.DLPChamber, _deviceType))
                 '------------------------------------------------------------------------------------------------------------------------------
-                .Add(New MeasurementItemIdentifierTriple(ItemTypes.OverallDoseAreaProductRate, Sensors.DLPChamber, _deviceType))
+                .Add(New MeasurementItemIdentifierTriple(ItemTypes.OverallDoseLengthProductRate, Sensors.DLPChamber, _deviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.PeakAverageRate, Sensors.DLPChamber, _deviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.PeakAverageRateRoi1, Sensors.DLPChamber, _deviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.PeakAverageRateRoi2, Sensors.DLPChamber, _deviceType))
