@@ -99,9 +99,9 @@ Namespace CommonTypes.Profiles
             items.Add(New MeasurementItemIdentifierTriple(ItemTypes.HVL, Sensors.Multi, DeviceType))
             items.Add(New MeasurementItemIdentifierTriple(ItemTypes.Current, Sensors.mA, DeviceType))
             items.Add(New MeasurementItemIdentifierTriple(ItemTypes.CurrentRate, Sensors.mA, DeviceType))
-            ' Each profile ties DosePermAs to its own sensor: IonChamber here, Multi and DoseDiode
-            ' in two later profiles.
-            items.Add(New MeasurementItemIdentifierTriple(ItemTypes.DosePermAs, Sensors.IonChamber, DeviceType))
+            ' Each profile ties DosePermAs to a dose sensor it holds: DoseDiode here, Multi and
+            ' DoseDiode in two later profiles.
+            items.Add(New MeasurementItemIdentifierTriple(ItemTypes.DosePermAs, Sensors.DoseDiode, DeviceType))
             items.Add(New MeasurementItemIdentifierTriple(ItemTypes.UserComment, Sensors.Null, DeviceType))
 
             Return New ViewingProfile(profile_data)

@@ -119,10 +119,10 @@ Partial Public Class MeasureViewProfileMapper
             .Add(New MeasurementItemIdentifierTriple(ItemTypes.HVL, Sensors.Multi, DeviceType))
             .Add(New MeasurementItemIdentifierTriple(ItemTypes.Current, Sensors.mA, DeviceType))
             .Add(New MeasurementItemIdentifierTriple(ItemTypes.CurrentRate, Sensors.mA, DeviceType))
-            ' In this profile DosePermAs is read from Sensors.IonChamber. Other profiles take it
-            ' from Sensors.Multi or Sensors.DoseDiode, so copying this line into another profile
+            ' In this profile DosePermAs is read from Sensors.DoseDiode. Other profiles take it
+            ' from Sensors.Multi or Sensors.IonChamber, so copying this line into another profile
             ' changes which sensor supplies the value.
-            .Add(New MeasurementItemIdentifierTriple(ItemTypes.DosePermAs, Sensors.IonChamber, DeviceType))
+            .Add(New MeasurementItemIdentifierTriple(ItemTypes.DosePermAs, Sensors.DoseDiode, DeviceType))
         End With
 
         pData.ColumnCount = 3
