@@ -39,7 +39,7 @@ Namespace Helpers.Update
 
     Private Sub InitUpdater()
       _updaterCheckTimeAndDismiss = New DateAndDismissChecker()
-      _versionChecker = New VersionCheck("UPDATE_PRODUCT_ID")
+      _versionChecker = New VersionCheck(UpdateChecker.TalbeliaIdForAccuGold)
     End Sub
 
     Private Sub CheckForNewerVersion()
