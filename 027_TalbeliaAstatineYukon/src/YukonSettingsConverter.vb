@@ -56,8 +56,9 @@ Public Class YukonSettingsConverter
         Dim descriptorsCollection = GetMeasurementItems(descriptors)
         Dim connectedSensors = FilterConnectedSensors(descriptorsCollection, descriptors)
 
-        ' All standard trigger sensors are offered, whether or not they are connected.
-        Dim triggerSensors = YukonSettingsFactory.StandardTriggerSensorValues.Values.ToList()
+        ' Trigger choices are the connected sensors that are also standard trigger sensors,
+        ' ordered as in the standard list.
+        Dim triggerSensors = MergeSensors(connectedSensors, YukonSettingsFactory.StandardTriggerSensorValues)
 
         Dim convertedSettings = New List(Of YukonSetting)
         ' Output order follows StandardSettings, then the extra items below in call order. A

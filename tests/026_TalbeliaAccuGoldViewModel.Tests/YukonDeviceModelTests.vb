@@ -305,6 +305,17 @@ Public Class YukonDeviceModelTests
         Assert.Equal(ConnectionStatus.Offline, _connection.Last())
     End Sub
 
+    ''' <summary>
+    ''' The stand-in's descriptors report only the Multi sensor, so it alone is offered to trigger on.
+    ''' </summary>
+    <Fact>
+    Public Sub OnlyTheConnectedSensorsAreOfferedAsTriggerSensors()
+        StartUsbStandIn()
+
+        Dim triggerSensor = _reportedSettings.First().Single(Function(s) s.Identifier Is ItemTypes.TriggerSensor)
+        Assert.Equal(New Object() {Sensors.Multi}, triggerSensor.Cases.Select(Function(c) c.Data))
+    End Sub
+
     <Fact>
     Public Sub ASettingsChangeReachesTheDeviceAndComesBack()
         StartUsbStandIn()
