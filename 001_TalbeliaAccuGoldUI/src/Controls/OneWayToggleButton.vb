@@ -22,6 +22,7 @@ Namespace Controls
         ''' Touch runs the command directly without the base touch handling.
         ''' </summary>
         Protected Overrides Sub OnTouchDown(e As TouchEventArgs)
+            e.Handled = True
             If Command IsNot Nothing AndAlso Command.CanExecute(CommandParameter) Then
                 Command.Execute(CommandParameter)
             End If
