@@ -43,4 +43,10 @@ Partial Public Class MainViewCache
     Private Sub MainViewCache_Unloaded(sender As Object, e As RoutedEventArgs) Handles Me.Unloaded
         Content = Nothing
     End Sub
+
+    Private Sub MainViewCache_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
+        If _contentType IsNot Nothing AndAlso Content Is Nothing Then
+            InitContent(_contentType)
+        End If
+    End Sub
 End Class
