@@ -93,7 +93,11 @@ Namespace My
                     ' The type is recorded before New T() runs, so a nested request from the
                     ' constructor hits the check above.
                     s_WindowBeingCreated.Add(GetType(T), Nothing)
-                    Return New T()
+                    Try
+                        Return New T()
+                    Finally
+                        s_WindowBeingCreated.Remove(GetType(T))
+                    End Try
                 Else
                     Return instance
                 End If
