@@ -54,9 +54,14 @@ Public NotInheritable Class TcpStreamCreator
 	End Sub
 
 	Private Sub OnConnectRequestCallback(connectRequest As IAsyncResult)
-		' Only a client still held by this creator has its connect completed.
-		If _tcpClient IsNot Nothing Then
-			_tcpClient.EndConnect(connectRequest)
+		' The connect is completed on the client that started it; a failed or closed
+		' connect is reported by CreateStream through Connected.
+		Dim client = TryCast(connectRequest.AsyncState, Contracts.ISpeakTcp)
+		If client IsNot Nothing Then
+			Try
+				client.EndConnect(connectRequest)
+			Catch ex As Exception
+			End Try
 		End If
 	End Sub
 End Class
