@@ -13,6 +13,7 @@ Public Class WindowResizeMonitor
     Private _companionWindow As Window
     Private _oldCompanionWindowPosition As Rect
     Private _companionWidthDelta As Double
+    Private ReadOnly _companionDeltaLock As New Object
     Private _companionResizeDelayTimer As System.Timers.Timer
     Private _mainWindow As IAmAWindow
     Private _mainWidthDelta As Double
@@ -87,17 +88,26 @@ Public Class WindowResizeMonitor
         ' on the computer then we need to include in the equation
         Dim scale As Double = GetDisplayScalingFactor()
         ' Example: a 40 unit growth at scale 1.5 becomes 60.
-        _companionWidthDelta *= scale
+        Dim companionWidthDelta As Double
+        SyncLock _companionDeltaLock
+            companionWidthDelta = _companionWidthDelta * scale
+            _companionWidthDelta = 0
+        End SyncLock
         Dim mainWindowData As WindowPosition = _nativeApi.GetWindowPosition(_mainWindow.WindowHandle)
         ' The main window gives up the width the companion gained, e.g. 1200 - 60 = 1140; a
         ' negative delta widens it.
-        Dim reducedWidth As Integer = CInt(mainWindowData.Width - _companionWidthDelta)
+        Dim reducedWidth As Integer = CInt(mainWindowData.Width - companionWidthDelta)
         Dim newMainWindowData As New WindowPosition(mainWindowData.Left, mainWindowData.Top, reducedWidth, mainWindowData.Height)
         _nativeApi.SetWindowPosition(_mainWindow.WindowHandle, newMainWindowData)
-        _companionWidthDelta = 0
         ' Re-attached only after a delay, so the SizeChanged raised by SetWindowPosition is
         ' not taken as a user resize.
-        DelayAction(Sub() AddHandler _mainWindow.WindowSizeChanged, AddressOf OnMainWindowSizeChanged)
+        DelayAction(Sub()
+                        Dim mainWindow As IAmAWindow = _mainWindow
+                        If _isMonitoringActive AndAlso mainWindow IsNot Nothing Then
+                            RemoveHandler mainWindow.WindowSizeChanged, AddressOf OnMainWindowSizeChanged
+                            AddHandler mainWindow.WindowSizeChanged, AddressOf OnMainWindowSizeChanged
+                        End If
+                    End Sub)
     End Sub
 
     Private Sub DelayAction(action As Action)
@@ -158,7 +168,9 @@ Public Class WindowResizeMonitor
             ' Restarting the timer debounces: deltas add up until no change arrives for _delay
             ' ms.
             _companionResizeDelayTimer.Stop()
-            _companionWidthDelta += widthDelta
+            SyncLock _companionDeltaLock
+                _companionWidthDelta += widthDelta
+            End SyncLock
             _companionResizeDelayTimer.Start()
         End If
         ' Always refreshed, so the next comparison is against the latest bounds.
