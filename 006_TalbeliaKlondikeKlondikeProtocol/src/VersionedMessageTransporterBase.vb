@@ -41,11 +41,13 @@ Public MustInherit Class VersionedMessageTransporterBase
         ' before Transporter.Close, since it cannot go out once the socket is released.
         If Transporter.IsSocketOpen Then
 
-            ' tell server to close its port
-            TellServerToCloseConnection()
-
-            ' release resources
-            Transporter.Close()
+            Try
+                ' tell server to close its port
+                TellServerToCloseConnection()
+            Finally
+                ' release resources
+                Transporter.Close()
+            End Try
         End If
     End Sub
 
