@@ -52,6 +52,9 @@ Namespace Sequences
             TotalChunks = 1
             While ChunkIndex < TotalChunks AndAlso Not Me.IsExecutionCanceled
                 Dim waveChunk As IdTupleDictionary = Me.GetWaveChunk(measurementId)
+                If Me.IsExecutionCanceled AndAlso fullWaveData IsNot Nothing Then
+                    Exit While
+                End If
                 TotalChunks = ExtractTotalChunks(waveChunk)
                 AppendWaveChunk(fullWaveData, waveChunk)
                 ChunkIndex += 1
