@@ -176,6 +176,7 @@ Namespace Sequences
             _fileTransferIsPending = False
             _fileTransferFinalizeIsPending = False
             _fileTransferParameters = Nothing
+            _fileTransferAbortIsPending = False
         End Sub
 
         ''' <summary>
