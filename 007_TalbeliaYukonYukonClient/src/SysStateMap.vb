@@ -15,6 +15,8 @@ Public NotInheritable Class SysStateMap
     ''' </summary>
     Private Shared _default As Dictionary(Of String, YukonStateBase)
 
+    Private Shared ReadOnly _defaultLock As New Object()
+
     ''' <summary>
     ''' Default map for this transformation
     ''' </summary>
@@ -23,10 +25,15 @@ Public NotInheritable Class SysStateMap
             ' Keys use the default case-sensitive comparer. The returned dictionary is the
             ' shared one, so an entry a caller adds is seen by all callers.
             If _default Is Nothing Then
-                _default = New Dictionary(Of String, YukonStateBase)
-                _default.Add("SleepPending", New SleepPendingState())
-                _default.Add("SleepImminent", New SleepImminentErrorState())
-                _default.Add("PoweringDown", New HostIsPoweringDownErrorState())
+                SyncLock _defaultLock
+                    If _default Is Nothing Then
+                        Dim map = New Dictionary(Of String, YukonStateBase)
+                        map.Add("SleepPending", New SleepPendingState())
+                        map.Add("SleepImminent", New SleepImminentErrorState())
+                        map.Add("PoweringDown", New HostIsPoweringDownErrorState())
+                        _default = map
+                    End If
+                End SyncLock
             End If
             Return _default
         End Get
