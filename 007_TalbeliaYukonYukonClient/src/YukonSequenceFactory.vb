@@ -121,7 +121,7 @@ Public Class YukonSequenceFactory
         If GetCachedFullResolutionWaveSequence Is Nothing Then Throw New ArgumentNullException(NameOf(GetCachedFullResolutionWaveSequence))
         If CancelGetCachedFullResolutionWaveSequence Is Nothing Then Throw New ArgumentNullException(NameOf(CancelGetCachedFullResolutionWaveSequence))
         ' A negative reconnect wait is rejected. Zero is allowed.
-        If WaitTimeForReconnectAfterException < 0 Then Throw New ArgumentNullException(NameOf(WaitTimeForReconnectAfterException))
+        If WaitTimeForReconnectAfterException < 0 Then Throw New ArgumentOutOfRangeException(NameOf(WaitTimeForReconnectAfterException))
         If CancelPendingSleepSequence Is Nothing Then Throw New ArgumentNullException(NameOf(CancelPendingSleepSequence))
         If StartManualRecordingSequence Is Nothing Then Throw New ArgumentNullException(NameOf(StartManualRecordingSequence))
         If StopManualRecordingSequence Is Nothing Then Throw New ArgumentNullException(NameOf(StopManualRecordingSequence))
