@@ -82,6 +82,7 @@ Public Class JournalIndex
             await Me.UpdateSessionTitle(title, metaInfo)
         End If
 
+        Return True
     End Function
 
     Private Async Function UpdateSessionTitle(ByVal title As String, ByVal session As SessionMetaInfo) As Task
@@ -185,6 +186,7 @@ Public Class JournalIndex
 
        ' A temporary session has no file yet, so it is saved first to give Copy a source.
        If Me.IsTempSession(sessionId) Then
+           Await _storage.AddOrUpdateItem(sessionMetaInfo)
            Me.SaveTempSession(sessionMetaInfo)
        End If
 
