@@ -184,6 +184,12 @@ Partial Public Class ColumnEditorDialog
         Dim sourceIndex = ActiveColumnsList.Items.IndexOf(sourceItem)
         Dim targetIndex = ActiveColumnsList.Items.IndexOf(targetColumn)
 
+        ' A target outside the active list has no insert position, so the drop is ignored.
+        If targetIndex < 0 Then
+            ClearInsertionMarker(targetItem)
+            Return
+        End If
+
         If sourceIndex < 0 Then
             Add(sourceItem, targetIndex)
         Else
