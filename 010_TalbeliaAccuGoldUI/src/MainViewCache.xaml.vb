@@ -37,6 +37,12 @@ Partial Public Class MainViewCache
         End If
     End Sub
 
+	Private Sub MainViewCache_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
+		If _contentType IsNot Nothing AndAlso Content Is Nothing Then
+			InitContent(_contentType)
+		End If
+	End Sub
+
 	Private Sub MainViewCache_Unloaded(sender As Object, e As RoutedEventArgs) Handles Me.Unloaded
         ' Detach the shared view so another instance can host it; an element has one parent.
         Content = Nothing
