@@ -296,8 +296,8 @@ Partial Public Class MainWindow
 
         BusyIndicator.IsIndeterminate = True
 
-        Me.Dispatcher.Invoke(Sub()
-                             End Sub)
+        Me.Dispatcher.Invoke(New Action(Sub()
+                                        End Sub), DispatcherPriority.Background)
     End Sub
 
     Private Sub OnHideWaitCursor(message As HideWaitCursorMessage)
