@@ -33,6 +33,13 @@ Public Class MeasurementWaveView
     Private Sub MeasurementWaveViewUnloaded(sender As Object, e As RoutedEventArgs) Handles Me.Unloaded
     End Sub
 
+    Private Sub MeasurementWaveViewDataContextChanged(sender As Object, e As DependencyPropertyChangedEventArgs) Handles Me.DataContextChanged
+        'Try to link the view model once DataContext is available
+        If Not _isLinked AndAlso TryCacheViewModel() Then
+            LinkViewModelWaveTarget()
+        End If
+    End Sub
+
     Private Sub OnIsVisibleChanged(sender As Object, e As DependencyPropertyChangedEventArgs)
         ' Changes arriving before caching and linking are dropped, not queued.
         If _isCached AndAlso _isLinked Then
