@@ -19,6 +19,10 @@ Public MustInherit Class NavigationPresenter
     ''' back. Entries are never removed here, so every view model shown stays referenced.
     ''' </summary>
     Private ReadOnly _contentPresenterCache As New Dictionary(Of ContentViewModelBase, ContentPresenter)
+    ''' <summary>
+    ''' The uncached presenter last added to Items, replaced by the next one.
+    ''' </summary>
+    Private _uncachedPresenter As ContentPresenter
     <CLSCompliant(False)>
     Protected ReadOnly TransitionPresenter As New TransitionPresenter
     ''' <summary>
@@ -153,6 +157,13 @@ Public MustInherit Class NavigationPresenter
         ' The new presenter starts at the old one's size, for example 800x600, before its own
         ' layout has run.
         newPresenter.RenderSize = oldPresenter.RenderSize
+
+        If Not TypeOf newValue Is ContentViewModelBase Then
+            If _uncachedPresenter IsNot Nothing Then
+                TransitionPresenter.Items.Remove(_uncachedPresenter)
+            End If
+            _uncachedPresenter = newPresenter
+        End If
 
         ' A cached presenter may already be in Items from an earlier visit.
         If Not TransitionPresenter.Items.Contains(newPresenter) Then
