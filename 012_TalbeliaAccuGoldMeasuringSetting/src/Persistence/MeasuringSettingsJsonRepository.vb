@@ -58,8 +58,8 @@ Public Class MeasuringSettingsJsonRepository
 
     Private Function LoadFromFile() As MeasuringSettingsSetContainerJsonSchema
         Dim indexPath = Path.Combine(_directory, _indexFileName)
-        ' Init never throws. If the file is still missing, the read below fails and an empty index
-        ' results.
+        ' Init never throws. If the file is still missing, the read below fails and the error is
+        ' thrown.
         If Not _fileSystem.FileExists(indexPath) Then Init()
 
         Dim index As MeasuringSettingsSetContainerJsonSchema = Nothing
@@ -69,10 +69,11 @@ Public Class MeasuringSettingsJsonRepository
             index = JsonConvert.DeserializeObject(Of MeasuringSettingsSetContainerJsonSchema)(content, New YukonDataJsonConverter)
         Catch e As Exception
             _log.Log(LogLevel.Error, $"Error while loading MeasuringSettings index from file {indexPath}", e)
+            Throw
         End Try
 
-        ' A missing, empty or unparsable file yields an empty container, so callers never get
-        ' Nothing. A later save replaces whatever the file held.
+        ' An empty file yields an empty container, so callers never get Nothing. An unreadable or
+        ' unparsable file throws, so no save replaces what the file held.
         If index Is Nothing Then
             _log.Log(LogLevel.Error, $"Could not load MeasuringSettings index from file {indexPath}")
             Return New MeasuringSettingsSetContainerJsonSchema
@@ -121,15 +122,19 @@ Public Class MeasuringSettingsJsonRepository
 
     Public Async Function GetAllItemsAsync() As Task(Of IEnumerable(Of MeasuringSettingsJsonSchema)) Implements IRepository(Of MeasuringSettingsJsonSchema).GetAllItemsAsync
         ' Load errors are only logged here, so this returns an empty list rather than throwing.
-        Return LoadFromFile().MeasuringSettings
+        Try
+            Return LoadFromFile().MeasuringSettings
+        Catch
+            Return New List(Of MeasuringSettingsJsonSchema)
+        End Try
     End Function
 
     Public Async Function AddItemAsync(item As MeasuringSettingsJsonSchema) As Task Implements IRepository(Of MeasuringSettingsJsonSchema).AddItemAsync
-        Dim index = LoadFromFile()
-        index = AddOrUpdate(index, item)
-        ' Only the save is wrapped in a settings error. Load problems have already become an empty
-        ' index.
+        ' Load and save problems are wrapped in a settings error, so a failed load never leads to
+        ' a save.
         Try
+            Dim index = LoadFromFile()
+            index = AddOrUpdate(index, item)
             SaveToFile(index)
         Catch ex As Exception
             _log.Log(LogLevel.Error, $"Error while saving MeasuringSettingsSet (id: {item.Id}) to MeasuringSettings index", ex)
