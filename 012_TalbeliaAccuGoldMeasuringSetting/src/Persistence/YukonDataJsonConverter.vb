@@ -28,7 +28,9 @@ Public Class YukonDataJsonConverter
 
     Public Overrides Function ReadJson(reader As JsonReader, objectType As Type, existingValue As YukonDataDictionary, hasExistingValue As Boolean, serializer As JsonSerializer) As YukonDataDictionary
         ' Consumes the whole object at the reader position and re-parses its text.
-        Dim json = serializer.Deserialize(Of JObject)(reader).ToString()
+        Dim obj = serializer.Deserialize(Of JObject)(reader)
+        If obj Is Nothing Then Return Nothing
+        Dim json = obj.ToString()
         Return ConvertFromJson(json)
     End Function
 
