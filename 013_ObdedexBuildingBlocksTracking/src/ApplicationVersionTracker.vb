@@ -265,9 +265,14 @@ Public Class ApplicationVersionTracker
                 Dim fileType = fileTypeKey.GetValue(Of String)("")
                 If String.IsNullOrEmpty(fileType) Then Continue For
                 Using fileTypeShellCommand = _registry.ClassesRootOpenSubkey(fileType)
-                    Dim defaultApp = fileTypeShellCommand.OpenSubKey("Shell\Open\Command").GetValue(Of String)("")
-                    Log.Debug("Application found in registry. Extension: {0}, Application: {1}", extension, defaultApp)
-                    apps.Add(New Tuple(Of String, String)(extension, defaultApp))
+                    If fileTypeShellCommand Is Nothing Then Continue For
+                    Using commandKey = fileTypeShellCommand.OpenSubKey("Shell\Open\Command")
+                        If commandKey Is Nothing Then Continue For
+                        Dim defaultApp = commandKey.GetValue(Of String)("")
+                        If defaultApp Is Nothing Then Continue For
+                        Log.Debug("Application found in registry. Extension: {0}, Application: {1}", extension, defaultApp)
+                        apps.Add(New Tuple(Of String, String)(extension, defaultApp))
+                    End Using
                 End Using
             End Using
         Next
