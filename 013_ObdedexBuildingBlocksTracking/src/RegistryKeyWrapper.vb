@@ -37,9 +37,10 @@ Friend Class RegistryKeyWrapper
     End Function
 
     Public Overrides Function OpenSubKey(subKeyName As String) As IWrapARegistryKey
-        ' Missing subkeys are not turned into Nothing here, unlike RegistryWrapper. Only
-        ' Dispose tolerates the empty wrapper.
-        Return New RegistryKeyWrapper(_key.OpenSubKey(subKeyName))
+        ' Missing subkeys are turned into Nothing here, as in RegistryWrapper.
+        Dim subKey = _key.OpenSubKey(subKeyName)
+        If subKey Is Nothing Then Return Nothing
+        Return New RegistryKeyWrapper(subKey)
     End Function
 
     Public Overrides Function GetValue(Of T)(keyName As String) As T
