@@ -40,9 +40,13 @@ Friend MustInherit Class RegistryKeyWrapperBase
     Protected MustOverride Sub SetDWordValue(Of T)(ByVal valueKeyName As String, ByVal value As T)
 
     Public Sub SetValue(ByVal valueKeyName As String, ByVal value As Boolean?) Implements IWrapARegistryKey.SetValue
-        ' Booleans are written through the DWORD hook, and a Nothing value is passed on
-        ' unchanged.
-        SetDWordValue(valueKeyName, value)
+        ' Booleans are written through the DWORD hook, and a Nothing value clears the value if it
+        ' is there.
+        If Not value.HasValue Then
+            If GetValueInternally(valueKeyName, Nothing) IsNot Nothing Then DeleteValue(valueKeyName)
+            Return
+        End If
+        SetDWordValue(valueKeyName, value.Value)
     End Sub
 
 #Region "Dispose"
