@@ -21,6 +21,9 @@ Public Class ItemTypeToUnitConverter
 		Dim unitString As String = String.Empty
 
 		Dim itemType As ItemType = TryCast(value, ItemType)
+		If itemType Is Nothing Then
+			Return unitString
+		End If
 		' A null culture falls back to the current culture, so formatting always receives a
 		' culture.
 		If culture Is Nothing Then
