@@ -82,6 +82,6 @@ Public Class MeasurementItemToTimeCursorFormat
 	End Function
 
 	Public Function ConvertBack(value As Object, targetType As Type, parameter As Object, culture As CultureInfo) As Object Implements IValueConverter.ConvertBack
-		Return Convert(value, targetType, parameter, culture)
+		Return Binding.DoNothing
 	End Function
 End Class
