@@ -33,12 +33,8 @@ Public Class AssemblyVersionCache
         If Me.ContainsKey(key) Then
             res = False
         Else
-            ' The update delegate keeps the stored value, so if another thread adds the key
-            ' after the check, its entry stays and True is still returned.
-            Me.AddOrUpdate(key, i,
-                         Function(ByVal existingKey As String, ByVal oldValue As AssemblyNameParts)
-                             Return oldValue
-                         End Function)
+            ' If another thread adds the key after the check, its entry stays and False is returned.
+            res = MyBase.TryAdd(key, i)
         End If
         Return res
     End Function
