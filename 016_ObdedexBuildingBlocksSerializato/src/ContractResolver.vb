@@ -71,7 +71,7 @@ Public NotInheritable Class ContractResolver
     Private Shared Sub ReplaceOldAssemblyName(typeNameParts As IEnumerable(Of TypeNameParts))
         For Each part In typeNameParts
             Dim assemblyName = part.Assembly.Name
-            If ChangedAssemblyNames.ContainsKey(assemblyName) Then
+            If assemblyName IsNot Nothing AndAlso ChangedAssemblyNames.ContainsKey(assemblyName) Then
                 part.Assembly.Name = ChangedAssemblyNames(assemblyName)
             End If
         Next
@@ -361,7 +361,7 @@ Public NotInheritable Class ContractResolver
     Private Shared Sub ReplaceOldVersionNumbers(typeNameParts As IEnumerable(Of TypeNameParts))
         Parallel.ForEach(typeNameParts, Sub(part)
                                             Dim originalAssembly As AssemblyNameParts = part.Assembly
-                                            If originalAssembly Is Nothing Then Return
+                                            If originalAssembly Is Nothing OrElse originalAssembly.Name Is Nothing Then Return
                                             If AssemblyVersionCache.Contains(originalAssembly) Then
                                                 part.Assembly = AssemblyVersionCache(originalAssembly)
                                                 Return
