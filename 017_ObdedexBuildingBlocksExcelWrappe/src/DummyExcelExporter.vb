@@ -49,9 +49,9 @@ Public Class DummyExcelExporter
     End Sub
 
     Public Sub ExportSessionAsync(cells As ICellCollection, columnFormats As IEnumerable(Of String), callback As Action(Of Exception), startCell As CellAddressComplete) Implements IExportToExcel.ExportSessionAsync
-        ' The task is not awaited. The callback runs at once with the configured exception,
-        ' possibly before the task body has run.
-        ExportSessionAsync(cells, columnFormats, startCell, False)
+        ' Waits for the task to finish without rethrowing its fault. The callback then runs with
+        ' the configured exception.
+        Task.WhenAny(ExportSessionAsync(cells, columnFormats, startCell, False)).Wait()
         callback(_exportException)
     End Sub
 
