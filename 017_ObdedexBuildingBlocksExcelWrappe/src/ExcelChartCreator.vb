@@ -152,10 +152,10 @@ Public NotInheritable Class ExcelChartCreator
         Dim endTime = New CellAddress(timeCol, startStopSamples.Item2 + headerRows + bufferRows)
         Dim times = CType(worksheet.GetRange(startTime, endTime), Range)
         Dim xAxis = CType(CType(chart, Microsoft.Office.Interop.Excel._Chart).Axes(Microsoft.Office.Interop.Excel.XlAxisType.xlCategory, Microsoft.Office.Interop.Excel.XlAxisGroup.xlPrimary), Microsoft.Office.Interop.Excel.Axis)
-        ' The format is built from the application culture. en-US gives "#,##0.00" and de-DE
-        ' gives "#.##0,00".
-        Dim decimalSeperator = My.Application.Culture.NumberFormat.NumberDecimalSeparator
-        Dim thousandsSeperator = My.Application.Culture.NumberFormat.NumberGroupSeparator
+        ' NumberFormat takes invariant format codes, so the format is "#,##0.00" whatever the
+        ' application culture is.
+        Dim decimalSeperator = "."
+        Dim thousandsSeperator = ","
 
         xAxis.CategoryNames = times.NativeRange
         xAxis.TickLabels.NumberFormat = "#" & thousandsSeperator & "##0" & decimalSeperator & "00"
