@@ -76,10 +76,10 @@ Partial Public Class ExcelWindow
             Dim size As New Size(window.Width, window.Height)
             Dim location = New Point(window.Left, window.Top)
             Dim newPosition = New Rect(location, size)
-            ' Fires only when left, top and bottom each moved less than 3 points, which in
-            ' effect means a drag of the right edge. Moves still refresh the stored position
+            ' Fires only when left and top each moved less than 3 points, which in
+            ' effect means a drag of the right or bottom edge. Moves still refresh the stored position
             ' below.
-            If IsEqualWithEpsilon(newPosition.Left, _oldPosition.Left, 3.0) AndAlso IsEqualWithEpsilon(newPosition.Top, _oldPosition.Top, 3.0) AndAlso IsEqualWithEpsilon(newPosition.Bottom, _oldPosition.Bottom, 3.0) Then 'Only fire changes width or height sizing event when the top or left location is not changed
+            If IsEqualWithEpsilon(newPosition.Left, _oldPosition.Left, 3.0) AndAlso IsEqualWithEpsilon(newPosition.Top, _oldPosition.Top, 3.0) Then 'Only fire changes width or height sizing event when the top or left location is not changed
                 Dim widthDelta As Double = (newPosition.Width - _oldPosition.Width)
                 Dim heightDelta As Double = (newPosition.Height - _oldPosition.Height)
                 'Factor 1.333333 will convert points to pixels.
