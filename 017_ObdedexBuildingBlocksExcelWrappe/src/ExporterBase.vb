@@ -1,9 +1,9 @@
 Friend MustInherit Class ExporterBase
     ''' <summary>
-    ''' A leading "=" or "@" would make Excel treat the text as a formula. A leading apostrophe
+    ''' A leading "=", "@", "+" or "-" would make Excel treat the text as a formula. A leading apostrophe
     ''' makes Excel store it as text, and the apostrophe is not displayed.
     ''' </summary>
-    Private Shared ReadOnly EvilChars() As String = {"=", "@"}
+    Private Shared ReadOnly EvilChars() As String = {"=", "@", "+", "-"}
     Protected Shared Sub InsertByRangeAssignment(cells As CellCollection, worksheet As IAmAWorksheet)
         ' Starts writing at column 1, row 1.
         InsertByRangeAssignment(New CellAddress(1, 1), cells, worksheet)
