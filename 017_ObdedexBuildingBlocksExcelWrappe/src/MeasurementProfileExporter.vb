@@ -16,7 +16,7 @@ Friend Class MeasurementProfileExporter
         InsertByRangeAssignment(startCell, cells, worksheet)
 
         Dim maxColumnCount As Integer = FindMaxColumnCount(cells)
-        FormatColumnHeader(GetRange(startCell, New CellAddress(startCell.Item1 + maxColumnCount, startCell.Item2), worksheet))
+        FormatColumnHeader(GetRange(startCell, New CellAddress(startCell.Item1 + maxColumnCount - 1, startCell.Item2), worksheet))
 
         Dim lastRowSum As Integer = 0
         ' Starts at row 2 because a group is closed when the next one begins, and row 1 always
@@ -27,11 +27,12 @@ Friend Class MeasurementProfileExporter
             ' and 3. At rowIndex 4, lastRowSum is 2, so sheet rows 2 to 4 are merged.
             Dim mergeFromY As Integer = startCell.Item2 + rowIndex - 1 - lastRowSum
             Dim mergeToY As Integer = startCell.Item2 + rowIndex - 1
-            ' The last row closes the final group, so the range is extended to include it.
-            If IsLastRow(cells, rowIndex) Then mergeToY += 1
+            ' When the last row continues the final group, the range is extended to include it.
+            If IsLastRow(cells, rowIndex) AndAlso cells(rowIndex)(0) Is Nothing Then mergeToY += 1
             If cells(rowIndex)(0) IsNot Nothing Or IsLastRow(cells, rowIndex) Then
                 MergeCells(GetRange(New CellAddress(startCell.Item1, mergeFromY), New CellAddress(startCell.Item1, mergeToY), worksheet))
                 AddBorder(GetRange(New CellAddress(startCell.Item1, mergeFromY), New CellAddress(startCell.Item1 + maxColumnCount - 1, mergeToY), worksheet))
+                If IsLastRow(cells, rowIndex) AndAlso cells(rowIndex)(0) IsNot Nothing Then AddBorder(GetRange(New CellAddress(startCell.Item1, mergeToY + 1), New CellAddress(startCell.Item1 + maxColumnCount - 1, mergeToY + 1), worksheet))
                 lastRowSum = 0
             Else
                 lastRowSum += 1
