@@ -66,10 +66,12 @@ Friend Class WaveExporter
                 correctedStart = 0
             End If
 
-            If correctedStop >= newSampleCount Then
-                ' The stop moves back by the dropped count plus one. For example, with 100 samples
-                ' cut to 60, stop 80 becomes 80 - 41 = 39.
-                correctedStop -= originalSampleCount - newSampleCount + 1
+            ' The stop falls back to the last kept sample, which follows the three wave header
+            ' rows. For example, with 100 rows cut to 60, stop 80 becomes 56.
+            Const waveHeaderRows As Integer = 3
+            Dim lastKeptSample = newSampleCount - waveHeaderRows - 1
+            If correctedStop > lastKeptSample Then
+                correctedStop = lastKeptSample
             End If
 
             result = New Tuple(Of Integer, Integer)(correctedStart, correctedStop)
