@@ -16,6 +16,11 @@ Public NotInheritable Class ItemTypeUnitAndValueDefinitionDictionary
     Private Shared _singletonDictionary As ItemTypeUnitAndValueDefinitionDictionary = Nothing
 
     ''' <summary>
+    ''' Guards the creation and reading of the single instance.
+    ''' </summary>
+    Private Shared ReadOnly _standardLock As New Object()
+
+    ''' <summary>
     ''' Gets the standard instance of the dictionary.
     ''' </summary>
     ''' <value>
@@ -26,9 +31,11 @@ Public NotInheritable Class ItemTypeUnitAndValueDefinitionDictionary
             ' The table is built on the first read of Standard, and every later read returns
             ' that same instance. It is never rebuilt after that, even if it holds only part
             ' of its entries.
-            If _singletonDictionary Is Nothing Then
-                CreateStandard()
-            End If
+            SyncLock _standardLock
+                If _singletonDictionary Is Nothing Then
+                    CreateStandard()
+                End If
+            End SyncLock
             ' Lookups hand back the stored tuple and its ValueBase object itself, not a copy,
             ' so every reader of Standard shares the same object per key. Standard is an
             ' ordinary Dictionary, so any Add, Remove or indexer assignment made through it
