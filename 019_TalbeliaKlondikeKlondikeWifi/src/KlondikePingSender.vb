@@ -19,8 +19,10 @@ Public Class KlondikePingSender
     ''' </summary>
     Public Function Ping(endpoint As Net.IPAddress) As Boolean Implements ISendKlondikePings.Ping
         Dim result As Boolean = False
-        Dim sender As New Net.NetworkInformation.Ping
-        Dim reply As Net.NetworkInformation.PingReply = sender.Send(endpoint, _timeout)
+        Dim reply As Net.NetworkInformation.PingReply
+        Using sender As New Net.NetworkInformation.Ping
+            reply = sender.Send(endpoint, _timeout)
+        End Using
         If reply.Status = Net.NetworkInformation.IPStatus.Success Then
             result = True
         End If
@@ -33,8 +35,10 @@ Public Class KlondikePingSender
     ''' </summary>
     Public Function GetPingTime(ByVal endpoint As Net.IPAddress) As Integer Implements ISendKlondikePings.GetPingTime
         Dim result As Integer = -1
-        Dim sender As New Net.NetworkInformation.Ping
-        Dim reply As Net.NetworkInformation.PingReply = sender.Send(endpoint, _timeout)
+        Dim reply As Net.NetworkInformation.PingReply
+        Using sender As New Net.NetworkInformation.Ping
+            reply = sender.Send(endpoint, _timeout)
+        End Using
         If reply.Status = Net.NetworkInformation.IPStatus.Success Then
             result = CInt(reply.RoundtripTime)
         End If
