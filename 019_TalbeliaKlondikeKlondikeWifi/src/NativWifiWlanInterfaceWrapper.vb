@@ -135,7 +135,7 @@ Public Class NativWifiWlanInterfaceWrapper
     Private Function BuildProfile(ByVal targetNetwork As NativeWifi.Wlan.WlanAvailableNetwork, ByVal password As String) As String
         Dim ssid As String = ConvertToString(targetNetwork.dot11Ssid)
         ' The SSID bytes as hex without separators: bytes 41 42 give "41-42", then "4142".
-        Dim ssidHex As String = BitConverter.ToString(System.Text.Encoding.Default.GetBytes(ssid))
+        Dim ssidHex As String = BitConverter.ToString(targetNetwork.dot11Ssid.SSID, 0, CInt(targetNetwork.dot11Ssid.SSIDLength))
         ssidHex = ssidHex.Replace("-", "")
 
         ' Root and most elements use the v1 profile schema; MacRandomization uses the v3
@@ -157,7 +157,7 @@ Public Class NativWifiWlanInterfaceWrapper
                     New XElement(XName.Get("security", "http://www.microsoft.com/networking/WLAN/profile/v1"),
                         New XElement(XName.Get("authEncryption", "http://www.microsoft.com/networking/WLAN/profile/v1"),
                             New XElement(XName.Get("authentication", "http://www.microsoft.com/networking/WLAN/profile/v1"), "WPA2PSK"),
-                            New XElement(XName.Get("encryption", "http://www.microsoft.com/networking/WLAN/profile/v1"), "TKIP"),
+                            New XElement(XName.Get("encryption", "http://www.microsoft.com/networking/WLAN/profile/v1"), If(targetNetwork.dot11DefaultCipherAlgorithm = NativeWifi.Wlan.Dot11CipherAlgorithm.TKIP, "TKIP", "AES")),
                             New XElement(XName.Get("useOneX", "http://www.microsoft.com/networking/WLAN/profile/v1"), "false")
                         ),
                         New XElement(XName.Get("sharedKey", "http://www.microsoft.com/networking/WLAN/profile/v1"),
@@ -177,9 +177,8 @@ Public Class NativWifiWlanInterfaceWrapper
     End Function
 
     Private Function ConvertToString(ByVal ssid As NativeWifi.Wlan.Dot11Ssid) As String
-        ' Reads only SSIDLength bytes of the fixed-size SSID array; ASCII turns any byte above
-        ' 127 into "?".
-        Return System.Text.Encoding.ASCII.GetString(ssid.SSID, 0, CInt(ssid.SSIDLength))
+        ' Reads only SSIDLength bytes of the fixed-size SSID array, decoded as UTF-8.
+        Return System.Text.Encoding.UTF8.GetString(ssid.SSID, 0, CInt(ssid.SSIDLength))
     End Function
 
     Private Sub WaitForWifiJoin()

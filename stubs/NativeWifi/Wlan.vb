@@ -52,6 +52,11 @@ Public NotInheritable Class Wlan
         Success = 0
     End Enum
 
+    Public Enum Dot11CipherAlgorithm
+        TKIP = 2
+        CCMP = 4
+    End Enum
+
     Public Structure Dot11Ssid
         Public SSIDLength As UInteger
         Public SSID As Byte()
@@ -60,6 +65,7 @@ Public NotInheritable Class Wlan
     Public Structure WlanAvailableNetwork
         Public profileName As String
         Public dot11Ssid As Dot11Ssid
+        Public dot11DefaultCipherAlgorithm As Dot11CipherAlgorithm
     End Structure
 
     Public Structure WlanProfileInfo
