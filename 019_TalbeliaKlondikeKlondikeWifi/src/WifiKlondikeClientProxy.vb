@@ -150,8 +150,11 @@ Public Class WifiKlondikeClientProxy
         ' Decreaser states are forwarded only during the wait. Dispose also removes the handler in
         ' case the wait throws.
         AddHandler _loadDecreaser.StateChanged, AddressOf OnLoadDecreaserStateChanged
-        _loadDecreaser.WaitForWifiLoadDecrease(_wifiConnectionInfo.KlondikeIPAddress)
-        RemoveHandler _loadDecreaser.StateChanged, AddressOf OnLoadDecreaserStateChanged
+        Try
+            _loadDecreaser.WaitForWifiLoadDecrease(_wifiConnectionInfo.KlondikeIPAddress)
+        Finally
+            RemoveHandler _loadDecreaser.StateChanged, AddressOf OnLoadDecreaserStateChanged
+        End Try
     End Sub
 
     Private Sub OnLoadDecreaserStateChanged(sender As Object, e As KlondikeStateChangedEventArgs)
