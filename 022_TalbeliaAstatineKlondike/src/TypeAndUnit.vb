@@ -69,9 +69,9 @@ Public Class TypeAndUnit
             Return New ValueOfDouble(CDbl(value), 4, Unit)
         ElseIf TypeOf value Is Integer Then
             Return New ValueOfInteger(CInt(value))
-        ElseIf TypeOf value Is Long Then
-            ' CInt throws OverflowException for a Long outside the Integer range, for example
-            ' 3000000000.
+        ElseIf TypeOf value Is Long AndAlso CLng(value) >= Integer.MinValue AndAlso CLng(value) <= Integer.MaxValue Then
+            ' A Long outside the Integer range, for example 3000000000, skips this branch and
+            ' reaches the string fallback.
             Return New ValueOfInteger(CInt(value))
         ElseIf TypeOf value Is Single() Then
             _log.Log(LogLevel.Warn, "Cannot convert single arrays (wave) in this value converter.")
@@ -106,7 +106,7 @@ Public Class TypeAndUnit
 
     Public Overrides Function Equals(ByVal obj As Object) As Boolean
         If obj Is Nothing Then
-            Throw New ArgumentNullException("obj")
+            Return False
         End If
         If obj Is Nothing Then
             Return False
