@@ -23,8 +23,8 @@ Public MustInherit Class AppUriBase
     End Function
 
     ''' <summary>
-    ''' Builds "?id1=v1&amp;id2=v2" in dictionary order. Ids and values are inserted as they are,
-    ''' without URL encoding.
+    ''' Builds "?id1=v1&amp;id2=v2" in dictionary order. Ids are inserted as they are; values are
+    ''' URL encoded.
     ''' </summary>
     Private Shared Function CreateInternalUriQuery(parameters As IReadOnlyDictionary(Of ItemType, ValueBase)) As String
         Dim query As String = "?"
@@ -33,7 +33,7 @@ Public MustInherit Class AppUriBase
             ' lookups must stay in step.
             Dim paramId As String = TypeAndUnitDictionary.Default.GetItemTypeKey(param.Key)
             ' A value with no data gives an empty value, as in "id=".
-            Dim paramValue As String = param.Value.Data?.ToString()
+            Dim paramValue As String = Uri.EscapeDataString(If(param.Value.Data?.ToString(), String.Empty))
             Dim part As String = $"{paramId}={paramValue}&"
             query &= part
         Next
