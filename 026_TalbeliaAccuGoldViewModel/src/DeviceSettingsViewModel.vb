@@ -409,7 +409,7 @@ Public Class DeviceSettingsViewModel
 
         ' InitTrigSources computes the deviation flag. It runs before InitWaveModes, so
         ' _isWaveModeAvailable is still False at that point and wave mode is not counted in that
-        ' first computation.
+        ' first computation. InitWaveModes recomputes it once availability is known.
         InitTrigSources()
         InitTrigLevels()
         InitDynamicStopTrigger()
@@ -855,6 +855,7 @@ Public Class DeviceSettingsViewModel
 
     Private Sub OnDeviceTriggerLevelChanged()
         _triggerLevels.Toggle(_device.TriggerLevel)
+        UpdateDeviationFromStandard()
     End Sub
 
 #End Region
@@ -1049,6 +1050,7 @@ Public Class DeviceSettingsViewModel
 
     Private Sub OnDevicePrePulseModeChanged()
         _prePulse.Toggle(_device.IsPrePulseModeEnabled)
+        UpdateDeviationFromStandard()
     End Sub
 
     Private Sub OnDevicePrePulseModeAvailabilityChanged()
@@ -1070,6 +1072,7 @@ Public Class DeviceSettingsViewModel
 
     Private Sub OnDeviceWaveModeChanged()
         _waveModes.Toggle(_device.IsIonChamberWaveModeEnabled)
+        UpdateDeviationFromStandard()
     End Sub
 
     Private Sub OnDeviceWaveModeAvailabilityChanged()
@@ -1281,7 +1284,7 @@ Public Class DeviceSettingsViewModel
         If isWaveModeEnabled Then
             text = My.Resources.ViewModelResources.DeviceMessageWaveModeWasActivated
         End If
-        ShowDeviceMessage(text)
+        If Not String.IsNullOrEmpty(text) Then ShowDeviceMessage(text)
     End Sub
 
     Private Sub OnDeviceEndOfExposureDelayAvailabilityChanged()
