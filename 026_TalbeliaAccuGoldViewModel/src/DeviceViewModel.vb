@@ -340,9 +340,9 @@ Public NotInheritable Class DeviceViewModel
             _device.CloseConnection()
 
 
-            ' This runs on the worker task, not the UI thread; ForceCommandInvalidation blocks it
-            ' until the dispatcher runs.
-            RefreshConnectionStates()
+            ' This runs on the worker task, not the UI thread, so the refresh is dispatched to the
+            ' UI thread.
+            Measurement.UIDispatcherLocator.DispatchOrNotAsync(Sub() RefreshConnectionStates(), DispatcherPriority.Normal)
 
         Catch ex As Exception
             Log.WarnException("close connecting failed", ex)
@@ -409,9 +409,10 @@ Public NotInheritable Class DeviceViewModel
 
         Select Case e.PropertyName
 
-            ' These handlers run on the thread that raised PropertyChanged, without dispatching.
+            ' The calibration list is refilled on the UI dispatcher; the other handlers run on the
+            ' thread that raised PropertyChanged, without dispatching.
             Case NameOf(AccuGoldDeviceBase.MultiSensorCalibrations)
-                OnMultiSensorCalibrationsChanged()
+                Measurement.UIDispatcherLocator.DispatchOrNotAsync(Sub() OnMultiSensorCalibrationsChanged(), DispatcherPriority.Normal)
 
             ' The device must raise exactly "SelectedMultiSensorCalibration" and
             ' "StabilizationCountDownSeconds" for these cases to match.
