@@ -48,7 +48,7 @@ Public Class ExportDialogViewModel
             Return _model.ExportSubset = ExportSubset.Profile
         End Get
         Set(value As Boolean)
-            _model.ExportSubset = ExportSubset.Profile
+            If value Then _model.ExportSubset = ExportSubset.Profile
             UpdateExportSubsetOptions()
         End Set
     End Property
@@ -58,7 +58,7 @@ Public Class ExportDialogViewModel
             Return _model.ExportSubset = ExportSubset.AllWithResults
         End Get
         Set(value As Boolean)
-            _model.ExportSubset = ExportSubset.AllWithResults
+            If value Then _model.ExportSubset = ExportSubset.AllWithResults
             UpdateExportSubsetOptions()
         End Set
     End Property
@@ -68,7 +68,7 @@ Public Class ExportDialogViewModel
             Return _model.ExportSubset = ExportSubset.AllPossible
         End Get
         Set(value As Boolean)
-            _model.ExportSubset = ExportSubset.AllPossible
+            If value Then _model.ExportSubset = ExportSubset.AllPossible
             UpdateExportSubsetOptions()
         End Set
     End Property
@@ -88,7 +88,7 @@ Public Class ExportDialogViewModel
             Return _model.ExportFormat = ExportFormatting.CurrentSystemSetting
         End Get
         Set(value As Boolean)
-            _model.ExportFormat = ExportFormatting.CurrentSystemSetting
+            If value Then _model.ExportFormat = ExportFormatting.CurrentSystemSetting
             UpdateExportFormatOptions()
         End Set
     End Property
@@ -98,7 +98,7 @@ Public Class ExportDialogViewModel
             Return _model.ExportFormat = ExportFormatting.International
         End Get
         Set(value As Boolean)
-            _model.ExportFormat = ExportFormatting.International
+            If value Then _model.ExportFormat = ExportFormatting.International
             UpdateExportFormatOptions()
         End Set
     End Property
