@@ -71,7 +71,7 @@ Public Class SpreadsheetExportDialogViewModel
         End Get
         Set(value As Excel)
             _spreadSheetModel = value
-            RaisePropertyChanged("Model")
+            RaisePropertyChanged("SpreadSheetModel")
         End Set
     End Property
 
