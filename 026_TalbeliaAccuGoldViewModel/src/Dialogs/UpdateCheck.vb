@@ -164,10 +164,10 @@ Public Class UpdateCheck
         AddHandler _updater.LatestVersionReceived, AddressOf OnUpdaterLatestVersionReceived
 
         _updateCheckIsRunning = True
-        _updater.GetOnlineStateAsync()
-
         _updateStateText = "Checking for updates."
         _updateStateTooltip = "Checking online state."
+
+        _updater.GetOnlineStateAsync()
 
     End Sub
 
