@@ -125,9 +125,12 @@ Public Class DownloadFullResolutionWaveViewModel
         ' The state is stored even when it is not applied, so Update can replay it later
         ' through UpdateFromKlondikeState.
         _lastKlondikeState = msg.Content
-        ' A disconnect only closes the progress display; the UI state is left as it was.
+        ' A disconnect closes the progress display and switches a shown download state to Offline.
         If _lastKlondikeState = YukonState.Disconnected Then
             MessengerInstance.Send(New CloseWaveDownloadProgressMessage)
+            If _lastUiState <> DownloadFullResolutionWaveUiState.Undefined AndAlso _lastUiState <> DownloadFullResolutionWaveUiState.FullResolutionWaveIsMissing Then
+                SetState(DownloadFullResolutionWaveUiState.Offline)
+            End If
         Else
             ' A missing wave is final for this measurement, so device state changes must not
             ' overwrite that state.
