@@ -35,7 +35,7 @@ Namespace Header
                     sessionTitle = Path.GetFileNameWithoutExtension(New FileInfo(fileName).Name)
                 End If
             End If
-            Return String.Format("Session " + sessionTitle)
+            Return String.Format("Session {0}", sessionTitle)
         End Function
     End Class
 
