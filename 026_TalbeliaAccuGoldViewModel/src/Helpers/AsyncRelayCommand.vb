@@ -40,7 +40,13 @@ Public Class AsyncRelayCommand
             RaiseCanExecuteChanged()
             If _continueWithOnFaulted IsNot Nothing Then
                 ' The callback runs only when the action faults, and it receives the faulted task.
-                Await Task.Run(_action).ContinueWith(_continueWithOnFaulted, TaskContinuationOptions.OnlyOnFaulted)
+                Await Task.Run(_action).ContinueWith(Sub(t)
+                                                         If t.IsFaulted Then
+                                                             _continueWithOnFaulted(t)
+                                                         Else
+                                                             t.GetAwaiter().GetResult()
+                                                         End If
+                                                     End Sub)
             Else
                 Await Task.Run(_action)
             End If
