@@ -141,11 +141,12 @@ Friend Class ListTripleBuilder
     ''' Sorts triples based on sensortype and main type
     ''' </summary>
     Public Sub PrioritizeAndSortTriples()
-        ' The sorted copy is appended after the existing entries, which stay in place ahead of it.
+        ' The existing entries are replaced by the sorted copy.
         Dim prioritizedSessionTriples = PrioritizeTriples(_triples)
 
         Dim sortedSessionTriples = SortTriplesBySensor(prioritizedSessionTriples)
 
+        _triples.Clear()
         _triples.AddRange(sortedSessionTriples)
     End Sub
 
