@@ -113,11 +113,11 @@ Namespace Helpers
                 Dim element = New Tuple(Of SensorType, ICollection(Of ItemType))(pair.Key, pair.Value)
                 Try
                     ' On a tie, the later sensor is moved one key lower and so appears before the
-                    ' earlier one. If that key is also taken, Add throws, and the sensor is logged
-                    ' and left out of the menu.
-                    If res.ContainsKey(pos) Then
+                    ' earlier one. If that key is also taken, it keeps moving lower until a free
+                    ' key is found.
+                    While res.ContainsKey(pos)
                         pos -= 1
-                    End If
+                    End While
                     res.Add(pos, element)
                 Catch ex As Exception
                     Log.Log(LogLevel.Alert, ex, "Exception in 'OrderByCount'. Key: {0}, Label: {1}, Count {2}", pos, pair.Key.LabelResource.Label, pair.Value.Count)
