@@ -54,14 +54,19 @@ Namespace Helpers
 		Private Async Sub OnEditMeasuringSettingsSetTitle(message As EditMeasuringSettingsSetTitleMessage)
 			' Keeping Id and CreatedAt replaces the existing profile; the fresh UpdatedAt moves it
 			' to the top of the list.
-			Await Me._measuringSettingsIndex.AddOrUpdate(New MeasuringSettingsSet() With {
-				.Id = message.Item.Id,
-				.Title = message.NewTitle,
-				.CreatedAt = message.Item.CreatedAt,
-				.UpdatedAt = DateTime.UtcNow,
-				.Settings = message.Item.Settings
-			})
-			Await UpdateMeasuringSettingsSets()
+			Try
+				Await Me._measuringSettingsIndex.AddOrUpdate(New MeasuringSettingsSet() With {
+					.Id = message.Item.Id,
+					.Title = message.NewTitle,
+					.CreatedAt = message.Item.CreatedAt,
+					.UpdatedAt = DateTime.UtcNow,
+					.Settings = message.Item.Settings
+				})
+				Await UpdateMeasuringSettingsSets()
+			Catch ex As Exception
+				Dim toast As New Toast.ToastWarning(My.Resources.ViewModelResources.Toast_AddSettingsProfileFailed_Title, My.Resources.ViewModelResources.Toast_AddSettingsProfileFailed_Text, ViewModel.Toast.ToastClosingMode.WithUserConfirmation())
+				Me._messenger.Send(New ShowToastMessage(toast))
+			End Try
 		End Sub
 
 		Private Async Sub OnMainViewModelLoaded(message As MainViewModelLoadedMessage)
