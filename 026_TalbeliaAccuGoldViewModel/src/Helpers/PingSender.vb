@@ -20,9 +20,11 @@ Public Class PingSender
     Public Function Ping(endpoint As IPAddress) As Boolean Implements ISendPings.Ping
         Dim result As Boolean = False
 
-        Dim pinger As NetworkInformation.Ping = New NetworkInformation.Ping
-        ' Exceptions from Send are not caught here. Only a returned reply is turned into a status.
-        Dim reply As PingReply = pinger.Send(endpoint, _timeout)
+        Dim reply As PingReply
+        Using pinger As NetworkInformation.Ping = New NetworkInformation.Ping
+            ' Exceptions from Send are not caught here. Only a returned reply is turned into a status.
+            reply = pinger.Send(endpoint, _timeout)
+        End Using
         If reply.Status = IPStatus.Success Then
             result = True
         End If
@@ -36,8 +38,10 @@ Public Class PingSender
         ' time.
         Dim result As Integer = -1
 
-        Dim pinger As NetworkInformation.Ping = New NetworkInformation.Ping
-        Dim reply As PingReply = pinger.Send(endpoint, _timeout)
+        Dim reply As PingReply
+        Using pinger As NetworkInformation.Ping = New NetworkInformation.Ping
+            reply = pinger.Send(endpoint, _timeout)
+        End Using
         If reply.Status = IPStatus.Success Then
             ' RoundtripTime is a Long and is narrowed to Integer milliseconds.
             result = CType(reply.RoundtripTime, Integer)
