@@ -17,14 +17,14 @@ Namespace Helpers.Session
         Friend Shared Function ConvertWhenYukonSession(fileName As String) As String
             ' Names that already end in ".agold3" fail this check and are returned as given.
             If fileName.EndsWith(YukonSessionFileExtension) Then
-                fileName = fileName.Replace(YukonSessionFileExtension, AccuGold3SessionFileExtension)
+                fileName = fileName.Substring(0, fileName.Length - YukonSessionFileExtension.Length) & AccuGold3SessionFileExtension
             End If
             Return fileName
         End Function
 
         Friend Shared Function ConvertWhenLegacySession(fileName As String) As String
             If fileName.EndsWith(LegacyAccuGoldSessionFileExtension) Then
-                fileName = fileName.Replace(LegacyAccuGoldSessionFileExtension, AccuGold3SessionFileExtension)
+                fileName = fileName.Substring(0, fileName.Length - LegacyAccuGoldSessionFileExtension.Length) & AccuGold3SessionFileExtension
             End If
             Return fileName
         End Function
