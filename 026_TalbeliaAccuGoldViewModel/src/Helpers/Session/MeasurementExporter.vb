@@ -75,7 +75,7 @@ Namespace Helpers.Session
         ''' </summary>
         Private Sub TryToExportMeasurement(measurement As SingleMeasurement, exporter As IExportToExcel, profile As ViewingProfile)
             Try
-                _stopWatch.Start()
+                _stopWatch.Restart()
                 Dim waveItems = GetWaveItems(measurement.MeasurementItemCollection.Items)
                 Dim waveSampleCount = GetMaxSampleCount(waveItems)
                 Dim startStopSampleIndex As CellAddress = GetStartStopSampleIndex(measurement, waveItems, waveSampleCount)
