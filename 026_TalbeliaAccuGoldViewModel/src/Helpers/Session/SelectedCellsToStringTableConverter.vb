@@ -40,10 +40,11 @@ Namespace Helpers.Session
             Dim headerList = New List(Of ListViewColumnHeader)()
             For Each cell In selectedCells
                 Dim columnHeader = GetColumnHeaderByDisplayIndex(columnHeaders, cell.ColumnDisplayIndex)
-                ' Each header is added once, in the order its column first appears in the
-                ' selection.
+                ' Each header is added once, then ordered by display index to match the table
+                ' columns.
                 If Not headerList.Contains(columnHeader) Then headerList.Add(columnHeader)
             Next
+            headerList.Sort(Function(a, b) a.DisplayIndex.CompareTo(b.DisplayIndex))
             Return headerList
         End Function
 
@@ -75,9 +76,14 @@ Namespace Helpers.Session
                 Dim cellString = BuildCellString(cell.RowMeasurement, columnHeader)
                 Dim columnIndex = columns.IndexOf(cell.ColumnDisplayIndex)
                 Dim rowIndex = rows.IndexOf(cell.RowMeasurement.Index)
-                ' Positions in the rectangle that were not selected stay Nothing and print as
-                ' empty.
+                ' Positions in the rectangle that were not selected print as empty, with a tab
+                ' in unit-bearing columns.
                 table(rowIndex, columnIndex) = cellString
+            Next
+            For r = 0 To rows.Count - 1
+                For c = 0 To columns.Count - 1
+                    If table(r, c) Is Nothing AndAlso IsUnitColumnAvailable(GetColumnHeaderByDisplayIndex(columnHeaders, columns(c)).Triple.ItemType) Then table(r, c) = vbTab
+                Next
             Next
 
             Return table
