@@ -498,7 +498,7 @@ Namespace Helpers.Session
 			Dim parsedValue As Object = value
 			' Date-time results are parsed as Double as well, when their text is numeric.
 			If valueType Is GetType(ValueOfDouble) OrElse valueType Is GetType(ValueOfDateTime) Then
-				Dim d = 0D
+				Dim d = 0R
 				' NumberStyles.Number accepts a sign, thousands separators and a decimal point, so
 				' with the invariant culture "1,234.5" becomes 1234.5.
 				If Double.TryParse(value, NumberStyles.Number, culture, d) Then
