@@ -17,9 +17,9 @@ Public NotInheritable Class SessionImporter
     Private Shared ReadOnly _log As New Logger("ViewModel.Helpers.SessionImporter")
 
     Private Shared Function IsYukonSession(fileName As String) As Boolean
-        ' The extension match is case-sensitive. Any other extension is opened with
+        ' The extension match is case-insensitive. Any other extension is opened with
         ' MeasurementSession.Open.
-        Return Path.GetExtension(fileName) = ".agx"
+        Return String.Equals(Path.GetExtension(fileName), ".agx", StringComparison.OrdinalIgnoreCase)
     End Function
     Private Shared Function LoadYukonSession(fileName As String) As MeasurementSession
         Dim loader = New YukonSessionLoader
