@@ -75,11 +75,9 @@ Namespace Helpers.Session
                 Return Nothing
             End If
 
-            Dim session = Await LoadSession(filePath)
-
-            ' This cast runs outside LoadSession's handler, so a session of another type throws
-            ' InvalidCastException rather than SessionLoaderException.
-            Return CType(session, JournalSession)
+            ' The cast runs inside LoadJournalSession's handler, so a session of another type throws
+            ' SessionLoaderException.
+            Return Await LoadJournalSession(filePath)
         End Function
 
         Private Shared Async Function LoadJournalSession(fileName As String) As Task(Of JournalSession)
