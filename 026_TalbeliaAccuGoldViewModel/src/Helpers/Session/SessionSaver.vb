@@ -241,11 +241,11 @@ Namespace Helpers.Session
         End Function
 
         Public Shared Async Function SaveSessionOrCancelAsync(fileSystem As IFileSystem, session As MeasurementSession) As Task(Of Boolean)
-            ' Existence of the converted name decides between saving in place and asking for a new
+            ' Existence of the converted name decides between saving under it and asking for a new
             ' name. A blank or unreadable path counts as missing, so the Save As dialog opens,
             ' possibly after a failure toast from FileExists.
             If FileExists(FileExtensionConverter.ConvertWhenYukonSession(session.FileName)) Then
-                Return Await TrySaveSession(fileSystem, session, session.FileName)
+                Return Await TrySaveSession(fileSystem, session, FileExtensionConverter.ConvertWhenYukonSession(session.FileName))
             Else
                 Return Await SaveSessionAsOrCancelAsync(fileSystem, session)
             End If
