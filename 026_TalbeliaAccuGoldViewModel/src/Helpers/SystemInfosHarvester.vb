@@ -80,7 +80,7 @@ Namespace Helpers
       Dim item As Object
       For Each item In objects
         s.Append(item.DeviceID & " ")
-        s.Append(Trim(item.Name & " "))
+        s.Append(Trim(item.Name) & " ")
         s.Append(item.MaxClockSpeed & " ")
       Next
       s.AppendLine()
