@@ -76,7 +76,9 @@ Namespace Helpers.Update
     Protected Overridable Overloads Sub Dispose(disposing As Boolean)
       If Not Me._isDisposed Then
         If disposing Then
-          _versionChecker.Dispose()
+          If _versionChecker IsNot Nothing Then
+            _versionChecker.Dispose()
+          End If
         End If
       End If
       Me._isDisposed = True
