@@ -136,12 +136,12 @@ Public Class UpdateChecker
         AddHandler _updater.LatestVersionReceived, AddressOf OnUpdaterLatestVersionReceived
         ' checker is running
         _updateCheckIsRunning = True
-        ' do we have connection yet?
-        _updater.GetOnlineStateAsync()
         ' These fields are written without change notification. The constructor can do this
         ' because no view is bound to this instance yet.
         _updateStateText = My.Resources.ViewModelResources.AboutWindow_UpdateCheck_State_Checking
         _updateStateTooltip = My.Resources.ViewModelResources.AboutWindow_UpdateCheck_State_Checking_Tooltip
+        ' do we have connection yet?
+        _updater.GetOnlineStateAsync()
     End Sub
 
     Private Sub CheckForUpdatesCleanup()
