@@ -22,7 +22,7 @@ Public Class ZipFileReaderWrapper
 
     Public Function ReadArchiveEntriesInMemory(filePath As String, entryNames As List(Of String)) As Dictionary(Of String, MemoryStream) Implements IReadZipFiles.ReadArchiveEntriesInMemory
         Dim result As Dictionary(Of String, MemoryStream) = New Dictionary(Of String, MemoryStream)()
-        Dim archive = ZipFile.Read(New FileStream(filePath, FileMode.Open))
+        Using archive = ZipFile.Read(New FileStream(filePath, FileMode.Open))
         For Each fileEntry As IAmAZipFileEntry In archive.Entries
             If entryNames.Contains(fileEntry.FileName) Then
                 Dim entryStream = New MemoryStream()
@@ -32,14 +32,14 @@ Public Class ZipFileReaderWrapper
                 result.Add(fileEntry.FileName, entryStream)
             End If
         Next
-        archive.Dispose()
+        End Using
         Return result
     End Function
 
     Public Sub ExtractArchiveToLocation(filePath As String, targetPath As String) Implements IReadZipFiles.ExtractArchiveToLocation
         Dim zip As ZipFile = Nothing
-        ' Any exception, including a rejected entry, ends here silently; the caller cannot tell
-        ' whether anything was extracted.
+        ' Any exception, including a rejected entry, is passed on to the caller once the archive
+        ' has been disposed.
         Try
             zip = ZipFile.Read(New FileStream(filePath, FileMode.Open))
             ' An empty target means the current folder.
@@ -53,6 +53,7 @@ Public Class ZipFileReaderWrapper
             Next
             zip.ExtractAll(targetPath, True)
         Catch ex As Exception
+            Throw
         Finally
             zip?.Dispose()
         End Try
