@@ -9,7 +9,7 @@ Namespace Klondike
 
         Public Shared Function Create(klondikeDescriptors As KlondikeDataDictionary) As KlondikeSettingsConverter
 
-            Dim firstVersionWithTestModeInUse = New Version(1, 15, 0)
+            Dim firstVersionWithTestModeInUse = New Version(1, 15)
             Dim klondikeVersion = ExtractKlondikeVersion(klondikeDescriptors)
 
             Dim converter = New KlondikeSettingsConverter()
