@@ -34,7 +34,9 @@ Namespace Klondike
       Dim state As KlondikeState = KlondikeState.Offline
       ' A type not in the map falls back to its direct base type. Only one level up is tried.
       If Not KlondikeStateMap.[Default].ContainsKey(e.[State].GetType()) Then
-        state = KlondikeStateMap.[Default](e.[State].GetType().BaseType)
+        If KlondikeStateMap.[Default].ContainsKey(e.[State].GetType().BaseType) Then
+          state = KlondikeStateMap.[Default](e.[State].GetType().BaseType)
+        End If
         Log.Log(LogLevel.Warning, "Unknown State: " & e.[State].ToString())
       Else
         state = KlondikeStateMap.[Default](e.[State].GetType())
