@@ -219,12 +219,12 @@ Friend Class ListTripleBuilder
             Next
         Next
         For Each triple In duplicateTriples
-            ' Scanning backwards removes the last copy of each recorded value, so the earliest
+            ' Scanning backwards removes every later copy of each recorded value, so the earliest
             ' column position stays.
-            For i As Integer = _triples.Count - 1 To 0 Step -1
+            Dim firstIndex = _triples.FindIndex(Function(t) t.Equals(triple))
+            For i As Integer = _triples.Count - 1 To firstIndex + 1 Step -1
                 If _triples(i).Equals(triple) Then
                     _triples.RemoveAt(i)
-                    Exit For
                 End If
             Next
         Next
