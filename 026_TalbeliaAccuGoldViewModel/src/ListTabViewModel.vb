@@ -112,8 +112,8 @@ Public NotInheritable Class ListTabViewModel : Inherits ObservableObject : Imple
         End Get
         Set(ByVal value As Boolean)
             _isShowingAllValues = value
-            RaisePropertyChanged("IsShowAllValuesEnabled")
-            RaisePropertyChanged("IsShowProfileValuesOnlyEnabled")
+            RaisePropertyChanged("IsShowingAllValues")
+            RaisePropertyChanged("IsShowingProfileValuesOnly")
             ' WPF is made to re-query CanExecute now, because both view commands read this
             ' flag. The setter has no equality check, so the table is rebuilt even when the
             ' value is unchanged.
@@ -205,8 +205,8 @@ Public NotInheritable Class ListTabViewModel : Inherits ObservableObject : Imple
                     ' writing back the measurement the model already holds, and the reference
                     ' check in the setter stops a round trip through
                     ' HandleSelectedMeasurementChanged.
-                    If value IsNot Nothing AndAlso _modelPair.Measurement IsNot _selectedMeasurementPair.Measurement Then
-                        _modelPair.Measurement = _selectedMeasurementPair.Measurement
+                    If value IsNot Nothing AndAlso _modelPair.Measurement IsNot value.Measurement Then
+                        _modelPair.Measurement = value.Measurement
                     End If
                     RaisePropertyChanged("SelectedMeasurementPair")
                 End Sub)
@@ -553,7 +553,11 @@ Public NotInheritable Class ListTabViewModel : Inherits ObservableObject : Imple
     Protected Sub Dispose(ByVal disposing As Boolean)
         If Not Me.disposedValue Then
             If disposing Then
-                ' Only the triple collection is disposed here.
+                ' The session handler is detached, then the pairs and the triple collection are disposed here.
+                If _session IsNot Nothing Then
+                    RemoveHandler _session.Measurements.CollectionChanged, _measurementListChangedHandler
+                End If
+                DisposeMeasurementPairsElements()
                 _itemTriples.Dispose()
             End If
         End If
