@@ -506,8 +506,13 @@ Public NotInheritable Class MeasurementTabViewModel
     Protected Sub Dispose(disposing As Boolean)
         If Not Me.disposedValue Then
             If disposing Then
-                ' Only the preview view model is disposed here. The model events stay attached.
+                ' The preview view model is disposed here and the model events are detached.
                 _previewWaveViewModel.Dispose()
+                RemoveHandler _model.DeviceConnectionStateChanged, AddressOf ModelDeviceConnectionStateChanged
+                RemoveHandler _model.ProfileChanged, AddressOf ModelProfileChanged
+                RemoveHandler _model.ProfileMeasurementItemsChanged, AddressOf ModelProfileMeasurementItemsChanged
+                RemoveHandler _model.SelectedMeasurementChanged, AddressOf ModelSelectedMeasurementChanged
+                RemoveHandler _model.SelectedMeasurementStateChangedWithEventArgs, AddressOf ModelSelectedMeasurementStateChangedWithEventArgs
             End If
         End If
         ' Set even when disposing is False. Any later call does nothing.
