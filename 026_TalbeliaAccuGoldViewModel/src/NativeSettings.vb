@@ -189,6 +189,7 @@ Public Class NativeSettings
         End Get
         Set(value As List(Of String))
             ' Replaces the whole stored collection, keeping the order of value.
+            InitRecentlyUsedSessionsIfNothing()
             My.Settings.RecentlyUsedSessions.Clear()
             My.Settings.RecentlyUsedSessions.AddRange(value.ToArray())
         End Set
@@ -210,6 +211,7 @@ Public Class NativeSettings
             Return My.Settings.RecentlyUsedMeasurementProfiles.Cast(Of String).ToList()
         End Get
         Set(value As List(Of String))
+            InitRecentlyUsedMeasurementProfilesIfNothing()
             My.Settings.RecentlyUsedMeasurementProfiles.Clear()
             My.Settings.RecentlyUsedMeasurementProfiles.AddRange(value.ToArray())
         End Set
@@ -242,6 +244,7 @@ Public Class NativeSettings
     ''' Replaces all favorites, keeping the enumeration order of favorites.
     ''' </summary>
     Public Sub SetProfileFavorites(favorites As IEnumerable(Of String)) Implements IHoldNativeSettings.SetProfileFavorites
+        InitProfileFavoritesIfNothing()
         My.Settings.ProfileFavorites.Clear()
         My.Settings.ProfileFavorites.AddRange(favorites.ToArray)
     End Sub
