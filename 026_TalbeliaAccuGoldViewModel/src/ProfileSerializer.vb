@@ -30,9 +30,12 @@ Public Class ProfileSerializer
     ''' <param name="profiles">The tiles.</param>
     Public Sub Serialize(ByVal profiles As ViewingProfileCollection, ByVal fileName As String)
         Dim s As Stream = CreateOutputStream(fileName)
-        Serialize(s, profiles)
-        s.Flush()
-        CloseStream(s)
+        Try
+            Serialize(s, profiles)
+            s.Flush()
+        Finally
+            CloseStream(s)
+        End Try
     End Sub
 
     Protected Overridable Function CreateOutputStream(ByVal fileName As String) As Stream
@@ -75,9 +78,12 @@ Public Class ProfileSerializer
         Try
             ' Find the Profile 
             Dim s As Stream = CreateInputStream(fileName)
-            Dim profiles As ViewingProfileCollection = Deserialize(s)
-            CloseStream(s)
-            Return profiles
+            Try
+                Dim profiles As ViewingProfileCollection = Deserialize(s)
+                Return profiles
+            Finally
+                CloseStream(s)
+            End Try
         Catch ex As IOException
             Return New ViewingProfileCollection
         End Try
