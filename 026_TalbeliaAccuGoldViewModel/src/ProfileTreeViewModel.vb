@@ -151,10 +151,10 @@ Public Class ProfileTreeViewModel
         )
         _selectedProfile = profileViewModel
         RaisePropertyChanged("SelectedProfile")
-        ' The parent is wrapped as a plain folder view model. The category redirect and the
-        ' category-folder choice made by the entry overload of NavigateTo are therefore not
-        ' applied here.
-        NavigateTo(New ProfileTreeFolderViewModel(_selectedProfile.Model.Parent))
+        ApplyCommand.RaiseCanExecuteChanged()
+        ' The parent entry goes through the entry overload of NavigateTo, so the category redirect
+        ' and the category-folder choice are applied here too.
+        NavigateTo(_selectedProfile.Model.Parent)
     End Sub
 
     Private Sub OnGoToRootCommand()
@@ -200,10 +200,18 @@ Public Class ProfileTreeViewModel
     End Function
 
     Private Sub OnDisplayLanguageChangedMessage(obj As DisplayLanguageChangedMessage)
-        ' Only the tree is dropped. The selected profile and folder still point at entries of the
-        ' previous tree until they are replaced.
+        ' Only the tree is dropped and the remembered original profile is looked up again in the
+        ' new tree. The selected profile and folder still point at entries of the previous tree
+        ' until they are replaced.
         _tree = Nothing
         Init()
+        If _originalSelectedProfile IsNot Nothing Then
+            _originalSelectedProfile = New ProfileTreeProfileViewModel(
+                _treeProvider.GetProfileById(_originalSelectedProfile.Model.Id, _tree),
+                _profileFavoritesAdapter,
+                New FileSystem()
+            )
+        End If
     End Sub
 
     Private Sub OnReloadProfileLibraryMessage(obj As ReloadProfileLibraryMessage)
@@ -241,6 +249,7 @@ Public Class ProfileTreeViewModel
         ElseIf TypeOf item Is ProfileTreeProfileViewModel Then
             _selectedProfile = DirectCast(item, ProfileTreeProfileViewModel)
             RaisePropertyChanged("SelectedProfile")
+            ApplyCommand.RaiseCanExecuteChanged()
         End If
     End Sub
 
