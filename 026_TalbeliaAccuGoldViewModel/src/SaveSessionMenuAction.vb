@@ -38,9 +38,10 @@ Public Class SaveSessionMenuAction
     ''' Async Sub: an exception after the first Await bypasses the exception handler.
     ''' </summary>
     Private Async Sub InternalExecuteAsync(parameter As Object)
-        ' Both messages are sent once the awaited save completes, whatever its result.
-        Await SessionSaver.SaveSessionOrCancelAsync(Session)
-        MessengerInstance.Send(New SessionChangedMessage(Session))
-        MessengerInstance.Send(New SessionSavedMessage(Session.FileName))
+        ' Both messages are sent once the awaited save completes, only if it succeeded.
+        If Await SessionSaver.SaveSessionOrCancelAsync(Session) Then
+            MessengerInstance.Send(New SessionChangedMessage(Session))
+            MessengerInstance.Send(New SessionSavedMessage(Session.FileName))
+        End If
     End Sub
 End Class
