@@ -1,5 +1,6 @@
 Imports GalaSoft.MvvmLight
 Imports GalaSoft.MvvmLight.Command
+Imports System.Linq
 Imports System.Text
 Imports System.Windows
 
@@ -20,7 +21,7 @@ Public Class SensorsInfoDialogViewModel
             Return _items
         End Get
         Set
-            _items = Value
+            _items = If(TryCast(Value, List(Of SensorInfoDialogItem)), If(Value Is Nothing, Nothing, Value.ToList()))
             RaisePropertyChanged(ItemsPropertyName)
         End Set
     End Property
