@@ -85,7 +85,7 @@ Namespace Shell
         Private Sub Init()
             Dim model = ViewModelLocator.Model
             _pair = model.Pair
-            UpdateState()
+            OnSelectedMeasurementChanged()
         End Sub
 
         Private Sub UpdateState()
