@@ -49,6 +49,8 @@ Public NotInheritable Class ShellViewModel
 
     Private _disposedValue As Boolean ' To detect redundant calls
 
+    Private _isClosing As Boolean
+
 #End Region
 
 #Region "Properties"
@@ -171,7 +173,7 @@ Public NotInheritable Class ShellViewModel
                 _selectedTab = value
             End If
 
-            RaisePropertyChanged("QuicklistVisibility")
+            RaisePropertyChanged("QuickListVisibility")
             RaisePropertyChanged("TabAndProfileSwitchVisibility")
             RaisePropertyChanged("ProfileSwitchVisibility")
             RaisePropertyChanged("MatrixFormatCustomizationVisibility")
@@ -418,6 +420,7 @@ Public NotInheritable Class ShellViewModel
 
         SaveProfiles()
         My.Settings.Save()
+        _isClosing = True
         Windows.Application.Current.Shutdown()
 
     End Sub
@@ -504,6 +507,13 @@ Public NotInheritable Class ShellViewModel
             Exit Sub
         End If
 
+        ' The normal close path saves the study, profiles and settings first, and the OS
+        ' shutdown starts only when the user did not cancel.
+        CloseApplication()
+        If Not _isClosing Then
+            Exit Sub
+        End If
+
         Dim shutdownProc As New Process()
 
         With shutdownProc.StartInfo
@@ -511,10 +521,6 @@ Public NotInheritable Class ShellViewModel
             .Arguments = "/s /t 0"     '/s to shutdown and /t to time 0 sec
         End With
         shutdownProc.Start()
-
-        ' The OS shutdown is started first, then the normal close path saves the study, profiles
-        ' and settings.
-        CloseApplication()
 
     End Sub
 
