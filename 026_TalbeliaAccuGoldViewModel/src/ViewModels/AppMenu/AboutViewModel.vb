@@ -96,8 +96,11 @@ Namespace ViewModels.AppMenu
         Private Sub OnRefreshVersionStatus()
             ' Each refresh swaps in a new checker, and the property change makes the binding
             ' switch to it.
+            Dim previousChecker As UpdateChecker = _updateCheckViewModel
             _updateCheckViewModel = New UpdateChecker()
             RaisePropertyChanged(NameOf(UpdateCheckViewModel))
+            previousChecker?.Cleanup()
+            previousChecker?.Dispose()
         End Sub
 
         Public Overrides Sub Cleanup()
