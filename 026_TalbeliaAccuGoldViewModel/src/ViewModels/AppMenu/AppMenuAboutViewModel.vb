@@ -179,8 +179,13 @@ Namespace ViewModels.AppMenu
         End Sub
 
         Private Sub OnRefreshVersionStatus()
+            Dim previousChecker As Update.UpdateChecker = _updateCheckViewModel
             _updateCheckViewModel = New Update.UpdateChecker()
             RaisePropertyChanged(NameOf(UpdateCheckViewModel))
+            If previousChecker IsNot Nothing Then
+                previousChecker.Cleanup()
+                previousChecker.Dispose()
+            End If
         End Sub
 
         Public Overrides Sub Cleanup()
