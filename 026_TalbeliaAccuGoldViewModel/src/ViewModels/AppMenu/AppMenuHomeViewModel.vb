@@ -366,6 +366,7 @@ Public Class AppMenuHomeViewModel
         RaisePropertyChanged(NameOf(IsSimulatorConnectionInterfaceAvailable))
         RaisePropertyChanged(NameOf(HasCurrentInterfaceSupportForPresetMode))
         RaisePropertyChanged(NameOf(HasCurrentInterfaceSupportForManualMode))
+        RaisePropertyChanged(NameOf(AreSettingsEnabled))
     End Sub
 
     Private Sub OnShowAppMenuMessage(msg As ShowAppMenuMessage)
@@ -557,6 +558,7 @@ Public Class AppMenuHomeViewModel
             ' Provider calls run off the UI thread. The backing lists are cleared and refilled
             ' only inside the UI callback, so bindings never see a half-filled list.
             Task.Run(Sub()
+                         Try
                          Dim sessionFiles = _recentlyUsedSessionFilesProvider.GetSessionFilenames(_fileSystem)
                          Dim profiles = _recentlyUsedMeasurementProfilesProvider.GetRecentProfiles()
 
@@ -576,6 +578,12 @@ Public Class AppMenuHomeViewModel
                                                                     RaisePropertyChanged(
                                                                         NameOf(RecentlyUsedMeasurementProfiles))
                                                                 End Sub)
+                         Catch ex As Exception
+                             _log.Error("Error while loading recently used files", ex)
+                             _dispatcherHelper.CheckBeginInvokeOnUI(Sub()
+                                                                        IsMruListLoading = False
+                                                                    End Sub)
+                         End Try
                      End Sub)
         Catch ex As Exception
             _log.Error("Error while loading recently used files", ex)
