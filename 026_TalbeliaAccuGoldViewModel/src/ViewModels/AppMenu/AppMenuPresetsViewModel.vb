@@ -114,7 +114,11 @@ Namespace ViewModels.AppMenu
                 ' Init runs on a thread-pool thread, so opening the menu does not wait for the
                 ' tree to load.
                 Task.Run(Sub()
-                             _profileTreeViewModel.Init()
+                             Try
+                                 _profileTreeViewModel.Init()
+                             Catch ex As Exception
+                                 Log.[Error]("Error while loading profile tree", ex)
+                             End Try
                          End Sub)
             Catch exception As Exception
                 Log.[Error]("Error while loading profile tree", exception)
