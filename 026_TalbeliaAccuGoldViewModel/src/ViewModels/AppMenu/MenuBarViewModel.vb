@@ -369,6 +369,7 @@ Public Class MenuBarViewModel
         RaisePropertyChanged(NameOf(IsSimulatorConnectionInterfaceAvailable))
         RaisePropertyChanged(NameOf(HasCurrentInterfaceSupportForPresetMode))
         RaisePropertyChanged(NameOf(HasCurrentInterfaceSupportForManualMode))
+        RaisePropertyChanged(NameOf(AreSettingsEnabled))
     End Sub
 
     Private Sub OnSelectedConnectionInterfaceChanged()
