@@ -113,7 +113,11 @@ Namespace ViewModels.AppMenu
                 ' Init runs on a thread-pool thread, so loading the dialog does not wait for the
                 ' tree to load.
                 Task.Run(Sub()
-                             _profileTreeViewModel.Init()
+                             Try
+                                 _profileTreeViewModel.Init()
+                             Catch exc As Exception
+                                 Log.Error("Error while loading profile tree", exc)
+                             End Try
                          End Sub)
             Catch exc As Exception
                 Log.Error("Error while loading profile tree", exc)
