@@ -72,7 +72,7 @@ Namespace ViewModels.AppMenu
         Public Property MeasuringSettingsItems As Collection(Of MeasuringSettingsItem)
             Get
                 ' Returns a copy, so bound views never hold the stored sequence itself.
-                Return New Collection(Of MeasuringSettingsItem)(_measuringSettingsItems)
+                Return New Collection(Of MeasuringSettingsItem)(If(_measuringSettingsItems, New List(Of MeasuringSettingsItem)()))
             End Get
             Private Set(value As Collection(Of MeasuringSettingsItem))
                 ' With broadcast off only PropertyChanged is raised; the two dependent flags read
