@@ -77,6 +77,7 @@ Namespace ViewModels.Device.Connection
                                  WiFiYukonManualConnection,
                                  WifiYukonProfileConnection,
                                  UsbSimulatorYukonProfileReplayConnection,
+                                 UsbSimulatorYukonManualReplayConnection,
                                  UsbSimulatorYukonProfileReanalyzeConnection,
                                  UsbSerialYukonManualConnection})
 
