@@ -252,12 +252,12 @@ Namespace ViewModels.Device.Connection
         Private Sub StartConnection()
             ' The order matters: the current connection is closed first, then the type and its
             ' default measurement stack are switched, and only then is the new connection opened.
-            ' _selectedConnection is read when this runs on the pool thread, not when Start was
-            ' pressed.
-            Dim measurementStack = _connectionDefinitions.GetDefaultMeasurementStackForInterface(_selectedConnection)
+            ' ActiveConnectionInterface is used, which was recorded when Start was pressed, so a
+            ' later change of the selection does not affect this connection.
+            Dim measurementStack = _connectionDefinitions.GetDefaultMeasurementStackForInterface(ActiveConnectionInterface)
 
             MessengerInstance.Send(New RequestCloseDeviceConnectionMessage())
-            MessengerInstance.Send(New SwitchConnectionTypeMessage(_selectedConnection, measurementStack))
+            MessengerInstance.Send(New SwitchConnectionTypeMessage(ActiveConnectionInterface, measurementStack))
             MessengerInstance.Send(New RequestOpenDeviceConnectionMessage())
         End Sub
 
