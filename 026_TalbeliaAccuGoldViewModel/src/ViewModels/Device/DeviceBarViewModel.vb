@@ -32,6 +32,7 @@ Namespace ViewModels.Device
         Private ReadOnly _audioPlayer As IPlayMeasurementSounds
 
         Private _lastDeviceState As DeviceStatus
+        Private _disconnectFailed As Boolean
 
         Private ReadOnly _connectCommand As RelayCommand
         Private ReadOnly _disconnectCommand As RelayCommand
@@ -242,14 +243,14 @@ Namespace ViewModels.Device
             AwaitStateWhereDisconnectIsAllowed()
             OnDisconnect()
             ' OnDisconnect only queues the close on a background task, so this second wait makes
-            ' the request return only once the state has reached Offline.
+            ' the request return only once the state has reached Offline or the close has thrown.
             AwaitOfflineState()
             _log.Info("Exit")
         End Sub
 
         Private Sub AwaitOfflineState()
             Dim waitingFor = 0
-            While ConnectionState <> ConnectionStatus.Offline
+            While ConnectionState <> ConnectionStatus.Offline AndAlso Not _disconnectFailed
                 _log.Info($"Current State '{ConnectionState}' - Awaiting offline state...")
                 System.Threading.Thread.Sleep(300)
                 waitingFor += 1
@@ -292,7 +293,7 @@ Namespace ViewModels.Device
                 Return
             End If
             ' OpenConnection runs on a thread-pool task so the caller is not blocked. Any
-            ' exception from it is dropped, so this path reports no error.
+            ' exception from it is logged and shown as a device error.
             Task.Run(Sub() ConnectAsync())
         End Sub
 
@@ -301,17 +302,22 @@ Namespace ViewModels.Device
             Try
                 Device.OpenConnection()
             Catch e As System.Exception
+                _log.Info($"OpenConnection failed: {e.Message}")
+                RefreshConnectionStatus()
+                DeviceState = DeviceStatus.Error
+                DeviceErrorMessage = e.Message
             End Try
         End Sub
 
         Private Sub OnDisconnect()
+            _disconnectFailed = False
             Task.Run(Sub() DisconnectAsync())
         End Sub
 
         Private Sub DisconnectAsync()
             Try
                 ' CloseConnection is attempted only while a connection is open, and any exception
-                ' is dropped.
+                ' is logged and ends the wait for Offline.
                 If Device.ConnectionIsOpen Then
                     Device.CloseConnection()
                     RefreshConnectionStatus()
@@ -320,6 +326,10 @@ Namespace ViewModels.Device
                     PlaySound()
                 End If
             Catch e As System.Exception
+                _log.Info($"CloseConnection failed: {e.Message}")
+                RefreshConnectionStatus()
+                DeviceErrorMessage = e.Message
+                _disconnectFailed = True
             End Try
         End Sub
 
