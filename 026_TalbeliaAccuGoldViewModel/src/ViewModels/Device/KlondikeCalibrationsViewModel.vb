@@ -59,7 +59,7 @@ Namespace ViewModels.Device
         End Property
 
         Private Shared Function AreNotEqual(item1 As YukonCalibration, item2 As YukonCalibration) As Boolean
-            Return item1 IsNot Nothing AndAlso item2 IsNot Nothing AndAlso Not (item1.Id Is item2.Id)
+            Return item1 IsNot Nothing AndAlso item2 IsNot Nothing AndAlso item1.Id <> item2.Id
         End Function
 
         Private Shared Function WasNotSetBefore(item1 As YukonCalibration, item2 As YukonCalibration) As Boolean
@@ -213,6 +213,12 @@ Namespace ViewModels.Device
             RaisePropertyChanged("Calibrations")
             RaisePropertyChanged("SelectedCalibration")
             RaisePropertyChanged("IsCalibrationsListNotEmpty")
+
+            ' Signal the collection view to refresh the calibration grouping
+            _calibrations.View.Refresh()
+
+            ' Signal changed dataset in the calibrations menu
+            RaisePropertyChanged(NameOf(CalibrationsMenu))
         End Sub
 
         ''' <summary>
