@@ -44,7 +44,7 @@ Namespace ViewModels.Device
                 {YukonState.ApplyingSettings, New KlondikeUiOnlineState("KlondikeState_ApplyingSettings", RecordingState.NotAvailable, RecordingState.Enabled, SettingsMenuState.CannotChangeSettings, CalibrationsComboboxState.CalibrationsAvailable, MeasurementStateSound.ConnectSound)},
                 {YukonState.DownloadingWave, New KlondikeUiOnlineState("KlondikeState_DownloadingWave", RecordingState.NotAvailable, RecordingState.Disabled, SettingsMenuState.CannotChangeSettings, CalibrationsComboboxState.CalibrationsAvailable, MeasurementStateSound.NoSound)},
                 {YukonState.Stopping, New KlondikeUiOnlineState("KlondikeState_Stopping", RecordingState.NotAvailable, RecordingState.Disabled, SettingsMenuState.CannotChangeSettings, CalibrationsComboboxState.CalibrationsHidden, MeasurementStateSound.NoSound)},
-                {YukonState.Error, New KlondikeUiOnlineState("KlondikeState_Ready", RecordingState.NotAvailable, RecordingState.Disabled, SettingsMenuState.CanChangeSettings, CalibrationsComboboxState.CanChangeCalibration, MeasurementStateSound.NoSound)}, ' @formatter:on
+                {YukonState.Error, New KlondikeUiOnlineState("KlondikeState_UnknownError", RecordingState.NotAvailable, RecordingState.Disabled, SettingsMenuState.CanChangeSettings, CalibrationsComboboxState.CanChangeCalibration, MeasurementStateSound.NoSound)}, ' @formatter:on
                 {YukonState.UnknownError, New KlondikeUiOfflineErrorState("KlondikeState_UnknownError")},
                 {YukonState.HostNotFound, New KlondikeUiOfflineErrorState("KlondikeState_HostNotFound")},
                 {YukonState.HostNotIdleOnConnect, New KlondikeUiOfflineErrorState("KlondikeState_HostNotIdleOnConnect")},
