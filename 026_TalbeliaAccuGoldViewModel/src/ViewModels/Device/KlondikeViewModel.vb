@@ -83,9 +83,10 @@ Namespace ViewModels.Device
 
         Private Sub OnMeasurementModeChanged(message As NotifyMeasurementModeChangedMessage)
             _currentMeasurementMode = message.Content
-            ' Both properties are re-read by bindings here; the value of IsEndDelaySettingEnabled
+            ' These properties are re-read by bindings here; the value of IsEndDelaySettingEnabled
             ' itself is only changed by settings messages.
             RaisePropertyChanged(NameOf(IsMeasurementModeProfile))
+            RaisePropertyChanged(NameOf(IsMeasurementModeAuto))
             RaisePropertyChanged(NameOf(IsEndDelaySettingEnabled))
         End Sub
 
@@ -214,6 +215,7 @@ Namespace ViewModels.Device
             MessengerInstance.Unregister(Of YukonStateChangedMessage)(Me, AddressOf OnKlondikeStateChangedMessage)
             MessengerInstance.Unregister(Of WindowCompanionModeChangedMessage)(Me, AddressOf OnWindowCompanionModeChangedMessage)
             _settingsViewModel.Cleanup()
+            _optionalSettingsViewModel.Cleanup()
             _calibrationsViewModel.Cleanup()
             _batteryViewModel.Cleanup()
             _pendingSleepViewModel.Cleanup()
