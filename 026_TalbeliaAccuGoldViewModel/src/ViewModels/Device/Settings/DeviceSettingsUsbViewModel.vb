@@ -460,13 +460,13 @@ Namespace ViewModels.Device.Settings
 #Region " Properties: Pre Pulse "
 
         ''' <summary>
-        ''' Only the selection is read here. IsPrePulseModeAvailable stays False until the device
-        ''' raises PropertyChanged for it.
+        ''' The selection and IsPrePulseModeAvailable are both read from the device here.
         ''' </summary>
         Private Sub InitPrePulseMode()
             AddPrePulseModeEnabledButton()
             AddPrePulseModeDisabledButton()
             PrePulse.Toggle(Device.IsPrePulseModeEnabled)
+            OnDevicePrePulseModeAvailabilityChanged()
         End Sub
 
         Private Sub AddPrePulseModeEnabledButton()
