@@ -50,9 +50,11 @@ Public MustInherit Class DeviceSettingsViewModelBase
     ''' released.
     ''' </summary>
     Public Overrides Sub Cleanup()
-        RemoveHandler Device.ConnectionStateChanged, AddressOf OnDeviceConnectionStateChanged
-        _device.Dispose()
-        _device = Nothing
+        If _device IsNot Nothing Then
+            RemoveHandler Device.ConnectionStateChanged, AddressOf OnDeviceConnectionStateChanged
+            _device.Dispose()
+            _device = Nothing
+        End If
         MyBase.Cleanup()
     End Sub
 
