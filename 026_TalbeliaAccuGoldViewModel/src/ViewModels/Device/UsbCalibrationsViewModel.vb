@@ -120,7 +120,7 @@ Namespace ViewModels.Device
             Dim multiSensorCalibrations As New List(Of MultisensorCalibrationAndCorrection)(_device.MultiSensorCalibrations)
 
             MultisensorCalibrationAndCorrectionSorter.Sort(multiSensorCalibrations)
-            IsMultisensorCalibrationsNotEmpty = multiSensorCalibrations.Count > 1
+            IsMultisensorCalibrationsNotEmpty = multiSensorCalibrations.Count > 0
             ' The list is refilled in place because the view source is bound to this instance.
             _calibrationsInternal.Clear()
             For Each calibration As MultisensorCalibrationAndCorrection In multiSensorCalibrations
