@@ -624,7 +624,7 @@ Namespace ViewModels.MeasurementViewModels.Wave
         Private Sub LogRenderMode()
             Static wasLogged As Object = False
 
-            If Not wasLogged = 0 Then
+            If Not CBool(wasLogged) Then
                 DispatcherHelper.DispatchInvokeIfNecessary(AddressOf LogOriginalRenderMode)
                 LogRenderTier()
                 wasLogged = True
