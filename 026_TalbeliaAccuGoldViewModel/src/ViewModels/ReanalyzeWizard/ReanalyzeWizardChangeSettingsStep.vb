@@ -23,6 +23,8 @@ Namespace ViewModels.ReanalyzeWizard
 Public Class ReanalyzeWizardChangeSettingsStep
     Inherits WizardStepViewModelBase
 
+    Private Shared ReadOnly Log As New Logger
+
     Private ReadOnly _reanalyzeWizard As ReanalyzeWizardViewModel
 
     Private _profileTreeViewModel As ProfileTreeViewModel
@@ -224,12 +226,19 @@ Public Class ReanalyzeWizardChangeSettingsStep
 
     ''' <summary>
     ''' Init runs on a thread-pool thread and its task is not awaited. Exceptions thrown inside Init
-    ''' stay in that task, so the Catch sees only failures to start it.
+    ''' are logged within that task, so the outer Catch sees only failures to start it.
     ''' </summary>
     Private Sub UpdateProfileTree()
         Try
-            Task.Run(Sub() Me._profileTreeViewModel.Init())
+            Task.Run(Sub()
+                         Try
+                             Me._profileTreeViewModel.Init()
+                         Catch initEx As Exception
+                             Log.Error("Error while loading profile tree", initEx)
+                         End Try
+                     End Sub)
         Catch ex As Exception
+            Log.Error("Error while loading profile tree", ex)
         End Try
     End Sub
 
