@@ -308,6 +308,8 @@ Namespace ViewModels.Session
 		''' preset, discarding the in-memory layout.
 		''' </summary>
 		Private Sub OnSowColumnEditorMessage(obj As ShowColumnEditorMessage)
+			' Keep the selected column preset reference up to date.
+			_selectedColumnPreset = _profileContainer.SelectedColumnPreset
 			RebuildActiveColumns()
 		End Sub
 
@@ -325,9 +327,6 @@ Namespace ViewModels.Session
 			For Each item In allAvailableColumns.OrderBy(Function(x) x.GroupOrder).ToList
 				_availableColumns.Add(item)
 			Next
-
-			' Keep the selected column preset reference up to date.
-			_selectedColumnPreset = _profileContainer.SelectedColumnPreset
 
 			' Build list of active columns.
 			Dim activeColumns = FilterAvailableColumnsFor(_selectedColumnPreset.Items)
@@ -370,9 +369,9 @@ Namespace ViewModels.Session
 		End Function
 
 		Private Function CanAddSelectedColumn() As Boolean
-			' Checks the selected item itself, which for a favourite is the wrapper rather than
-			' the plain item.
-			Return Not _selectedAvailableColumn Is Nothing AndAlso Not _activeColumns.Contains(_selectedAvailableColumn)
+			' Compares plain items, which for a favourite is the instance inside the wrapper. After a
+			' rebuild the active list can hold the wrapper itself, so both sides are unwrapped.
+			Return Not _selectedAvailableColumn Is Nothing AndAlso Not _activeColumns.Any(Function(active) ExtractInstanceFromFavoredColumnItem(active) Is ExtractInstanceFromFavoredColumnItem(_selectedAvailableColumn))
 		End Function
 
 		Private Sub OnRemoveSelectedColumn()
