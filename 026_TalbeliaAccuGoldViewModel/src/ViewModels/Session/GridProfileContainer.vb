@@ -69,9 +69,10 @@ Namespace ViewModels.Session
 
                 _selectedColumnPreset = value
                 RaisePropertyChanged(NameOf(SelectedColumnPreset))
-                ' The custom-selected flag derives from the selection, so it is raised together
-                ' with it.
+                ' The custom- and auto-selected flags derive from the selection, so they are raised
+                ' together with it.
                 RaisePropertyChanged(NameOf(IsCustomColumnsPresetSelected))
+                RaisePropertyChanged(NameOf(IsAutoColumnsPresetSelected))
             End Set
         End Property
 
@@ -101,7 +102,7 @@ Namespace ViewModels.Session
 
         Public ReadOnly Property StandardColumnsTriples As IEnumerable(Of MeasurementItemIdentifierTriple)
             Get
-                Return _autoColumnsProfile.Items
+                Return _standardColumnsProfile.Items
             End Get
         End Property
 
