@@ -687,7 +687,7 @@ Namespace ViewModels.Session
         ''' Inserts before the item at the given position of the original list. An existing entry
         ''' with the same triple is dropped, so the column moves. The counter advances on every
         ''' item, dropped ones included. For example, A,B,C adding B at 0 gives B,A,C. An index
-        ''' equal to or beyond the list length, or an empty list, inserts nothing.
+        ''' equal to the list length appends at the end. An index beyond it inserts nothing.
         ''' </summary>
         Private Function AddColumnAtIndex(
             index As Integer,
@@ -710,6 +710,9 @@ Namespace ViewModels.Session
                     newColumnHeaders.Add(columnHeader)
                 End If
             Next
+            If currentIndex = index Then
+                newColumnHeaders.Add(New ListViewColumnHeader(identifier, True, -1, MessengerInstance))
+            End If
             Return newColumnHeaders
         End Function
 
