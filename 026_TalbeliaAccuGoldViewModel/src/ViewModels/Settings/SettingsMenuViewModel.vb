@@ -64,9 +64,15 @@ Namespace ViewModels.Settings
         End Sub
 
         Private Sub OnViewLanguageChangedMessage(msg As ViewLanguageChangedMessage)
-            ' Every entry field is replaced by a new instance. Settings picks them up on the next
-            ' menu build, which reads the fields.
+            ' Every entry field is replaced by a new instance. The menu currently shown is rebuilt
+            ' at once from the new fields.
+            Dim showsListMenu = Settings.Contains(_doseScalingSettingsEntry)
             InitSettings()
+            If showsListMenu Then
+                BuildListSettingsMenu()
+            Else
+                BuildMainSettingsMenu()
+            End If
             RaisePropertyChanged(NameOf(Settings))
         End Sub
 
