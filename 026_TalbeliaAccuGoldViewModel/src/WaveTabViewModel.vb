@@ -87,7 +87,7 @@ Partial Public Class WaveTabViewModel
         Set(value As ScrollViewerViewModel)
             ' The mouse handler is moved from the previous target to the new one, so only the
             ' current target drives the cursor.
-            If MyBase.WaveTarget IsNot Nothing AndAlso MyBase.WaveTarget IsNot value Then
+            If MyBase.WaveTarget IsNot Nothing Then
                 RemoveHandler MyBase.WaveTarget.MouseMove, AddressOf WaveTargetMouseMove
             End If
             MyBase.WaveTarget = value
