@@ -666,6 +666,7 @@ Partial Public Class WaveViewModelBase
     Protected Overridable Sub Dispose(ByVal disposing As Boolean)
         If Not _disposedValue Then
             If disposing Then
+                _model = Nothing
                 ' The owned wave target is unhooked and disposed together with the filter, items
                 ' and rendered waves.
                 If _waveTarget IsNot Nothing Then
