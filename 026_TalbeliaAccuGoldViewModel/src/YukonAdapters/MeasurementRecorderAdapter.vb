@@ -102,7 +102,7 @@ Namespace YukonAdapters
             UpdateResultsIfAny(results)
             ' Sent after the first results are applied, so receivers see the measurement already
             ' filled in.
-            Messenger.Default.Send(New CurrentMeasurementRenewed(_currentMeasurement))
+            _messenger.Send(New CurrentMeasurementRenewed(_currentMeasurement))
         End Sub
 
         Private Sub UpdateRealTimeValues(results As YukonDataDictionary)
