@@ -136,7 +136,7 @@ Public Class YukonFileTransferAdapter
             TransferState = My.Resources.ViewModelResources.FileTransferState_Transferring
             SendFiles()
             FinishFileTransfer(True)
-        Catch ex As YukonFileTransferException
+        Catch ex As Exception
             _log.Error("Error while transferring library profile files", ex)
             ' After an abort the method returns, so the library and settings are not refreshed.
             AbortFileTransfer()
@@ -237,7 +237,7 @@ Public Class YukonFileTransferAdapter
     End Sub
 
     Private Sub SendFileInChunks(fileInfo As FileInfoBase)
-        Dim fileBytes() As Byte = File.ReadAllBytes(fileInfo.FullName)
+        Dim fileBytes() As Byte = _fileSystem.File.ReadAllBytes(fileInfo.FullName)
         ' For 1700 bytes this sends chunks of 800, 800 and 100 bytes, each with append True.
         For i As Integer = 0 To ((fileBytes.Length + ChunkSize - 1) \ ChunkSize) - 1
             Dim startIndex As Integer = i * ChunkSize
@@ -249,7 +249,7 @@ Public Class YukonFileTransferAdapter
     End Sub
 
     Private Sub SendSingleFile(fileInfo As FileInfoBase)
-        Dim fileBytes() As Byte = File.ReadAllBytes(fileInfo.FullName)
+        Dim fileBytes() As Byte = _fileSystem.File.ReadAllBytes(fileInfo.FullName)
         ' The reply is awaited by the ThrowIfNotSuccessful call in SendFiles.
         TransferFile(fileInfo.Name, fileBytes, False)
     End Sub
@@ -304,25 +304,25 @@ Public Class YukonFileTransferAdapter
     Private Sub OnFileTransferInitialized(sender As Object,
                                           e As YukonDataEventArgs)
         _log.Debug("File transfer initialized.")
-        _transferResult.SetResult(e.Results)
+        _transferResult.TrySetResult(e.Results)
     End Sub
 
     Private Sub OnFileTransferred(sender As Object,
                                   e As YukonDataEventArgs)
         _log.Debug("File transferred.")
-        _transferResult.SetResult(e.Results)
+        _transferResult.TrySetResult(e.Results)
     End Sub
 
     Private Sub OnFileTransferFinalized(sender As Object,
                                         e As YukonDataEventArgs)
         _log.Debug("File transfer finalized.")
-        _transferResult.SetResult(e.Results)
+        _transferResult.TrySetResult(e.Results)
     End Sub
 
     Private Sub OnFileTransferAborted(sender As Object,
                                       e As YukonDataEventArgs)
         _log.Debug("File transfer aborted.")
-        _transferResult.SetResult(e.Results)
+        _transferResult.TrySetResult(e.Results)
     End Sub
 
 
