@@ -31,7 +31,7 @@ Friend Class YukonSessionLoader
 	''' Decides by file name alone; the file's content is not read.
 	''' </summary>
 	Friend Shared Function IsYukonSession(fileName As String) As Boolean
-		Return fileName.EndsWith(".agx")
+		Return fileName.EndsWith(".agx", StringComparison.OrdinalIgnoreCase)
 	End Function
 
 	Friend Function Load(fileName As String) As MeasurementSession
