@@ -53,7 +53,7 @@ Public Class ProfileTreeConverter
         Dim items = CType(payload(ItemsIdentifier).Result, ReadOnlyRawResultDictionary)
         ' Entries are sorted by their "order" value, not by key order. OrderBy is stable, so
         ' equal orders keep dictionary enumeration order.
-        Dim profileEntries = items.Select(Function(x) Convert(x.Value)).OrderBy(Function(x) x.Order)
+        Dim profileEntries = items.Select(Function(x) Convert(x.Value)).Where(Function(x) x IsNot Nothing).OrderBy(Function(x) x.Order)
         ' Materialised once so each item is converted a single time and the tree gets a fixed
         ' list.
         Dim profileEntriesList = profileEntries.ToList()
@@ -103,7 +103,7 @@ Public Class ProfileTreeConverter
         ElseIf entryType = TypeCategoryValue Then
             ' A category is built exactly like a folder. Only its runtime type differs.
             Dim items = CType(resultDictionary(ItemsIdentifier).Result, ReadOnlyRawResultDictionary)
-            Dim childEntries = items.Select(Function(x) Convert(x.Value)).OrderBy(Function(x) x.Order)
+            Dim childEntries = items.Select(Function(x) Convert(x.Value)).Where(Function(x) x IsNot Nothing).OrderBy(Function(x) x.Order)
             Dim childEntriesList = childEntries.ToList()
             Dim categoryEntry = New ProfileTreeCategoryEntry(CType(resultDictionary(IdIdentifier).Result, String),
                                                              CType(resultDictionary(LabelIdentifier).Result, String),
@@ -114,7 +114,7 @@ Public Class ProfileTreeConverter
             entry = categoryEntry
         ElseIf entryType = TypeFolderValue OrElse resultDictionary.ContainsKey(ItemsIdentifier) Then
             Dim items = CType(resultDictionary(ItemsIdentifier).Result, ReadOnlyRawResultDictionary)
-            Dim childEntries = items.Select(Function(x) Convert(x.Value)).OrderBy(Function(x) x.Order)
+            Dim childEntries = items.Select(Function(x) Convert(x.Value)).Where(Function(x) x IsNot Nothing).OrderBy(Function(x) x.Order)
             Dim childEntriesList = childEntries.ToList()
             Dim folderEntry = New ProfileTreeFolderEntry(CType(resultDictionary(IdIdentifier).Result, String),
                                                          CType(resultDictionary(LabelIdentifier).Result, String),
