@@ -51,7 +51,7 @@ Public NotInheritable Class SensorDictionary
     Private Shared Sub CreateStandard()
         ' Sensor values must be distinct. PopulateKeyForSensorDictionary adds each value as a key,
         ' and a repeated sensor would throw.
-        _singleton = New SensorDictionary From {
+        Dim standard As SensorDictionary = New SensorDictionary From {
             {"Dg", Sensors.Digitizer},
             {"Ms", Sensors.Multi},
             {"Dd", Sensors.DoseDiode},
@@ -65,7 +65,8 @@ Public NotInheritable Class SensorDictionary
             {"Sys", Sensors.System},
             {"Gen", Sensors.Null}
         }
-        _singleton.PopulateKeyForSensorDictionary()
+        standard.PopulateKeyForSensorDictionary()
+        System.Threading.Volatile.Write(_singleton, standard)
     End Sub
 
     ''' <summary>
