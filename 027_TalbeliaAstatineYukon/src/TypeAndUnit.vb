@@ -54,7 +54,7 @@ Public Class TypeAndUnit
             Return New ValueOfDouble(CDbl(value), 4, Unit)
         ElseIf TypeOf value Is Integer Then
             Return New ValueOfInteger(CInt(value))
-        ElseIf TypeOf value Is Long Then
+        ElseIf TypeOf value Is Long AndAlso CLng(value) >= Integer.MinValue AndAlso CLng(value) <= Integer.MaxValue Then
             Return New ValueOfInteger(CInt(value))
         ElseIf TypeOf value Is Single() Then
             _log.Log(LogLevel.Warning, "Cannot convert single arrays (wave) in this value converter.")
