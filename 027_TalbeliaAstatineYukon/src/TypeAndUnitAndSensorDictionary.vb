@@ -15,8 +15,10 @@ Public NotInheritable Class TypeAndUnitAndSensorDictionary
     ''' </summary>
     Public Shared ReadOnly Property [Default] As TypeAndUnitAndSensorDictionary
         Get
-            If _singleton Is Nothing Then CreateStandard()
-            Return _singleton
+            SyncLock _syncRoot
+                If _singleton Is Nothing Then CreateStandard()
+                Return _singleton
+            End SyncLock
         End Get
     End Property
 
@@ -59,4 +61,5 @@ Public NotInheritable Class TypeAndUnitAndSensorDictionary
     End Sub
 
     Private Shared _singleton As TypeAndUnitAndSensorDictionary = Nothing
+    Private Shared ReadOnly _syncRoot As New Object()
 End Class
