@@ -26,6 +26,11 @@ Public NotInheritable Class TypeAndUnitDictionary
     Private Shared _singleton As TypeAndUnitDictionary
 
     ''' <summary>
+    ''' Guards the first build of the singleton.
+    ''' </summary>
+    Private Shared ReadOnly _singletonLock As New Object
+
+    ''' <summary>
     ''' Dictionary we use for item key retrieval.
     ''' </summary>
     Private ReadOnly _itemKeyFromItemTypeDictionary As New Dictionary(Of ItemType, String)
@@ -63,11 +68,13 @@ Public NotInheritable Class TypeAndUnitDictionary
         Get
             ' The table and its reverse map are built on the first read of Default, not when
             ' the type is loaded.
-            If _singleton Is Nothing Then
-                ' Assigns _singleton itself, so after this call the field is no longer Nothing
-                ' and later reads skip the build.
-                CreateStandard()
-            End If
+            SyncLock _singletonLock
+                If _singleton Is Nothing Then
+                    ' Assigns _singleton itself, so after this call the field is no longer Nothing
+                    ' and later reads skip the build.
+                    CreateStandard()
+                End If
+            End SyncLock
 
             ' Always the same instance once it has been built. Changes made through the
             ' inherited public members are seen by every other caller.
