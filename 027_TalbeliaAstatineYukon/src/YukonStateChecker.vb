@@ -115,6 +115,7 @@ Public NotInheritable Class YukonStateChecker
             .Add(YukonState.ErrorSensorMissing)
             .Add(YukonState.ErrorCloseUsbFailed)
             .Add(YukonState.ErrorLegacyAgmsNotSupported)
+            .Add(YukonState.ErrorOriginalAgmsRequired)
             .Add(YukonState.ErrorFileTransferFailed)
         End With
 
