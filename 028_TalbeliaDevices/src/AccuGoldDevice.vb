@@ -665,9 +665,9 @@ Public Class AccuGoldDevice
         OnPropertyChanged(IsIonChamberConnectedPN)
         OnPropertyChanged(IsIonChamberWaveModeSupportedPN)
 
-        ' Wave mode is forced off only when the chamber is neither connected nor wave-mode
+        ' Wave mode is forced off when the chamber is not connected or is not wave-mode
         ' capable.
-        If Not (IsIonChamberConnected Or IsIonChamberWaveModeSupported) Then
+        If Not IsIonChamberWaveModeSupported Then
             IsIonChamberWaveModeEnabled = False
         Else
             ' The value is assigned to itself on purpose. The setter pushes the chamber
@@ -1027,9 +1027,12 @@ Public Class AccuGoldDevice
         Dim digitizerConfiguration As DigitizerRawConfiguration = CType(DigitizerRawConfigurationFactory.CreateStandard(), DigitizerRawConfiguration)
         Dim digitizer = New AgDigitizer(digitizerConfiguration)
 
-        Dim serial = digitizer.ReadAgdmSerial(0)
-
-        digitizer.Dispose()
+        Dim serial As String = Nothing
+        Try
+            serial = digitizer.ReadAgdmSerial(0)
+        Finally
+            digitizer.Dispose()
+        End Try
 
         Return serial
     End Function
@@ -1078,13 +1081,13 @@ Public Class AccuGoldDevice
 
     Public Overrides ReadOnly Property CanChangeMultiSensorCalibration As Boolean
         Get
-            ' This is True only with a digitizer and at least one loaded calibration. After
-            ' CloseConnection the list is empty, so it is False.
+            ' This is True only with a digitizer, at least one loaded calibration and no
+            ' running exposure. After CloseConnection the list is empty, so it is False.
             If _digitizer Is Nothing Then
                 Return False
             ElseIf (_multiSensorCalibrations IsNot Nothing AndAlso
                    _multiSensorCalibrations.Count > 0) Then
-                Return True
+                Return CanChangeTriggerSettings
             Else
                 Return False
             End If
