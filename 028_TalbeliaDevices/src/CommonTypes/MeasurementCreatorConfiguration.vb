@@ -360,14 +360,15 @@ Namespace CommonTypes
 
         Private Function AddIntegrals() As Algorithms.WaveIntegralAlgorithm
 
-            ' Maps each rate unit to the unit of its time integral: Gy/s to Gy, A to A·s, and
-            ' Gy·m²/s to Gy·m².
+            ' Maps each rate unit to the unit of its time integral: Gy/s to Gy, A to A·s,
+            ' Gy·m²/s to Gy·m², and Gy·m/s to Gy·m.
             Dim integral As New WaveIntegralAlgorithm _
                 (New Dictionary(Of AtomUnit, AtomUnit) _
                     From { _
                         {StandardUnits.GrayPerSecond, StandardUnits.Gray}, _
                         {StandardUnits.Ampere, UnitDefinitions.AmpereSecond}, _
-                        {UnitDefinitions.GraySquareMeterPerSecond, UnitDefinitions.GraySquareMeter} _
+                        {UnitDefinitions.GraySquareMeterPerSecond, UnitDefinitions.GraySquareMeter}, _
+                        {UnitDefinitions.GrayMeterPerSecond, UnitDefinitions.GrayMeter} _
                     })
             ' Gy/s waves integrate to the Dose item.
             AddAlgorithm(integral, ItemTypes.Dose, New WaveAlgorithmInputFactory( _
