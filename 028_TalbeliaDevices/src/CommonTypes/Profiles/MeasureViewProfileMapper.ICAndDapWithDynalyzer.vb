@@ -302,7 +302,7 @@ Partial Public Class MeasureViewProfileMapper
             AutomaticProfileName,
             New Guid(AutomaticProfileGuid))
 
-        ' Sixteen items are added here against ColumnCount 3 and RowCount 4 set below.
+        ' Sixteen items are added here to fill ColumnCount 4 and RowCount 4 set below.
         With estProfile.Items
             '#1:KV Average
             .Add(New MeasurementItemIdentifierTriple(ItemTypes.KVAverage, Sensors.Dynalyzer, DeviceType))
@@ -338,8 +338,8 @@ Partial Public Class MeasureViewProfileMapper
             .Add(New MeasurementItemIdentifierTriple(ItemTypes.Empty, Sensors.Null, DeviceType))
         End With
 
-        'set columns to 3
-        estProfile.ColumnCount = 3
+        'set columns to 4
+        estProfile.ColumnCount = 4
         'set 4 rows
         estProfile.RowCount = 4
 
