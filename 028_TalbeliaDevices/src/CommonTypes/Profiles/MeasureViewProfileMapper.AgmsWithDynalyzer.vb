@@ -56,8 +56,8 @@ Partial Public Class MeasureViewProfileMapper
 
 
     ''' <summary>
-    ''' Fluoroscopy layout. It adds DosePerPulse and PulseRate to the standard readings and uses the
-    ''' same column and row settings.
+    ''' Fluoroscopy layout. It adds DosePerPulse and PulseRate to the standard readings and widens the
+    ''' grid to four columns so the sixteen items fill 4 × 4 cells.
     ''' </summary>
     Protected Overrides Function ProfileForAgmsAndDynalyzerFluro() As ViewingProfile
         Dim data = New ViewingProfileData(AutomaticProfileName, New Guid(AutomaticProfileGuid))
@@ -81,7 +81,7 @@ Partial Public Class MeasureViewProfileMapper
             .Add(New MeasurementItemIdentifierTriple(ItemTypes.PulseRate, Sensors.Digitizer, DeviceType)) 'line 4, col 3
         End With
 
-        data.ColumnCount = 3
+        data.ColumnCount = 4
         data.RowCount = 4
 
 
@@ -184,7 +184,7 @@ Partial Public Class MeasureViewProfileMapper
 
         End With
 
-        data.ColumnCount = 3
+        data.ColumnCount = 4
         data.RowCount = 4
 
 
