@@ -229,10 +229,10 @@ Namespace CommonTypes.Profiles
                 .Add(New Obdedex.MeasurementFramework.Types.MeasurementItemIdentifierTriple(AccuGold.Definitions.ItemTypes.Current, AccuGold.Definitions.Sensors.mA, Me.DeviceType))
                 .Add(New Obdedex.MeasurementFramework.Types.MeasurementItemIdentifierTriple(AccuGold.Definitions.ItemTypes.CurrentRate, AccuGold.Definitions.Sensors.mA, Me.DeviceType))
                 .Add(New Obdedex.MeasurementFramework.Types.MeasurementItemIdentifierTriple(AccuGold.Definitions.ItemTypes.TotalPulseCount, AccuGold.Definitions.Sensors.Digitizer, Me.DeviceType))
-                ' PulseRate here is tied to the Multi sensor, while the IC fluoroscopy profile
-                ' ties it to the Digitizer. Since the triples differ in sensor, they identify
-                ' different items.
-                .Add(New Obdedex.MeasurementFramework.Types.MeasurementItemIdentifierTriple(AccuGold.Definitions.ItemTypes.PulseRate, AccuGold.Definitions.Sensors.Multi, Me.DeviceType))
+                ' PulseRate here is tied to the Digitizer, as the IC fluoroscopy profile
+                ' ties it. Since the triples match in sensor, they identify the same
+                ' item.
+                .Add(New Obdedex.MeasurementFramework.Types.MeasurementItemIdentifierTriple(AccuGold.Definitions.ItemTypes.PulseRate, AccuGold.Definitions.Sensors.Digitizer, Me.DeviceType))
             End With
             profileData.ColumnCount = 4
             profileData.RowCount = 4
