@@ -77,7 +77,7 @@ Namespace CommonTypes.Profiles
             viewingProfile.Items.Add(New MeasurementItemIdentifierTriple(ItemTypes.Duration, Sensors.Digitizer, Me.DeviceType))
             viewingProfile.Items.Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseLengthProductPerPulse, Sensors.DLPChamber, Me.DeviceType))
 
-            viewingProfile.Items.Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseLengthProductPerPulse, Sensors.DLPChamber, Me.DeviceType))
+            viewingProfile.Items.Add(New MeasurementItemIdentifierTriple(ItemTypes.Empty, Sensors.Null, Me.DeviceType))
             viewingProfile.Items.Add(New MeasurementItemIdentifierTriple(ItemTypes.TotalPulseCount, Sensors.Digitizer, Me.DeviceType))
             ' Temperature is read from the chamber, not the digitizer.
             viewingProfile.Items.Add(New MeasurementItemIdentifierTriple(ItemTypes.Temperature, Sensors.DLPChamber, Me.DeviceType))
