@@ -138,7 +138,7 @@ Partial Public Class MeasureViewProfileMapper
             .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseLengthProductPerPulse, Sensors.DLPChamber, DeviceType))
             .Add(New MeasurementItemIdentifierTriple(ItemTypes.Empty, Sensors.Null, DeviceType))
         End With
-        data.ColumnCount = 3
+        data.ColumnCount = 4
         data.RowCount = 4
         Return New ViewingProfile(data)
     End Function
