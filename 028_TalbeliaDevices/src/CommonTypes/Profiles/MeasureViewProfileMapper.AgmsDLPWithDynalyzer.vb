@@ -77,7 +77,7 @@ Namespace CommonTypes.Profiles
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.TotalPulseCount, Sensors.Digitizer, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.PulseRate, Sensors.Digitizer, DeviceType))
             End With
-            data.ColumnCount = 3
+            data.ColumnCount = 4
             data.RowCount = 4
             Return New ViewingProfile(data)
         End Function
