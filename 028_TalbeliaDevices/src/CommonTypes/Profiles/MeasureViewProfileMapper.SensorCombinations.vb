@@ -193,7 +193,7 @@ Partial Public Class MeasureViewProfileMapper
         v.Add(New MeasurementItemIdentifierTriple(ItemTypes.CurrentPerPulse, Sensors.mA, DeviceType)) '2.2
 
         vpd.ColumnCount = 3
-        vpd.RowCount = 2
+        vpd.RowCount = 3
 
         Return New ViewingProfile(vpd)
     End Function
