@@ -200,7 +200,7 @@ Namespace CommonTypes.Profiles
 
     ''' <summary>
     ''' Builds the layout for the multi-sensor with an ion chamber and a current clamp: 12 readings
-    ''' on a 4 x 3 grid. It has no Empty padding.
+    ''' on a 3 x 4 grid. It has no Empty padding.
     ''' </summary>
     Protected Overrides Function ProfileForAgmsICClampMammo() As ViewingProfile
 
@@ -219,9 +219,9 @@ Namespace CommonTypes.Profiles
         .Add(New MeasurementItemIdentifierTriple(ItemTypes.Filtration, Sensors.Multi, DeviceType))
         .Add(New MeasurementItemIdentifierTriple(ItemTypes.DosePermAs, Sensors.Multi, DeviceType))
       End With
-      ' 4 x 3 = 12 matches the item count exactly. Adding a reading needs another row or column.
-      viewingProfileData.ColumnCount = 4
-      viewingProfileData.RowCount = 3
+      ' 3 x 4 = 12 matches the item count exactly. Adding a reading needs another row or column.
+      viewingProfileData.ColumnCount = 3
+      viewingProfileData.RowCount = 4
       Return New ViewingProfile(viewingProfileData)
 
     End Function
