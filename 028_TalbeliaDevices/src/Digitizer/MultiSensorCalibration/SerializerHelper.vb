@@ -24,12 +24,13 @@ Public NotInheritable Class SerializerHelper
             Throw New FileNotFoundException("Not found", fileName)
         End If
         Dim ds As DataContractSerializer
-        Dim fileStream As New FileStream(fileName, FileMode.Open, FileAccess.Read)
+        Using fileStream As New FileStream(fileName, FileMode.Open, FileAccess.Read)
 
-        ds = New DataContractSerializer(GetType(T))
-        Dim xmlobject As T = ds.ReadObject(fileStream)
-        fileStream.Close()
-        Return xmlobject
+            ds = New DataContractSerializer(GetType(T))
+            Dim xmlobject As T = ds.ReadObject(fileStream)
+            fileStream.Close()
+            Return xmlobject
+        End Using
     End Function
 
     Public Shared Sub ToFile(Of T)(fileName As String, instance As T)
