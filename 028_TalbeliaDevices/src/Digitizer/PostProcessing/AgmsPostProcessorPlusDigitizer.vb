@@ -109,6 +109,8 @@ Namespace Digitizer.PostProcessing
             Try
                 TryAddAgmsResults()
             Catch ex As NativeCallToKvCalcFailedException
+                Log.Log(LogLevel.Trace, "AgHost::kVcalc::Failed::" & ex.Message)
+                MeasurementWrapper.SetFaultAndAddToErrorDescription(ex.Message)
                 Return
             End Try
         End Sub
