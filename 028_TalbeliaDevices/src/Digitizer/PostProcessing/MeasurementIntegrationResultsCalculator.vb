@@ -120,8 +120,8 @@ Namespace Digitizer.PostProcessing
             As DbufResults
 
             Dim initialDbufResults As New DbufResults
-            initialDbufResults.DosePulseRate = ionChamberRate
-            initialDbufResults.IonChamberRate = doseDiodeRate
+            initialDbufResults.IonChamberRate = ionChamberRate
+            initialDbufResults.DoseDiodeRate = doseDiodeRate
 
             Dim result As Integer
 
