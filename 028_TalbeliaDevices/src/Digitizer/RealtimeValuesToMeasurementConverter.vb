@@ -194,12 +194,16 @@ Public Class RealtimeValuesToMeasurementConverter
     Else
       _wrapper.RemoveIfPresent(ItemTypes.Dose, Sensors.IonChamber)
       _wrapper.RemoveIfPresent(ItemTypes.DoseRate, Sensors.IonChamber)
+      _wrapper.RemoveIfPresent(ItemTypes.DoseLengthProduct, Sensors.IonChamber)
     End If
   End Sub
 
   Private Sub SetDlpResult(dose As Double)
     ' A DLP result is added only when a DLP chamber is connected.
-    If _configuration.IsDlpChamberConnected = False Then Return
+    If _configuration.IsDlpChamberConnected = False Then
+      _wrapper.RemoveIfPresent(ItemTypes.DoseLengthProduct, Sensors.IonChamber)
+      Return
+    End If
     Dim dlp As Double = DoseLengthProductCalculator.Calculate(dose)
     _wrapper.SetMeasurementResult(ItemTypes.DoseLengthProduct, Sensors.IonChamber, UnitDefinitions.GrayMeter, dlp)
   End Sub
