@@ -48,9 +48,9 @@ Public Class SensorIdentification
     ' throws from First. Any letter other than these three rejects the combination.
     Select Case Me.DigitizerInfo.CalReport.ToUpper().First
       Case "D"c
-        Return IsAgmsDiagnosticSensor()
+        Return KV IsNot Nothing AndAlso IsAgmsDiagnosticSensor()
       Case "M"c
-        Return Not IsAgmsDiagnosticSensor()
+        Return KV IsNot Nothing AndAlso Not IsAgmsDiagnosticSensor()
       Case "B"c
         Return True
       Case Else
