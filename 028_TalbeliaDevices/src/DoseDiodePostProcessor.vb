@@ -41,7 +41,7 @@ Public Class DoseDiodePostProcessor
         Dim rate As Double = CalculateRate()
         ' Only more than one pulse counts as pulsed. A single pulse reports an average of 0.
         ' Example: an integral of 6.0 over 3 pulses gives 2.0.
-        Dim averagePerPulse As Double = If(IsPulsed, integralCalculated / _PulseCount, 0.0)
+        Dim averagePerPulse As Double = If(IsPulsed, integralCalculated / If(_RawConfiguration.IsSensorPresent(Sensor.kVStack), _FftPulseCount, _PulseCount), 0.0)
         ' Example: a PostDisplayStart of 5000 gives an offset of 0.5.
         Dim sensorTimeOffset As Double = _RawConfiguration.DigitizerSettings.PostDisplayStart / 10000.0
         _MeasurementWrapper.SetDoseSensorResults(Sensors.DoseDiode, integralCalculated, rate, exactWave, averagePerPulse, sensorTimeOffset)
