@@ -125,7 +125,7 @@ Public Class DummyMeasurementFactory
         Dim rate = dose/exposureTime
 
         AddDoubleItem(manipulator, ItemTypes.Dose, sensorType, device, dose, StandardUnits.Gray)
-        AddDoubleItem(manipulator, ItemTypes.DoseRate, Sensors.Multi, device, rate, rateQuantity)
+        AddDoubleItem(manipulator, ItemTypes.DoseRate, sensorType, device, rate, rateQuantity)
     End Sub
 
     Private Shared Sub AddDoubleItem(ByVal manipulator As MeasurementManipulator, ByVal itemType As ItemType, ByVal sensorType As SensorType, ByVal device As MeasurementDevice, ByVal value As Double, ByVal unit As AtomUnit, Optional ByVal precision As Integer = 4)
