@@ -149,6 +149,7 @@ Public Class IonChamberPostProcessor
 
     Private Sub HandleOutOfRange()
         MeasurementWrapper.SetIonChamberIsOutOfRange()
+        SetWaveSuppressionFlagAndWarning()
         MeasurementWrapper.SetFaultAndAddToErrorDescription(My.Resources.DeviceStrings.MeasurementErrorIonChamberOutOfRange)
     End Sub
 
@@ -181,7 +182,7 @@ Public Class IonChamberPostProcessor
         ' Per-pulse dose is only computed for more than one pulse. For example, a dose of 3.0 over
         ' 4 pulses gives 0.75.
         If IsPulsed Then
-            pulseOnlyDose = ionChamber / _PulseCount
+            pulseOnlyDose = ionChamber / If(_RawConfiguration.IsSensorPresent(Sensor.kVStack), _FftPulseCount, _PulseCount)
         Else
             pulseOnlyDose = 0.0R
         End If
