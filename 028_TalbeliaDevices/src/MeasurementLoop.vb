@@ -246,6 +246,7 @@ Public Class MeasurementLoop
         _minLoopCycleTime = [Int64].MaxValue
         _maxLoopCycleTime = [Int64].MinValue
 
+        _measureLoopThreadCancelSignal = False
         _measureLoopThread = New Thread(New ThreadStart(AddressOf MeasureLoopThreadStart))
         _measureLoopThread.Priority = ThreadPriority.Highest
         ' As a background thread it does not keep the process alive.
@@ -303,8 +304,11 @@ Public Class MeasurementLoop
         ' Each cycle runs init, block loop and stop in that order. StopRead in ExitMeasureLoop
         ' must follow every successful StartRead.
         InitMeasureLoop()
-        RunMeasureLoop()
-        ExitMeasureLoop()
+        Try
+            RunMeasureLoop()
+        Finally
+            ExitMeasureLoop()
+        End Try
 
         If CanRunPostMeasurementSequence() Then
             HandlePostMeasurementSequence()
@@ -523,8 +527,11 @@ Public Class MeasurementLoop
 
     Private Sub RefineUpdateZeroRefineBuffer()
         Dim zeroBlockCount As Integer = _runInfo(4)
-        ' The refine count is nonzero in this phase. It must lie between 1 and the buffer's
-        ' column count, which was fixed at Start from ZeroMaxRefineBlocks.
+        ' The refine count is nonzero in this phase. The buffer's column count was set at
+        ' Start from ZeroMaxRefineBlocks and is widened here when the count exceeds it.
+        If zeroBlockCount > _zeroRefineBuffer.GetLength(1) Then
+            ReDim Preserve _zeroRefineBuffer(11, zeroBlockCount - 1)
+        End If
         _zeroRefineBuffer(0, zeroBlockCount - 1) = _ZeroAcc(8)
         ' Elapsed zero-refine time at the end of this block, in BlockInterval units. For
         ' example, BlockInterval 0.1 and a refine count of 4 give 0.4, stored in column 3.
@@ -810,7 +817,7 @@ Public Class MeasurementLoop
             Case 44
                 Throw New MeasurementLoopConnectionLostException()
             Case 0
-                ' Ignore 
+                _consecutiveChamberZeroErrorCount = 0
             Case Else
                 Throw New MeasurementLoopUnknownErrorCodeException("ErrorCode " & CStr(_blockErrorCode))
         End Select
