@@ -579,7 +579,7 @@ Public Class MeasurementPropertiesToProfileMapper
             .Add(New MeasurementItemIdentifierTriple(ItemTypes.DoseRate, Sensors.IonChamber, DeviceType))
             .Add(New MeasurementItemIdentifierTriple(ItemTypes.Duration, Sensors.Digitizer, DeviceType))
             .Add(New MeasurementItemIdentifierTriple(ItemTypes.DosePerPulse, Sensors.IonChamber, DeviceType))
-            .Add(New MeasurementItemIdentifierTriple(ItemTypes.PulseRate, Sensors.IonChamber, DeviceType))
+            .Add(New MeasurementItemIdentifierTriple(ItemTypes.PulseRate, Sensors.Digitizer, DeviceType))
             .Add(New MeasurementItemIdentifierTriple(ItemTypes.TotalPulseCount, Sensors.Digitizer, DeviceType))
         End With
         data.ColumnCount = 3
