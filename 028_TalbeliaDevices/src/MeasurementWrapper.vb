@@ -16,9 +16,13 @@ Partial Public Class MeasurementWrapper
     ''' </summary>
     Private Const StandardSampleInterval As Double = 0.0001024
 
-    Private ReadOnly Shared BandwidthFilterTriple As New MeasurementItemIdentifierTriple(ItemTypes.WaveBandwidthFilterHertz,
-                                                                                         Sensors.Digitizer,
-                                                                                         DeviceTypes.AccuGoldDevice)
+    Private ReadOnly Property BandwidthFilterTriple As MeasurementItemIdentifierTriple
+        Get
+            Return New MeasurementItemIdentifierTriple(ItemTypes.WaveBandwidthFilterHertz,
+                                                       Sensors.Digitizer,
+                                                       _Device.DeviceType)
+        End Get
+    End Property
 
     Private _measurement As SingleMeasurement
     Private _manipulator As MeasurementManipulator
