@@ -25,7 +25,7 @@ Public NotInheritable Class MultisensorCalibrationAndCorrectionSorter
     ''' </summary>
     Private Shared Function Compare(x As MultisensorCalibrationAndCorrection, y As MultisensorCalibrationAndCorrection) As Integer
         Dim result = CompareInstances(x, y)
-        If result <> 0 Then
+        If result <> 0 OrElse x Is Nothing Then
             Return result
         End If
 
