@@ -19,7 +19,7 @@ Public Class AgmsDoseOnlyPostProcessor
         Try
             TryAddAgmsResults()
         Catch e As NativeCallToKvCalcFailedException
-            ' Swallow I guess?
+            MeasurementWrapper.SetFaultAndAddToErrorDescription(e.Message)
         End Try
     End Sub
 
