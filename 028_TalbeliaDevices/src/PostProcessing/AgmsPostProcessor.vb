@@ -56,6 +56,7 @@ Namespace PostProcessing
             Try
                 TryAddAgmsResults()
             Catch ex As NativeCallToKvCalcFailedException
+                MeasurementWrapper.SetFaultAndAddToErrorDescription(ex.Message)
             End Try
         End Sub
 
