@@ -63,7 +63,7 @@ Namespace PostProcessing
             ' keeps the divisor away from zero.
             If IsPulsed Then
                 dosePerPulse = CalculateAgmsTotalDose() / PulseCount
-                Return _corrector.CorrectDose(dosePerPulse)
+                Return dosePerPulse
             Else
                 Return 0
             End If
