@@ -96,7 +96,8 @@ Public Class SensorIdentification
         ' with subtype below 42, "M" needs one with 42 or above, "B" accepts either, and anything
         ' else is rejected.
         Dim firstCalCode As Char = DigitizerInfo.CalReport.ToUpper.First
-        ' This is evaluated before the Select, so KV must be set even for "B". An empty CalReport
+        If KV Is Nothing Then Return firstCalCode = "B"c
+        ' This is evaluated before the Select, so a missing KV is handled above. An empty CalReport
         ' throws at First.
         Dim isAgmsDiagnosticSensor As Boolean = Me.IsAgmsDiagnosticSensor()
         Select Case firstCalCode
