@@ -39,8 +39,12 @@ Public Class SerializerHelper
         Dim serializer = New DataContractSerializer(GetType(T))
         ' ReadObject returns Object, and the assignment converts it to T at run time. The root
         ' element must match T's data contract name and namespace, or ReadObject throws.
-        Dim instance As T = serializer.ReadObject(streamReader)
-        streamReader.Close()
+        Dim instance As T
+        Try
+            instance = serializer.ReadObject(streamReader)
+        Finally
+            streamReader.Close()
+        End Try
         Return instance
     End Function
 
@@ -55,8 +59,11 @@ Public Class SerializerHelper
         ' FileMode.Create overwrites an existing file of the same name.
         Dim streamWriter As Stream = New FileStream(fileName, FileMode.Create, FileAccess.Write)
         Dim serializer = New DataContractSerializer(GetType(T))
-        serializer.WriteObject(streamWriter, instance)
-        streamWriter.Close()
+        Try
+            serializer.WriteObject(streamWriter, instance)
+        Finally
+            streamWriter.Close()
+        End Try
     End Sub
 
     ''' <summary>
