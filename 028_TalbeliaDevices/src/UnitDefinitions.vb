@@ -98,7 +98,7 @@ Public NotInheritable Class UnitDefinitions
                     New Unit( _
                         New UnitWithExponent() { _
                                   StandardUnits.Candela.ToUnitWithExponent, _
-                                  SquareMeter.ToUnitWithExponent, _
+                                  SquareMeter.ToUnitWithExponent(-1), _
                                   StandardUnits.Second.ToUnitWithExponent(-1) _
                          } _
                     )
