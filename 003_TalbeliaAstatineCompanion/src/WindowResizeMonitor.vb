@@ -17,6 +17,7 @@ Public Class WindowResizeMonitor
     Private _companionResizeDelayTimer As System.Timers.Timer
     Private _mainWindow As IAmAWindow
     Private _mainWidthDelta As Double
+    Private ReadOnly _mainDeltaLock As New Object
     Private _mainResizeDelayTimer As New System.Timers.Timer
     Private _isMonitoringActive As Boolean
     Private _isDisposedValue As Boolean
@@ -123,21 +124,30 @@ Public Class WindowResizeMonitor
         ' When windows aren't measured in logical pixels due to display scaling options
         ' on the computer then we need to include in the equation
         Dim scale As Double = GetDisplayScalingFactor()
-        _mainWidthDelta *= scale
+        Dim mainWidthDelta As Double
+        SyncLock _mainDeltaLock
+            mainWidthDelta = _mainWidthDelta * scale
+            _mainWidthDelta = 0
+        End SyncLock
         ' The companion is a WPF window, so it is read and moved on its dispatcher.
         GetDispatcher.Invoke(Sub()
                                  Dim companionWindowData As WindowPosition = _nativeApi.GetWindowPosition(_companionWindow)
                                  ' Left edge shifts right by the delta and width shrinks by
                                  ' the same, keeping the right edge fixed: left 1000, width
                                  ' 400, delta 50 gives left 1050, width 350.
-                                 Dim leftMove As Integer = CInt(companionWindowData.Left + _mainWidthDelta)
-                                 Dim reducedWidth As Integer = CInt(companionWindowData.Width - _mainWidthDelta)
+                                 Dim leftMove As Integer = CInt(companionWindowData.Left + mainWidthDelta)
+                                 Dim reducedWidth As Integer = CInt(companionWindowData.Width - mainWidthDelta)
                                  Dim newCompanionWindowdata As New WindowPosition(leftMove, companionWindowData.Top, reducedWidth, companionWindowData.Height)
                                  _nativeApi.SetWindowPosition(_companionWindow, newCompanionWindowdata)
-                                 _mainWidthDelta = 0
                                  ' Delayed for the same reason as the main-window handler
                                  ' re-attach.
-                                 DelayAction(Sub() AddHandler _companionWindow.SizeChanged, AddressOf OnCompanionWindowSizeChanged)
+                                 DelayAction(Sub()
+                                                 Dim companionWindow As Window = _companionWindow
+                                                 If _isMonitoringActive AndAlso companionWindow IsNot Nothing Then
+                                                     RemoveHandler companionWindow.SizeChanged, AddressOf OnCompanionWindowSizeChanged
+                                                     AddHandler companionWindow.SizeChanged, AddressOf OnCompanionWindowSizeChanged
+                                                 End If
+                                             End Sub)
                              End Sub)
     End Sub
 
@@ -198,7 +208,9 @@ Public Class WindowResizeMonitor
         ' Unhooked so moving the companion in response is not read as a companion resize.
         RemoveHandler _companionWindow.SizeChanged, AddressOf OnCompanionWindowSizeChanged
         _mainResizeDelayTimer.Stop()
-        _mainWidthDelta += e.WidthDelta
+        SyncLock _mainDeltaLock
+            _mainWidthDelta += e.WidthDelta
+        End SyncLock
         _mainResizeDelayTimer.Start()
     End Sub
 
