@@ -81,7 +81,7 @@ Public Class KlondikeSequenceFactory
        If GetCachedFullResolutionWaveSequence Is Nothing Then Throw New ArgumentNullException("GetCachedFullResolutionWaveSequence")
        If CancelGetCachedFullResolutionWaveSequence Is Nothing Then Throw New ArgumentNullException("CancelGetCachedFullResolutionWaveSequence")
        ' Zero passes, and only negative values are rejected.
-       If WaitTimeForReconnectAfterException < 0 Then Throw New ArgumentNullException("WaitTimeForReconnectAfterException")
+       If WaitTimeForReconnectAfterException < 0 Then Throw New ArgumentOutOfRangeException("WaitTimeForReconnectAfterException")
        If CancelPendingSleepSequence Is Nothing Then Throw New ArgumentNullException("CancelPendingSleepSequence")
        If ManualStartRecordingSequence Is Nothing Then Throw New ArgumentNullException("ManualStartRecordingSequence")
        If ManualStopRecordingSequence Is Nothing Then Throw New ArgumentNullException("ManualStopRecordingSequence")
