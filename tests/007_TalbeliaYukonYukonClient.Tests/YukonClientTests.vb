@@ -48,6 +48,44 @@ Public Class YukonClientTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Serves a wave in two chunks; the user cancels while the second one is on its way.
+    ''' </summary>
+    Private Class WaveCancelledInSecondChunk
+        Implements YukonProtocol.Contracts.IGetTheFullWavesOfAMeasurement
+
+        Public Sequence As Sequences.GetWaveSequence
+
+        Public Event ProgressChanged As EventHandler(Of YukonProtocol.Contracts.ProgressChangedEventArgs) Implements YukonProtocol.Contracts.IReportProgress.ProgressChanged
+
+        Public Function Execute(measurementId As Integer) As YukonProtocol.Contracts.IdTupleDictionary Implements YukonProtocol.Contracts.IGetTheFullWavesOfAMeasurement.Execute
+            Return Execute(measurementId, 0)
+        End Function
+
+        Public Function Execute(measurementId As Integer, chunkIndex As Integer) As YukonProtocol.Contracts.IdTupleDictionary Implements YukonProtocol.Contracts.IGetTheFullWavesOfAMeasurement.Execute
+            If chunkIndex > 0 Then
+                Sequence.Cancel()
+                Throw New YukonProtocol.Contracts.Exceptions.CommandCanceledException()
+            End If
+            Dim waves As New YukonProtocol.Contracts.IdTupleDictionary From {{"MsVoltageWave", Convert.ToBase64String(New Byte(7) {})}}
+            Return New YukonProtocol.Contracts.IdTupleDictionary From {
+                {"WaveData", New YukonProtocol.Contracts.IdTupleDictionary From {{"DgTotalChunks", 2}, {"DgChunkIndex", 0}, {"Waves", waves}}}}
+        End Function
+
+        Public Sub Cancel() Implements YukonProtocol.Contracts.ICanBeCanceled.Cancel
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub CancellingAChunkedWaveDownloadGivesAnEmptyResult()
+        Dim command As New WaveCancelledInSecondChunk
+        Dim sequence As New Sequences.GetWaveSequence(New Dictionary(Of Type, YukonProtocol.Contracts.IExecuteACommand) From {
+            {GetType(YukonProtocol.Contracts.IGetTheFullWavesOfAMeasurement), command}})
+        command.Sequence = sequence
+
+        Assert.Empty(sequence.Execute(7))
+    End Sub
+
     Private Shared Function Crc(text As String) As String
         ' As the program's YukonFileTransferAdapter computes it.
         Return Hex(Crc32.HashToUInt32(Encoding.UTF8.GetBytes(text))).PadLeft(8, "0"c)
