@@ -50,6 +50,19 @@ Public Class JournalIndexTests
     End Function
 
     <Fact>
+    Public Async Function ExportedTemporarySessionStaysInTheJournal() As Task
+        Dim index = Await StartIndex()
+        Dim session = index.StartNewJournalSession()
+        _sessionFiles.Add(session.FileName)
+        Dim exported = Path.Combine(_directory, "exported.agold3")
+
+        Await index.ExportSessionToNewFile(session.Id, exported)
+
+        Assert.True(File.Exists(exported))
+        Assert.Equal(session.Id, (Await (Await StartIndex()).GetAll()).Single().Id)
+    End Function
+
+    <Fact>
     Public Async Function IndexSurvivesRestartAndNewestIndexFileWins() As Task
         Dim session As New JournalSession(New MeasurementCollection(), _directory, "Kept", Guid.NewGuid())
         Await (Await StartIndex()).AddOrUpdate(session)
