@@ -113,4 +113,21 @@ Public Class ExcelExporterTests
         ' The sections after the waves are still written.
         Assert.Equal("All Results", Cell(rawSheet, "B8"))
     End Sub
+
+    <Fact>
+    Public Sub WaveExportPastTheRowLimitChartsUpToTheLastExportedSample()
+        Dim sample As New List(Of Object) From {"0"}
+        Dim waves As New CellCollection()
+        For i = 1 To 1100000
+            waves.Add(sample)
+        Next
+
+        ' The whole wave: samples 0 to 1099996 follow the three wave header rows.
+        Assert.Throws(Of TargetWorksheetRowLimitReachedException)(Sub() _exporter.ExportMeasurement(Measurement(waves), New CellAddress(0, 1099996)))
+
+        Dim measurementSheet = CType(_factory.App.ActiveWorkbook.Worksheets("AG Measurement 3"), XL.Worksheet)
+        Dim chart = CType(CType(measurementSheet.ChartObjects(), XL.ChartObjects).Item(1), XL.ChartObject).Chart
+        Dim times = CType(chart.Axes(XL.XlAxisType.xlCategory), XL.Axis).CategoryNames
+        Assert.Equal("$B$12:$B$1048576", times.Address())
+    End Sub
 End Class
