@@ -1,6 +1,7 @@
 Imports System.IO
 Imports System.IO.Abstractions
 Imports Talbelia.AccuGold.MeasuringSettings
+Imports Talbelia.AccuGold.MeasuringSettings.Exceptions
 Imports Talbelia.Yukon.YukonClient.Contracts
 Imports Xunit
 
@@ -45,6 +46,21 @@ Public Class MeasuringSettingsStorageTests
         Dim read = (Await storage.GetAll()).Single()
         Assert.Equal("B", read.Title)
         Assert.Equal(#2024-01-01#, read.CreatedAt)
+    End Function
+
+    <Fact>
+    Public Async Function SaveWhileTheIndexCannotBeReadKeepsTheStoredSets() As Task
+        Dim storage = Await StartStorage()
+        Await storage.AddOrUpdateItem(New MeasuringSettingsSet With {.Id = Guid.NewGuid(), .Title = "A", .CreatedAt = #2024-01-01#, .UpdatedAt = #2024-01-01#, .Settings = New YukonDataDictionary()})
+        ' The index ends halfway, as after a write that was cut short.
+        Dim indexPath = Path.Combine(_directory, "MeasuringSettingsIndex.json")
+        Dim stored = File.ReadAllText(indexPath)
+        File.WriteAllText(indexPath, stored.Substring(0, stored.Length \ 2))
+        Dim damaged = File.ReadAllText(indexPath)
+
+        Await Assert.ThrowsAsync(Of MeasuringSettingsException)(Function() storage.AddOrUpdateItem(New MeasuringSettingsSet With {.Id = Guid.NewGuid(), .Title = "B", .CreatedAt = #2025-01-01#, .UpdatedAt = #2025-01-01#, .Settings = New YukonDataDictionary()}))
+
+        Assert.Equal(damaged, File.ReadAllText(indexPath))
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
