@@ -16,7 +16,7 @@ Namespace Helpers.Session
 
         Friend Shared Function ConvertWhenYukonSession(fileName As String) As String
             ' Names that already end in ".agold3" fail this check and are returned as given.
-            If fileName.EndsWith(YukonSessionFileExtension) Then
+            If fileName.EndsWith(YukonSessionFileExtension, StringComparison.OrdinalIgnoreCase) Then
                 fileName = fileName.Substring(0, fileName.Length - YukonSessionFileExtension.Length) & AccuGold3SessionFileExtension
             End If
             Return fileName
