@@ -218,13 +218,11 @@ Friend Class ListTripleBuilder
             Next
         Next
         For Each triple In removedSessionTriples
-            ' Searching from the end removes the last copy, and Exit For removes just one. A
-            ' triple listed twice keeps its first position, while one listed three times still
-            ' keeps two copies. Example: A, B, A, C, A becomes A, B, A, C.
-            For index As Integer = _triples.Count - 1 To 0 Step -1
+            ' Every copy after the first is removed, so the triple keeps its first position.
+            ' Example: A, B, A, C, A becomes A, B, C.
+            For index As Integer = _triples.Count - 1 To _triples.IndexOf(triple) + 1 Step -1
                 If _triples(index).Equals(triple) Then
                     _triples.RemoveAt(index)
-                    Exit For
                 End If
             Next
         Next
