@@ -127,6 +127,27 @@ Public Class ModelTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' A session opened from a Yukon file, whose .agold3 copy was saved before, is saved into that
+    ''' copy; the Yukon file stays as it is.
+    ''' </summary>
+    <Fact>
+    Public Async Function SavingASessionOpenedFromAYukonFileLeavesThatFile() As Task
+        Directory.CreateDirectory(_directory)
+        Dim yukonFile = Path.Combine(_directory, "run.agx")
+        File.WriteAllText(yukonFile, "{}")
+        Dim converted = Path.Combine(_directory, "run.agold3")
+        Call New MeasurementSession().SaveAs(New FileSystem(), converted, Nothing)
+        Dim measurements As New MeasurementCollection()
+        measurements.Items.Add(New SingleMeasurement())
+        Dim session As New MeasurementSession(measurements, yukonFile)
+
+        Assert.True(Await SessionSaver.SaveSessionOrCancelAsync(New FileSystem(), session))
+
+        Assert.Equal("{}", File.ReadAllText(yukonFile))
+        Assert.Equal(1, MeasurementSession.Open(converted).Measurements.Items.Count)
+    End Function
+
     Public Sub Dispose() Implements IDisposable.Dispose
         If _sessionFile IsNot Nothing AndAlso File.Exists(_sessionFile) Then File.Delete(_sessionFile)
         If Directory.Exists(_directory) Then Directory.Delete(_directory, True)
