@@ -57,6 +57,24 @@ Public Class ProfileLibraryImportTests
         Assert.Equal(1, device.Updates)
     End Sub
 
+    ''' <summary>
+    ''' A chosen file that is no zip archive is reported as a failed import, and the device is not
+    ''' asked to update its library.
+    ''' </summary>
+    <Fact>
+    Public Sub ImportOfAFileThatIsNoZipFailsAndAsksNoUpdate()
+        File.WriteAllText(_zipPath, "no archive")
+        Dim messenger As New Messenger()
+        Dim device As New Device()
+        Dim adapter As New UpdateMeasurementProfileLibraryAdapter(device, messenger)
+
+        Dim imported = New ProfileLibraryImporter(messenger).ImportProfileLibrary(_zipPath, New FileSystem(), New ZipFileReaderWrapper())
+
+        Assert.False(imported)
+        Assert.Equal(0, device.Updates)
+        GC.KeepAlive(adapter)
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         If File.Exists(_zipPath) Then File.Delete(_zipPath)
         If Directory.Exists(ResourcesPathHelper.ProfileLibraryPath) Then Directory.Delete(ResourcesPathHelper.ProfileLibraryPath, True)
