@@ -13,6 +13,7 @@ Imports Obdedex.MeasurementFramework.Values
 Imports Talbelia.AccuGold.ViewModel
 Imports Talbelia.AccuGold.ViewModel.Helpers
 Imports Talbelia.AccuGold.ViewModel.Messages.Measurement
+Imports Talbelia.Astatine.Yukon
 Imports Talbelia.Devices.AccuGold.Definitions
 Imports Talbelia.Devices.CommonTypes
 Imports Talbelia.Devices.CommonTypes.Profiles
@@ -115,6 +116,25 @@ Public Class MeasurementViewTests
         Dim wave = CType(extracted.MeasurementItemCollection.Items(ItemTypes.DoseRateWave).Single().Result, ValueOfWave).Data
         Assert.Equal(New Single() {2, 5, 3, 2}, wave.Wave)
         Assert.True(CType(extracted.MeasurementItemCollection.Items(StandardItemTypes.VirtualMeasurementFlag).Single().Result, ValueOfBoolean).Data)
+    End Sub
+
+    ''' <summary>
+    ''' The wave view's full-resolution download is offered while the device is ready and no longer
+    ''' once it disconnects.
+    ''' </summary>
+    <Fact>
+    Public Sub WaveDownloadIsNoLongerOfferedOnceTheDeviceDisconnects()
+        Dim download As New DownloadFullResolutionWaveViewModel(New SettingsWrapper(New NativeSettings()))
+        Try
+            Messenger.Default.Send(New Messages.YukonStateChangedMessage(YukonState.Ready))
+            Assert.True(download.DownloadUICommandEnabled)
+
+            Messenger.Default.Send(New Messages.YukonStateChangedMessage(YukonState.Disconnected))
+
+            Assert.False(download.DownloadUICommandEnabled)
+        Finally
+            download.Cleanup()
+        End Try
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
