@@ -10,7 +10,7 @@ Public Class YukonSettingsConverterFactory
     End Sub
 
     Public Shared Function Create(yukonDescriptors As YukonDataDictionary) As YukonSettingsConverter
-        Dim versionThreshold As New Version(1, 15, 0)
+        Dim versionThreshold As New Version(1, 15)
         Dim yukonVersion As Version = ExtractYukonVersion(yukonDescriptors)
 
         Dim output As New YukonSettingsConverter
