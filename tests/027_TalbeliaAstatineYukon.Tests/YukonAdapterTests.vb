@@ -171,6 +171,12 @@ Public Class YukonAdapterTests
     End Sub
 
     <Fact>
+    Public Sub ADeviceOfVersion115KeepsTheStandardEndOfExposureDelays()
+        Dim converter = YukonSettingsConverterFactory.Create(New YukonDataDictionary From {{"DgNuggetVersion", "1.15"}})
+        Assert.Same(YukonSettingsFactory.StandardEndOfExposureDelayValues, converter.EndOfExposureDelaySettings)
+    End Sub
+
+    <Fact>
     Public Sub TheDnsResolverFindsTheStandInAdvertisedOnThisMachine()
         Using mdns As New Makaretu.Dns.MulticastService(Function(x) Net.NetworkInformation.NetworkInterface.GetAllNetworkInterfaces().
                                                             Where(Function(n) n.NetworkInterfaceType = Net.NetworkInformation.NetworkInterfaceType.Loopback)) With {.UseIpv6 = False},
