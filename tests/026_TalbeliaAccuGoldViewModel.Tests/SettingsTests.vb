@@ -126,4 +126,21 @@ Public Class SettingsTests
         menu.CloseCommand.Execute(Nothing)
         Assert.False(menu.IsVisible)
     End Sub
+
+    <Fact>
+    Public Sub AProfileChosenInThePresetsLibraryCanBeApplied()
+        Dim messenger As New Messenger()
+        Dim favorites As New ProfileFavoritesAdapter(New SettingsWrapper(New NativeSettings()))
+        Dim library As New ProfileTreeViewModel(Nothing, New FileSystem(), New InlineDispatcher(), favorites, messenger)
+        messenger.Send(New YukonStateChangedMessage(YukonState.Ready))
+        ' What a bound button shows: CanExecute, asked again when CanExecuteChanged is raised.
+        Dim applyEnabled = library.ApplyCommand.CanExecute(Nothing)
+        AddHandler library.ApplyCommand.CanExecuteChanged, Sub() applyEnabled = library.ApplyCommand.CanExecute(Nothing)
+
+        Dim profile As New ProfileTreeProfileEntry("p1", 0, "P1", "Profile 1", "p1.json", New Dictionary(Of String, (label As String, value As String)))
+        library.SelectItemCommand.Execute(New ProfileTreeProfileViewModel(profile, favorites, New FileSystem()))
+
+        Assert.True(applyEnabled)
+        GC.KeepAlive(library)
+    End Sub
 End Class
