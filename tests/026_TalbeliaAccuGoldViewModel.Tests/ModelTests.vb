@@ -148,6 +148,18 @@ Public Class ModelTests
         Assert.Equal(1, MeasurementSession.Open(converted).Measurements.Items.Count)
     End Function
 
+    ''' <summary>A Yukon session file named with the extension in capitals, as Windows may keep it.</summary>
+    <Fact>
+    Public Sub YukonSessionFileWithAnUpperCaseExtensionOpens()
+        Directory.CreateDirectory(_directory)
+        Dim agx = Path.Combine(_directory, "RUN.AGX")
+        File.WriteAllText(agx, "{""ExposureCollection"":{""1"":{""DgId"":7}}}")
+
+        Dim model As New Model(New EmptyMeasurementDevice(), New FileSystem(), agx, New Messenger(), New InlineDispatcher())
+
+        Assert.Equal(1, model.CurrentSession?.Measurements.Items.Count)
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         If _sessionFile IsNot Nothing AndAlso File.Exists(_sessionFile) Then File.Delete(_sessionFile)
         If Directory.Exists(_directory) Then Directory.Delete(_directory, True)
