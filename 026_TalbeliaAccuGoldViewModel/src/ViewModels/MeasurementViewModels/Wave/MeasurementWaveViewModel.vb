@@ -105,7 +105,7 @@ Namespace ViewModels.MeasurementViewModels.Wave
 			End Get
 			Set(value As ScrollViewerViewModel)
 				' Detach from the previous target so its mouse moves no longer drive this cursor.
-				If MyBase.WaveTarget IsNot Nothing AndAlso MyBase.WaveTarget IsNot value Then
+				If MyBase.WaveTarget IsNot Nothing Then
 					RemoveHandler MyBase.WaveTarget.MouseMove, AddressOf WaveTargetMouseMove
 				End If
 
