@@ -80,10 +80,11 @@ Namespace ViewModels.MeasurementViewModels.Wave
             End Get
             Set(value As ScrollViewerViewModel)
                 ' The target is owned by this view model. The old one has its Loaded handler
-                ' detached and is disposed only when a different instance replaces it.
-                If Not _waveTarget Is Nothing AndAlso Not _waveTarget Is value Then
+                ' detached, so setting the same target again does not attach it twice, and is
+                ' disposed only when a different instance replaces it.
+                If Not _waveTarget Is Nothing Then
                     RemoveWaveTargetEventHandler()
-                    _waveTarget.Dispose()
+                    If Not _waveTarget Is value Then _waveTarget.Dispose()
                 End If
 
                 _waveTarget = value
