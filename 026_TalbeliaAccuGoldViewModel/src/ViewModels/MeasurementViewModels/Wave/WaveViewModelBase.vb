@@ -981,6 +981,9 @@ Namespace ViewModels.MeasurementViewModels.Wave
             If Not _disposedValue Then
                 If disposing Then
                     ' NOTICE: dispose managed state (managed objects).
+                    ' Unregistered first, so no later message rebuilds the waves on the disposed
+                    ' target and items.
+                    MessengerInstance.Unregister(Me)
 
                     If Not _waveTarget Is Nothing Then
                         ' The wave target is owned here and is disposed together with this view
