@@ -147,10 +147,11 @@ Partial Public Class WaveViewModelBase
         End Get
         Set(ByVal value As ScrollViewerViewModel)
             ' This view model owns the target: a replaced target is unhooked and disposed. Setting
-            ' Nothing disposes the old one too.
-            If _waveTarget IsNot Nothing AndAlso _waveTarget IsNot value Then
+            ' Nothing disposes the old one too. The same target set again is only unhooked, so its
+            ' handler is not attached twice.
+            If _waveTarget IsNot Nothing Then
                 RemoveWaveTargetEventHandler()
-                _waveTarget.Dispose()
+                If _waveTarget IsNot value Then _waveTarget.Dispose()
             End If
             _waveTarget = value
             If _waveTarget IsNot Nothing Then
