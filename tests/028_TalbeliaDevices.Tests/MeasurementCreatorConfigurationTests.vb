@@ -27,4 +27,19 @@ Public Class MeasurementCreatorConfigurationTests
         Assert.Equal(0.1, CDbl(period.Result.Data), 6)
     End Sub
 
+    ''' <summary>
+    ''' A DLP chamber's rate wave of 2 Gy*m/s for half a second integrates to a dose-length
+    ''' product of 1 Gy*m.
+    ''' </summary>
+    <Fact>
+    Public Sub ADlpRateWaveIntegratesToTheDoseLengthProduct()
+        Dim samples = Enumerable.Repeat(2.0F, 500).ToArray()
+        Dim items = {Item(ItemTypes.DoseLengthProductRateWave, Sensors.DLPChamber, New ValueOfWave(New WaveData(samples, 0.0, 0.001), 4, UnitDefinitions.GrayMeterPerSecond))}
+
+        Dim results = MeasurementItemFromAlgorithmFactory.CreateMeasurementItems(New MeasurementCreatorConfiguration().ParametrizedAlgorithms, items)
+
+        Dim dlp = results.Single(Function(i) i.IdentifierTriple.ItemType.Equals(ItemTypes.DoseLengthProduct))
+        Assert.Equal(1.0, CDbl(dlp.Result.Data), 6)
+    End Sub
+
 End Class
