@@ -170,6 +170,20 @@ Public Class YukonAdapterTests
         Assert.Equal("Measurement error region of interest too narrow", Item(measurement, ItemTypes.ErrorMessageRoi1).Result.Data)
     End Sub
 
+    ''' <summary>
+    ''' A library entry of a type the program does not know is left out, and the profiles beside
+    ''' it still arrive.
+    ''' </summary>
+    <Fact>
+    Public Sub AProfileLibraryEntryOfAnUnknownTypeIsLeftOut()
+        Dim tree = New ProfileTreeConverter().Convert(
+            "{""payload"":{""header"":{""schemaVersion"":""1"",""fileVersion"":""2.0"",""releaseDate"":""2026-01-01""}," &
+            """items"":{""a"":{""type"":""profile"",""id"":""p1"",""order"":1,""label"":""Chest"",""profile"":""chest""}," &
+            """b"":{""type"":""separator"",""id"":""s1"",""order"":2}}}}")
+
+        Assert.Equal("p1", tree.Entries.Single().Id)
+    End Sub
+
     <Fact>
     Public Sub ADeviceOfVersion115KeepsTheStandardEndOfExposureDelays()
         Dim converter = YukonSettingsConverterFactory.Create(New YukonDataDictionary From {{"DgNuggetVersion", "1.15"}})
