@@ -70,13 +70,14 @@ Namespace Digitizer.PostProcessing
 
 
     Private Sub AddAgmsResults()
-      ' A NativeCallToKvCalcFailedException ends processing without an error flag; any results
-      ' already set before the failure stay in place.
+      ' A NativeCallToKvCalcFailedException ends processing with a fault; any results already
+      ' set before the failure stay in place.
       Try
         TryAddAgmsResults()
       Catch ex As NativeCallToKvCalcFailedException
         'This can happen in a corner case that has been found during the XR100 fw/sw integration tests.
         ' Normally, one of these native calls are not expected to return an error code.
+        MeasurementWrapper.SetFaultAndAddToErrorDescription(ex.Message)
       End Try
     End Sub
 
