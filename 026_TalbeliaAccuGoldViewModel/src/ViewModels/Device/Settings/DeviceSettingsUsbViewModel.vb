@@ -726,13 +726,12 @@ Namespace ViewModels.Device.Settings
 
         Private Sub OnWaveModeWasReset(isWaveModeEnabled As Boolean)
             Dim message = String.Empty
-            ' Only a reset that turns wave mode on has a text. A reset to off passes the empty
-            ' message.
+            ' Only a reset that turns wave mode on has a text. A reset to off shows no message.
             If isWaveModeEnabled Then
                 message = ViewModelResources.DeviceMessageWaveModeWasActivated
             End If
 
-            ShowInfoMessage(message)
+            If Not String.IsNullOrEmpty(message) Then ShowInfoMessage(message)
         End Sub
 
         Private Sub OnDeviceIsTriggerLevelEnabledChanged()
