@@ -42,7 +42,7 @@ Namespace CommonTypes.Profiles
             miit.Add(New MeasurementItemIdentifierTriple(ItemTypes.CurrentRate, Sensors.mA, DeviceType))
             miit.Add(New MeasurementItemIdentifierTriple(ItemTypes.TotalPulseCount, Sensors.Digitizer, DeviceType))
 
-            miit.Add(New MeasurementItemIdentifierTriple(ItemTypes.PulseRate, Sensors.Multi, DeviceType))
+            miit.Add(New MeasurementItemIdentifierTriple(ItemTypes.PulseRate, Sensors.Digitizer, DeviceType))
 
             ' Changing these counts needs a matching change in the number of items added above.
             automaticProfile.ColumnCount = 4
