@@ -145,18 +145,18 @@ Partial Public Class ColumnEditorDialog
 
         Dim targetColumn = CType(targetItem.DataContext, ColumnItem)
 
-        Dim meMyselfAndI = ActiveColumnsList.Items.IndexOf(sourceItem)
-        Dim itsMe = ActiveColumnsList.Items.IndexOf(targetColumn)
+        Dim sourceIndex = ActiveColumnsList.Items.IndexOf(sourceItem)
+        Dim targetIndex = ActiveColumnsList.Items.IndexOf(targetColumn)
         ' No marker appears when dropping onto itself. This also covers hovering over the
         ' available list with a column from that same list, where both indexes are -1.
-        If meMyselfAndI = itsMe Then Return
+        If sourceIndex = targetIndex Then Return
 
         Dim beforeBorder As Border = GetBeforeBorder(targetItem)
         Dim afterBorder As Border = GetAfterBorder(targetItem)
 
         ' A negative source index means the column comes from the available list. Add inserts
         ' it at the target's index, so the marker shows before the target.
-        If meMyselfAndI > itsMe OrElse meMyselfAndI < 0 Then
+        If sourceIndex > targetIndex OrElse sourceIndex < 0 Then
             beforeBorder.Visibility = Visibility.Visible
         Else
             afterBorder.Visibility = Visibility.Visible
