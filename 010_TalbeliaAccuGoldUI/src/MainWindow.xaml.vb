@@ -258,9 +258,9 @@ Partial Public Class MainWindow
     Public Overrides Sub OnApplyTemplate()
         Dim lMainMenuButton = GetTemplateChild("PART_TitleBarAppMenuButton")
         If lMainMenuButton IsNot Nothing Then
-            Dim stuff = TryCast(lMainMenuButton, Button)
-            If stuff IsNot Nothing Then
-                AddHandler stuff.Click, AddressOf ToggleMainMenu
+            Dim mainMenuButton = TryCast(lMainMenuButton, Button)
+            If mainMenuButton IsNot Nothing Then
+                AddHandler mainMenuButton.Click, AddressOf ToggleMainMenu
             End If
         End If
 
