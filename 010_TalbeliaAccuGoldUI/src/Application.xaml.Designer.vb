@@ -30,8 +30,8 @@ Partial Public Class Application
      System.CodeDom.Compiler.GeneratedCodeAttribute("PresentationBuildTasks", "4.0.0.0"),  _
      System.STAThreadAttribute()>  _
     Public Shared Sub Main()
-        Dim spash As System.Windows.SplashScreen = New System.Windows.SplashScreen("designresources/ag_splashscreen.png")
-        spash.Show(true)
+        Dim splashScreen As System.Windows.SplashScreen = New System.Windows.SplashScreen("designresources/ag_splashscreen.png")
+        splashScreen.Show(true)
         Dim app As Talbelia.AccuGold.UI.Application = New Talbelia.AccuGold.UI.Application
         app.InitializeComponent
         app.Run
