@@ -127,8 +127,8 @@ End Sub
 ''' (106,59).
 ''' </summary>
 Private Sub AddOuterBorder(drawingContext As DrawingContext)
-Dim interiorBrush As New SolidColorBrush(_borderColor)
-Dim outerPen As New Pen(interiorBrush, 2.0)
+Dim borderBrush As New SolidColorBrush(_borderColor)
+Dim outerPen As New Pen(borderBrush, 2.0)
 outerPen.Freeze()
 ' Half the pen width places the guidelines on the pen's centre line.
 Dim offset = outerPen.Thickness / 2
