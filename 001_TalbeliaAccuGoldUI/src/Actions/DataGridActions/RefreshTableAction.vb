@@ -48,11 +48,11 @@ Namespace Actions.DataGridActions
                 If cellContent Is Nothing Then Continue For
 
                 ' The cell template must contain a TextBlock named "CellContentLabel".
-                Dim unitLabel = TryCast(cellContent.ContentTemplate.FindName("CellContentLabel", cellContent), TextBlock)
-                If unitLabel Is Nothing Then Continue For
+                Dim cellContentLabel = TryCast(cellContent.ContentTemplate.FindName("CellContentLabel", cellContent), TextBlock)
+                If cellContentLabel Is Nothing Then Continue For
 
                 ' Rebind Textblock Text Property - see: https://msdn.microsoft.com/en-us/library/system.windows.data.bindingexpressionbase(v=vs.110).aspx
-                BindingOperations.GetBindingExpressionBase(unitLabel, TextBlock.TextProperty).UpdateTarget()
+                BindingOperations.GetBindingExpressionBase(cellContentLabel, TextBlock.TextProperty).UpdateTarget()
             Next
         End Sub
 
@@ -101,9 +101,9 @@ Namespace Actions.DataGridActions
             Dim childrenCount As Integer = VisualTreeHelper.GetChildrenCount(parent) - 1
             For i As Integer = 0 To childrenCount
                 Dim child As DependencyObject = VisualTreeHelper.GetChild(parent, i)
-                Dim childType As T = TryCast(child, T)
+                Dim typedChild As T = TryCast(child, T)
 
-                If childType Is Nothing Then
+                If typedChild Is Nothing Then
                     foundChild = FindChild(Of T)(child, childName)
 
                     If foundChild IsNot Nothing Then Exit For
