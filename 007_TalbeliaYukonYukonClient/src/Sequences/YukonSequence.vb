@@ -100,7 +100,7 @@ Namespace Sequences
         Private _fileTransferAbortIsPending As Boolean
 
         Public Sub New(ByVal getStateSequence As ICanBeExecutedWithResult(Of IdTupleDictionary),
-                       getLastCachedMeasurementSequence As ICanBeExecutedWithResult(Of IdTupleDictionary),
+                       getCachedMeasurementSequence As ICanBeExecutedWithResult(Of IdTupleDictionary),
                        ByVal getSettingsSequence As ICanBeExecutedWithResult(Of YukonSettingsChangedEventArgs),
                        ByVal setSettingsSequence As ICanBeExecutedWithParameter(Of YukonDataDictionary),
                        skipZeroStabilizingSequence As ICanBeExecuted,
@@ -122,7 +122,7 @@ Namespace Sequences
                        ByVal threadSleeper As ICanSleep)
 
             _getStateSequence = getStateSequence
-            _getCachedMeasurementSequence = getLastCachedMeasurementSequence
+            _getCachedMeasurementSequence = getCachedMeasurementSequence
             _getSettingsSequence = getSettingsSequence
             _setSettingsSequence = setSettingsSequence
             _skipZeroStabilizingSequence = skipZeroStabilizingSequence
