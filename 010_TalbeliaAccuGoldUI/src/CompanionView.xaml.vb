@@ -29,7 +29,7 @@ Partial Public Class CompanionView
         ' Visibility is forwarded only after both the view model was cached and the wave target
         ' was linked.
         If _isCached AndAlso _isLinked Then
-            CType(_viewModel, MeasurementMainViewModel).PreviewWaveViewModel.IsVisibleChanged(CType(e.NewValue, Boolean))
+            _viewModel.PreviewWaveViewModel.IsVisibleChanged(CType(e.NewValue, Boolean))
         End If
     End Sub
 

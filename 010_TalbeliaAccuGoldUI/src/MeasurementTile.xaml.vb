@@ -94,7 +94,7 @@ Partial Public Class MeasurementTile
     ' The payload is value, tab, unit, e.g. "12.5" tab "mg". DoDragDrop blocks until the drop
     ' ends, so tracking is recorded afterwards, whether the drop was done or cancelled.
     DragDrop.DoDragDrop(draggedGrid, TextBlockValue.Text & "" & vbTab & "" & TextBlockUnit.Text, DragDropEffects.Copy)
-    CType(TrackRegulator.CurrentTracker, IHaveAFeatureTracker).FeatureTracker().SetFeatureUsed("MeasurementMatrix", "DragAndDrop")
+    TrackRegulator.CurrentTracker.FeatureTracker().SetFeatureUsed("MeasurementMatrix", "DragAndDrop")
    End If
   End If
  End Sub

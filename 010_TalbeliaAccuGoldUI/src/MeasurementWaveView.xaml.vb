@@ -48,8 +48,7 @@ Public Class MeasurementWaveView
     End Sub
 
     Private Sub ReportVisibilityChanged(isVisible As Boolean)
-        ' The view model must derive from WaveViewModelBase, or this cast throws.
-        DirectCast(_viewModel, WaveViewModelBase).IsVisibleChanged(isVisible)
+        _viewModel.IsVisibleChanged(isVisible)
     End Sub
 
     Private Sub LinkViewModelWaveTarget()
