@@ -79,9 +79,7 @@ Public NotInheritable Class TcpPacketsTransporter
 		' reading or parsing closes the connection before the exception reaches the caller.
 		Dim prefix As String = ReadPrefix()
 		Dim payloadLength As Integer = TryToParseAndCheckPayloadLength(prefix)
-		Dim payloadText As String = ReadPayload(payloadLength)
-
-		Return payloadText
+		Return ReadPayload(payloadLength)
 	End Function
 
 	Private Function ReadPrefix() As String

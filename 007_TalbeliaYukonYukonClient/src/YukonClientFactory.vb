@@ -9,9 +9,7 @@ Public NotInheritable Class YukonClientFactory
 
         ' The loop sequence comes from a Create call, while the connect and disconnect
         ' sequences are read from members. The order is connect, loop, disconnect.
-        Dim instance = New YukonClient(sequenceFactory.OpenConnectionSequence, sequenceFactory.CreateYukonLoopSequence(), sequenceFactory.CloseConnectionSequence)
-
-        Return instance
+        Return New YukonClient(sequenceFactory.OpenConnectionSequence, sequenceFactory.CreateYukonLoopSequence(), sequenceFactory.CloseConnectionSequence)
 
     End Function
 End Class
