@@ -51,8 +51,7 @@ Partial Public Class Application
     End Sub
 
     Private Sub ShutdownApplication()
-        Dim args = Environment.GetCommandLineArgs()
-        _instanceWatchdog.NotifyOtherInstance(args)
+        _instanceWatchdog.NotifyOtherInstance(Environment.GetCommandLineArgs())
         _logger.Log(LogLevel.Information, "Already running instance detected - shutting down...")
         Shutdown()
     End Sub

@@ -68,8 +68,7 @@ Public NotInheritable Class CompanionListView
     End Sub
 
     Private Sub Cell_DoubleClick(sender As Object, e As MouseButtonEventArgs)
-        Dim msg = New ChangeToMeasurementMainViewMessage
-        Messenger.Default.Send(msg)
+        Messenger.Default.Send(New ChangeToMeasurementMainViewMessage)
     End Sub
 
     Private Sub ColumnHeader_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs)

@@ -156,8 +156,7 @@ Public Class SessionMetaInfoJsonStorage
 
     Public Async Function Delete(item As SessionMetaInfo) As Task _
         Implements IEntityRepository(Of SessionMetaInfo).Delete
-        Dim metaInfoJsonSchema = Convert(item)
-        Await _repository.DeleteItemAsync(metaInfoJsonSchema)
+        Await _repository.DeleteItemAsync(Convert(item))
     End Function
 
     Public Async Function Initialize() As Task _

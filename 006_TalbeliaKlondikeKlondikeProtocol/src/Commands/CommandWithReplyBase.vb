@@ -68,9 +68,7 @@ Public MustInherit Class CommandWithReplyBase
     ''' </summary>
     Protected Function BuildDocument(data As IdTupleDictionary) As String
 
-        Dim dic As KeyValueDictionary = KeyValueDictionaryConverter.Convert(data)
-
-        Return _replyParser.BuildDocument(dic)
+        Return _replyParser.BuildDocument(KeyValueDictionaryConverter.Convert(data))
 
     End Function
 

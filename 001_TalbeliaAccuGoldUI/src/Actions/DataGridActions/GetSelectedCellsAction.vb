@@ -8,10 +8,9 @@ Public Class GetSelectedCellsAction
 
     Protected Overrides Sub ExecuteAction()
         If Target Is Nothing Then Return
-        Dim selectedcells As IList(Of DataGridCellInfo) = Me.Target.SelectedCells
         ' The cells must be stored before the callback runs, because the sender reads them from
         ' the message inside it.
-        Me.Message.SelectedCells = selectedcells
+        Me.Message.SelectedCells = Me.Target.SelectedCells
         Me.Callback.Invoke()
     End Sub
 End Class
