@@ -61,8 +61,7 @@ Friend Class OptOutChecker
         End If
 
         ' A Nothing default makes an absent value come back as Nothing rather than False.
-        Dim result As Boolean? = key.GetValue(keyValueName, Nothing)
-        Return result
+        Return key.GetValue(keyValueName, Nothing)
     End Function
 
     Function UserHasOptedForDevelopment() As Boolean Implements IHandleTheOptOut.UserHasOptedForDevelopment

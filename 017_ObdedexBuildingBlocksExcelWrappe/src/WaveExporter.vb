@@ -32,8 +32,7 @@ Friend Class WaveExporter
         ' Item2 is taken as the start row. Start row 1 leaves full capacity. With capacity 100 and
         ' Item2 = 5, 96 rows remain. A start row past capacity clamps to 0.
         Dim rowIndexDifference As Integer = startCell.Item2 - startRowIncludedInWorksheet
-        Dim availableRows As Integer = Math.Max(worksheet.GetRowCapacity - rowIndexDifference, 0)
-        Return availableRows
+        Return Math.Max(worksheet.GetRowCapacity - rowIndexDifference, 0)
     End Function
 
     Private Shared Function TruncateWaveData(waveCells As ICellCollection, availableRows As Integer) As ICellCollection

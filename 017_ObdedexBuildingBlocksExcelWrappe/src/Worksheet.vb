@@ -113,8 +113,7 @@ Public Class Worksheet
             ' gets one fixed hash, which is still consistent with Equals.
             Return _worksheet.Parent.GetHashCode() Xor _worksheet.Name.GetHashCode()
         Catch ex As COMException
-            Dim theAnswerToLifeTheUniverseAndEverything As Integer = 6 * 7
-            Return theAnswerToLifeTheUniverseAndEverything
+            Return 42
         End Try
     End Function
 End Class

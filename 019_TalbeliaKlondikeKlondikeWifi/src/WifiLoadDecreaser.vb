@@ -98,8 +98,7 @@ Public Class WifiLoadDecreaser
         If waitTime < 10000 Then
             waitTimeFormatted &= " "
         End If
-        Dim pingPattern As String = $"Ping Timing: {pingTimeFormatted}| Wait Time: {waitTimeFormatted} | Timeout in: {timeLeft} ms"
-        Return pingPattern
+        Return $"Ping Timing: {pingTimeFormatted}| Wait Time: {waitTimeFormatted} | Timeout in: {timeLeft} ms"
     End Function
 
     Public Sub [Stop]()

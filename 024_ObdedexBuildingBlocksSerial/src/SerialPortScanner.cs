@@ -173,9 +173,7 @@ public abstract class SerialPortScanner : ISerialPortScanner
         port.ReadExisting();
 
         port.WriteLine(TestCommand);
-        var answer = port.ReadLine();
-
-        return answer;
+        return port.ReadLine();
     }
 
     private const double ScanTimeoutInMilliseconds = 250;
