@@ -71,7 +71,7 @@ Public Class MeasurementResultTranslator
             If Measurement.MeasurementItemCollection.Contains(kvp.Key.itemType) Then
                 For Each item In Measurement.MeasurementItemCollection(kvp.Key.itemType)
                     ' The comparison goes through AbstractType.Equals.
-                    If CType(item.IdentifierTriple.SensorType, AbstractType).Equals(kvp.Key.sensorType) Then
+                    If item.IdentifierTriple.SensorType.Equals(kvp.Key.sensorType) Then
                         SetErrorMessage(kvp.Value)
                     End If
                 Next
