@@ -50,14 +50,13 @@ Friend MustInherit Class ExporterBase
     End Sub
 
     Private Shared Sub CleanEvilCharacters(cellContent As Object(,))
-        ' Dimension 0 is rows here, despite the loop variable name x.
-        For x = 0 To cellContent.GetLength(0) - 1
-            For y = 0 To cellContent.GetLength(1) - 1
-                Dim content = TryCast(cellContent(x, y), String)
+        For row = 0 To cellContent.GetLength(0) - 1
+            For column = 0 To cellContent.GetLength(1) - 1
+                Dim content = TryCast(cellContent(row, column), String)
                 ' Only non-empty strings are changed: "=SUM(A1)" becomes "'=SUM(A1)".
                 If content IsNot Nothing AndAlso content.Count > 0 AndAlso EvilChars.Contains(CStr(content.First())) Then
                     content = "'" & content
-                    cellContent(x, y) = content
+                    cellContent(row, column) = content
                 End If
             Next
         Next
