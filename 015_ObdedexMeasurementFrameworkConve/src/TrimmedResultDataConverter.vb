@@ -24,20 +24,20 @@ Public Class TrimmedResultDataConverter
 	''' </summary>
 	Public Function Convert(values() As Object, targetType As Type, parameter As Object, culture As CultureInfo) As Object Implements IMultiValueConverter.Convert
 
-		Dim unitString As String = String.Empty
+		Dim formattedResultString As String = String.Empty
 
 		Dim item As MeasurementItem = GetMeasurementItem(values)
 
 		If item IsNot Nothing Then
 			Dim format = GetFormat(parameter, item)
 			If format IsNot Nothing AndAlso format.SupportsStringRepresentation Then
-				unitString = GetFormattedResult(item, format, culture)
+				formattedResultString = GetFormattedResult(item, format, culture)
 			End If
 		End If
 
 		' Trimming runs over the assembled text, so breaks inside the value or unit also
 		' become spaces. A missing item or usable format gives an empty string.
-		Return Trim(unitString)
+		Return Trim(formattedResultString)
 
 	End Function
 
