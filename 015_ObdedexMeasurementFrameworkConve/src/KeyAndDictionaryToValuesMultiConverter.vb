@@ -12,10 +12,10 @@ Public Class KeyAndDictionaryToValuesMultiConverter
             ' Binding order matters: element 0 must be the SensorType key and element 1 the
             ' dictionary, and a value of any other type fails TryCast and yields the empty
             ' collection.
-            Dim mydictionary As ReadOnlyItemTypesDictionary = TryCast(values(1), ReadOnlyItemTypesDictionary)
+            Dim itemTypesBySensor As ReadOnlyItemTypesDictionary = TryCast(values(1), ReadOnlyItemTypesDictionary)
             Dim key As SensorType = TryCast(values(0), SensorType)
-            If key IsNot Nothing AndAlso mydictionary IsNot Nothing Then
-                Return mydictionary.ItemIDictionary(key)
+            If key IsNot Nothing AndAlso itemTypesBySensor IsNot Nothing Then
+                Return itemTypesBySensor.ItemIDictionary(key)
             End If
         End If
         Return New ObjectModel.ReadOnlyCollection(Of ItemType)(New List(Of ItemType))

@@ -337,13 +337,13 @@ Public NotInheritable Class ContractResolver
     Private Shared Function SplitPart(part As TypeNameParts) As IEnumerable(Of TypeNameParts)
         Dim result As New List(Of TypeNameParts)
         Dim genericTypeParts As New TypeNameParts
-        Dim tempParts = part.TypeName.Split(GenericTypeDelimiter)
-        genericTypeParts.TypeName = tempParts.First.Trim()
+        Dim nameAndArguments = part.TypeName.Split(GenericTypeDelimiter)
+        genericTypeParts.TypeName = nameAndArguments.First.Trim()
         genericTypeParts.Assembly = part.Assembly
         result.Add(genericTypeParts)
-        Dim tempParts1 = tempParts.Last.Split(GenericTypeDimensionDelimiter)
-        For i = 2 To tempParts1.Count - 1
-            Dim params = tempParts1(i).Trim(",", "]").Split(",")
+        Dim argumentTexts = nameAndArguments.Last.Split(GenericTypeDimensionDelimiter)
+        For i = 2 To argumentTexts.Count - 1
+            Dim params = argumentTexts(i).Trim(",", "]").Split(",")
             genericTypeParts = New TypeNameParts
             genericTypeParts.TypeName = params.First.Trim()
             genericTypeParts.Assembly = New AssemblyNameParts()

@@ -53,21 +53,21 @@ Friend Class MeasurementProfileExporter
     ''' implementation is silently skipped.
     ''' </summary>
     Private Shared Sub FormatColumnHeader(ByVal range As IAmARange)
-        Dim range2 As Range = TryCast(range, Range)
-        If range2 IsNot Nothing Then range2.NativeRange.Font.Bold = True
+        Dim xlRange As Range = TryCast(range, Range)
+        If xlRange IsNot Nothing Then xlRange.NativeRange.Font.Bold = True
     End Sub
 
     Private Shared Sub AddBorder(ByVal range As IAmARange)
-        Dim range2 As Range = TryCast(range, Range)
-        If range2 IsNot Nothing Then range2.NativeRange.BorderAround(Missing.Value, [ME].XlBorderWeight.xlThin, [ME].XlColorIndex.xlColorIndexAutomatic, Missing.Value)
+        Dim xlRange As Range = TryCast(range, Range)
+        If xlRange IsNot Nothing Then xlRange.NativeRange.BorderAround(Missing.Value, [ME].XlBorderWeight.xlThin, [ME].XlColorIndex.xlColorIndexAutomatic, Missing.Value)
     End Sub
 
     Private Shared Sub MergeCells(ByVal range As IAmARange)
-        Dim range2 As Range = TryCast(range, Range)
-        If range2 IsNot Nothing Then
-            range2.NativeRange.Merge(Missing.Value)
-            range2.NativeRange.HorizontalAlignment = [ME].XlHAlign.xlHAlignCenter
-            range2.NativeRange.VerticalAlignment = [ME].XlHAlign.xlHAlignCenter
+        Dim xlRange As Range = TryCast(range, Range)
+        If xlRange IsNot Nothing Then
+            xlRange.NativeRange.Merge(Missing.Value)
+            xlRange.NativeRange.HorizontalAlignment = [ME].XlHAlign.xlHAlignCenter
+            xlRange.NativeRange.VerticalAlignment = [ME].XlHAlign.xlHAlignCenter
         End If
     End Sub
 End Class
