@@ -64,9 +64,9 @@ Public Class TypeAndUnit
             Return New ValueOfDateTime(CDate(value))
         ElseIf TypeOf value Is Double Then
             ' Single values take the same Double path below, so both keep this entry's unit.
-            Return New ValueOfDouble(CDbl(value), 4, Unit)
+            Return New ValueOfDouble(CDbl(value), SignificantDigits.Four, Unit)
         ElseIf TypeOf value Is Single Then
-            Return New ValueOfDouble(CDbl(value), 4, Unit)
+            Return New ValueOfDouble(CDbl(value), SignificantDigits.Four, Unit)
         ElseIf TypeOf value Is Integer Then
             Return New ValueOfInteger(CInt(value))
         ElseIf TypeOf value Is Long AndAlso CLng(value) >= Integer.MinValue AndAlso CLng(value) <= Integer.MaxValue Then

@@ -20,9 +20,9 @@ Namespace Algorithms
                 Case 0
                     Return Nothing
                 Case 1
-                    Return New ValueOfTimeInterval(New TimeIntervalData(0.0, numbers(0)), 4, StandardUnits.Second)
+                    Return New ValueOfTimeInterval(New TimeIntervalData(0.0, numbers(0)), SignificantDigits.Four, StandardUnits.Second)
                 Case Else
-                    Return New ValueOfTimeInterval(New TimeIntervalData(numbers(0), numbers(1)), 4, StandardUnits.Second)
+                    Return New ValueOfTimeInterval(New TimeIntervalData(numbers(0), numbers(1)), SignificantDigits.Four, StandardUnits.Second)
             End Select
         End Function
 

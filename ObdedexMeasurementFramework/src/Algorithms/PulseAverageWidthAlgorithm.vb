@@ -18,7 +18,7 @@ Namespace Algorithms
         Friend Overrides Function Calculate(inputs As AlgorithmInputs, pulses As IList(Of Pulse)) As ValueBase
             Dim trigger = PulseDetectionAlgorithm.GetTriggerWave(inputs)
             Dim width = pulses.Average(Function(p) (p.EndIndex - p.StartIndex + 1) * trigger.SampleInterval)
-            Return New ValueOfDouble(width, 4, StandardUnits.Second)
+            Return New ValueOfDouble(width, SignificantDigits.Four, StandardUnits.Second)
         End Function
 
     End Class

@@ -22,7 +22,7 @@ Namespace Algorithms
             Dim width = TryCast(_width.Calculate(inputs), ValueOfDouble)
             Dim period = TryCast(_period.Calculate(inputs), ValueOfDouble)
             If width Is Nothing OrElse period Is Nothing OrElse period.Data <= 0 Then Return Nothing
-            Return New ValueOfDouble(width.Data / period.Data, 4, StandardUnits.Empty)
+            Return New ValueOfDouble(width.Data / period.Data, SignificantDigits.Four, StandardUnits.Empty)
         End Function
 
     End Class

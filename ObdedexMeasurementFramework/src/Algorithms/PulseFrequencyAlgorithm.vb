@@ -19,7 +19,7 @@ Namespace Algorithms
         Public Function Calculate(inputs As AlgorithmInputs) As ValueBase Implements IAlgorithmBase.Calculate
             Dim period = TryCast(_period.Calculate(inputs), ValueOfDouble)
             If period Is Nothing OrElse period.Data <= 0 Then Return Nothing
-            Return New ValueOfDouble(1 / period.Data, 4, StandardUnits.Hertz)
+            Return New ValueOfDouble(1 / period.Data, SignificantDigits.Four, StandardUnits.Hertz)
         End Function
 
     End Class

@@ -18,7 +18,7 @@ Namespace Algorithms
         Friend Overrides Function Calculate(inputs As AlgorithmInputs, pulses As IList(Of Pulse)) As ValueBase
             If pulses.Count < 2 Then Return Nothing
             Dim period = (pulses(pulses.Count - 1).StartTime - pulses(0).StartTime) / (pulses.Count - 1)
-            Return New ValueOfDouble(period, 4, StandardUnits.Second)
+            Return New ValueOfDouble(period, SignificantDigits.Four, StandardUnits.Second)
         End Function
 
     End Class

@@ -19,7 +19,7 @@ Namespace Algorithms
         Friend Overrides Function Calculate(wave As WaveSamples) As ValueBase
             Dim interval = TryCast(_interval.Calculate(wave), ValueOfTimeInterval)
             If interval Is Nothing Then Return Nothing
-            Return New ValueOfDouble(interval.Data.EndTime - interval.Data.StartTime, 4, StandardUnits.Second)
+            Return New ValueOfDouble(interval.Data.EndTime - interval.Data.StartTime, SignificantDigits.Four, StandardUnits.Second)
         End Function
 
     End Class

@@ -30,7 +30,7 @@ Namespace Algorithms
             Dim endTime = wave.TimeOf(last)
             If last < s.Length - 1 Then endTime = Crossing(wave, last, last + 1, half)
 
-            Return New ValueOfTimeInterval(New TimeIntervalData(startTime, endTime), 4, StandardUnits.Second)
+            Return New ValueOfTimeInterval(New TimeIntervalData(startTime, endTime), SignificantDigits.Four, StandardUnits.Second)
         End Function
 
         ''' <summary>

@@ -33,7 +33,7 @@ Namespace Measurement
 
             Dim durationTriple = If(sourceItems.Items(_parametrization.DurationItemType).FirstOrDefault()?.IdentifierTriple,
                                     New MeasurementItemIdentifierTriple(_parametrization.DurationItemType, SensorType.Empty(), DeviceTypeOf(_source)))
-            items.AddOrSetRange({New MeasurementItem(New ValueOfDouble(endTime - startTime, 4, StandardUnits.Second), durationTriple)})
+            items.AddOrSetRange({New MeasurementItem(New ValueOfDouble(endTime - startTime, SignificantDigits.Four, StandardUnits.Second), durationTriple)})
 
             items.AddOrSetRange(MeasurementItemFromAlgorithmFactory.CreateMeasurementItems(_parametrization.ParametrizedAlgorithms, items.Items()))
 
@@ -73,8 +73,8 @@ Namespace Measurement
             Dim empty = StandardSensorTypes.EmptySensor
             Dim device = StandardDeviceTypes.Empty
             manipulator.GetOrCreateItemWithValue(StandardItemTypes.VirtualMeasurementFlag, empty, device, New ValueOfBoolean(True))
-            manipulator.GetOrCreateItemWithValue(StandardItemTypes.VirtualMeasurementExtractionStartTime, empty, device, New ValueOfDouble(startTime, 4, StandardUnits.Second))
-            manipulator.GetOrCreateItemWithValue(StandardItemTypes.VirtualMeasurementExtractionEndTime, empty, device, New ValueOfDouble(endTime, 4, StandardUnits.Second))
+            manipulator.GetOrCreateItemWithValue(StandardItemTypes.VirtualMeasurementExtractionStartTime, empty, device, New ValueOfDouble(startTime, SignificantDigits.Four, StandardUnits.Second))
+            manipulator.GetOrCreateItemWithValue(StandardItemTypes.VirtualMeasurementExtractionEndTime, empty, device, New ValueOfDouble(endTime, SignificantDigits.Four, StandardUnits.Second))
             Dim sourceId = TryCast(source.MeasurementItemCollection.Items(StandardItemTypes.MeasurementId).FirstOrDefault()?.Result, ValueOfMeasurementId)
             If sourceId IsNot Nothing Then
                 manipulator.GetOrCreateItemWithValue(StandardItemTypes.MeasurementLink, empty, device, New ValueOfMeasurementId(New MeasurementId(sourceId.Data.Id)))

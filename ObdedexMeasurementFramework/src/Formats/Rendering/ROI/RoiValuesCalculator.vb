@@ -37,7 +37,7 @@ Namespace Formats.Rendering.ROI
             If parametrization IsNot Nothing Then
                 Dim first = items.FirstOrDefault()
                 If first IsNot Nothing Then
-                    duration = New MeasurementItem(New ValueOfDouble(endTime - startTime, 4, StandardUnits.Second), first.MeasurementDevice,
+                    duration = New MeasurementItem(New ValueOfDouble(endTime - startTime, SignificantDigits.Four, StandardUnits.Second), first.MeasurementDevice,
                                                    New Types.MeasurementItemIdentifierTriple(parametrization.DurationItemType, Types.SensorType.Empty(), first.IdentifierTriple.DeviceType))
                 End If
                 algorithmItems.AddRange(MeasurementItemFromAlgorithmFactory.CreateMeasurementItems(parametrization.ParametrizedAlgorithms, windowItems))
