@@ -152,19 +152,17 @@ Public NotInheritable Class ExcelChartCreator
         Dim endTime = New CellAddress(timeCol, startStopSamples.Item2 + headerRows + bufferRows)
         Dim times = CType(worksheet.GetRange(startTime, endTime), Range)
         Dim xAxis = CType(CType(chart, Microsoft.Office.Interop.Excel._Chart).Axes(Microsoft.Office.Interop.Excel.XlAxisType.xlCategory, Microsoft.Office.Interop.Excel.XlAxisGroup.xlPrimary), Microsoft.Office.Interop.Excel.Axis)
-        ' NumberFormat takes invariant format codes, so the format is "#,##0.00" whatever the
-        ' application culture is.
-        Dim decimalSeperator = "."
-        Dim thousandsSeperator = ","
 
         xAxis.CategoryNames = times.NativeRange
-        xAxis.TickLabels.NumberFormat = "#" & thousandsSeperator & "##0" & decimalSeperator & "00"
+        ' NumberFormat takes invariant format codes, so the format is "#,##0.00" whatever the
+        ' application culture is.
+        xAxis.TickLabels.NumberFormat = "#,##0.00"
         xAxis.MinorTickMark = Microsoft.Office.Interop.Excel.XlTickMark.xlTickMarkNone
         xAxis.MajorTickMark = Microsoft.Office.Interop.Excel.XlTickMark.xlTickMarkNone
 
         Dim yAxis = CType(CType(chart, Microsoft.Office.Interop.Excel._Chart).Axes(Microsoft.Office.Interop.Excel.XlAxisType.xlValue, Microsoft.Office.Interop.Excel.XlAxisGroup.xlPrimary), Microsoft.Office.Interop.Excel.Axis)
         ' Value labels show at least one and at most three decimals.
-        yAxis.TickLabels.NumberFormat = "#" & thousandsSeperator & "##0" & decimalSeperator & "0##"
+        yAxis.TickLabels.NumberFormat = "#,##0.0##"
         yAxis.MinimumScale = 0
     End Sub
 
