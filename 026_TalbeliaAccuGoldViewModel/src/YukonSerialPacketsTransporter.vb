@@ -4,6 +4,7 @@ Imports Talbelia.Yukon.YukonProtocol.Contracts.Exceptions
 Imports Talbelia.Yukon.YukonClient.Contracts.Exceptions
 Imports System.Globalization
 Imports System.IO
+Imports System.Net.Sockets
 Imports System.Threading
 Imports Talbelia.Yukon.YukonProtocol
 Imports Obdedex.BuildingBlocks.Serial.Contract
@@ -140,7 +141,7 @@ Public Class YukonSerialPacketsTransporter
         Catch ex As Exception
             _log.Info("Exception caught, will close Stream silently.", ex)
             Close()
-            Throw New WrappedSocketException("Exception occurred during Read", 10053, ex)
+            Throw New WrappedSocketException("Exception occurred during Read", SocketError.ConnectionAborted, ex)
         End Try
         Return readBuffer
     End Function
