@@ -125,11 +125,11 @@ Public Class WifiYukonClientDecorator
         While _isMonitoringPings
             Dim pingResult = _pingSender.GetPingTime(_wifiConnectionInfo.IPAddress)
 
-            Dim sPingTime As String = CStr(pingResult) & " ms " & Chr(9)
-            If pingResult < 100 Then sPingTime &= Chr(9)
+            Dim sPingTime As String = CStr(pingResult) & " ms " & vbTab
+            If pingResult < 100 Then sPingTime &= vbTab
 
             If pingResult < 0 Then
-                _log.Log(LogLevel.Error, "timeout" & Chr(9))
+                _log.Log(LogLevel.Error, "timeout" & vbTab)
             Else
                 _log.Log(LogLevel.Debug, $"Ping Timing: {sPingTime}")
             End If

@@ -129,7 +129,7 @@ Namespace Helpers.AutoExport
       ' Replace any new lines with a space
       ' Wrap content in quotation marks
 
-      Dim containsLineBreakOrDoubleQuotes = [field].Contains(vbCrLf) Or [field].Contains(vbCr) Or [field].Contains(vbLf) Or [field].Contains(vbTab) Or [field].Contains(_separator) Or [field].Contains(Chr(34))
+      Dim containsLineBreakOrDoubleQuotes = [field].Contains(vbCrLf) Or [field].Contains(vbCr) Or [field].Contains(vbLf) Or [field].Contains(vbTab) Or [field].Contains(_separator) Or [field].Contains(ControlChars.Quote)
       ' Fields containing a tab, the separator or a quote are quoted too, but tabs stay inside the
       ' quotes. For example, say "hi" becomes "say ""hi""".
       If containsLineBreakOrDoubleQuotes Then
