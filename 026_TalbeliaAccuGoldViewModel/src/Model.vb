@@ -593,8 +593,7 @@ Public Class Model
     End Sub
 
     Private Function GetWrapperForCurrentMeasurement() As IMeasurementWrapper
-        Dim measurement = Me.CurrentMeasurement
-        Return New MeasurementWrapper(measurement)
+        Return New MeasurementWrapper(Me.CurrentMeasurement)
     End Function
 
 

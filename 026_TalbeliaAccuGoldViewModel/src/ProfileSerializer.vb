@@ -79,8 +79,7 @@ Public Class ProfileSerializer
             ' Find the Profile 
             Dim s As Stream = CreateInputStream(fileName)
             Try
-                Dim profiles As ViewingProfileCollection = Deserialize(s)
-                Return profiles
+                Return Deserialize(s)
             Finally
                 CloseStream(s)
             End Try

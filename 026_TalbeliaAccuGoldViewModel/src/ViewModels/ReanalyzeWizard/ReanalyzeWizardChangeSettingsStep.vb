@@ -470,13 +470,12 @@ Public Class ReanalyzeWizardChangeSettingsStep
             If item Is Nothing Then
                 item = YukonSettingsFactory.StandardEndOfExposureDelayValues.First().Value
             End If
-            Dim eoed = item
 
             ' A preset run sends only the mode, the profile id and the delay, plus the raw replay
             ' file added below.
             Me._settings = New List(Of (ItemType, ValueBase)) From {(ItemTypes.MeasurementMode, YukonSettingsFactory.StandardMeasurementModeLibraryProfileValue),
                                                                                     (ItemTypes.LibraryProfileId, New ValueOfString(profileId)),
-                                                                                    (ItemTypes.EndOfExposureDelay, eoed)}
+                                                                                    (ItemTypes.EndOfExposureDelay, item)}
         ElseIf Me.IsManualTabSelected Then
             Me._settings = New List(Of (ItemType, ValueBase)) From {(ItemTypes.MeasurementMode, YukonSettingsFactory.StandardMeasurementModeManualValue)}
             ' Builds one (identifier, selected value) pair per displayed entry: trigger,
