@@ -49,11 +49,11 @@ Public NotInheritable Class CommonConsoleWriter
         End If
         For Each msg As String In _cach
         Next
-        Dim tmpSting = String.Empty
+        Dim dequeuedMessage = String.Empty
         ' Drains the queue one entry at a time until empty; entries queued by other threads during
         ' the loop are removed too.
         Do While Not _cach.IsEmpty
-            _cach.TryDequeue(tmpSting)
+            _cach.TryDequeue(dequeuedMessage)
         Loop
     End Sub
 

@@ -51,9 +51,9 @@ Public Class KlondikeDataToRawResultsConverter
             Return New MeasurementRawResult(Of String)(input.Key, DirectCast(input.Value, String))
         ElseIf TypeOf (input.Value) Is KlondikeDataDictionary Then
             Dim dict As KlondikeDataDictionary = DirectCast(input.Value, KlondikeDataDictionary)
-            Dim dict2 As ReadOnlyRawResultDictionary = Me.Convert(dict)
+            Dim converted As ReadOnlyRawResultDictionary = Me.Convert(dict)
 
-            Return New MeasurementRawResult(Of ReadOnlyRawResultDictionary)(input.Key, dict2)
+            Return New MeasurementRawResult(Of ReadOnlyRawResultDictionary)(input.Key, converted)
         Else
             _log.Log(LogLevel.Warning, "Could not convert item {0}", input.ToString())
             Return Nothing

@@ -47,14 +47,14 @@ Namespace Klondike
       Log.Log(LogLevel.Trace, "Enter")
 
       For Each setting In msg.Settings
-        Dim mydic As KlondikeDataDictionary
-        mydic = _klondikeSettingsConverter.Convert(
+        Dim convertedSettings As KlondikeDataDictionary
+        convertedSettings = _klondikeSettingsConverter.Convert(
           setting.Item1, setting.Item2)
 
         ' An empty result means nothing for this identifier could be converted, so no call reaches
         ' the meter.
-        If mydic.Any() Then
-          _settingsSetter.SetSettings(mydic)
+        If convertedSettings.Any() Then
+          _settingsSetter.SetSettings(convertedSettings)
         End If
       Next
 

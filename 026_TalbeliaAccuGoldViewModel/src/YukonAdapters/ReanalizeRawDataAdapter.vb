@@ -160,9 +160,9 @@ Public Class ReanalizeRawDataAdapter
 
             ' This conversion still includes the "Waves" entry, because UpdateWavesIfAny removes
             ' it only afterwards.
-            Dim rrd = New YukonDataToRawResultsConverter().Convert(results)
+            Dim rawResults = New YukonDataToRawResultsConverter().Convert(results)
             Dim resultTranslator As New MeasurementResultTranslator(_currentMeasurement)
-            resultTranslator.UpdateResults(rrd)
+            resultTranslator.UpdateResults(rawResults)
             ' This removes "Waves" from the passed dictionary, which is the event's own Results
             ' instance.
             UpdateWavesIfAny(results)
@@ -244,9 +244,9 @@ Public Class ReanalizeRawDataAdapter
                 ' Only the first PulseCount item is used, and its Data is converted to Integer.
                 Dim mi = measurement.MeasurementItemCollection.Items(ItemTypes.PulseCount).FirstOrDefault()
                 If mi IsNot Nothing Then
-                    Dim sum As Integer = CType(mi.Result.Data, Integer)
+                    Dim totalPulseCount As Integer = CType(mi.Result.Data, Integer)
                     Dim measurementWrapper As MeasurementWrapper = New MeasurementWrapper(measurement)
-                    measurementWrapper.SetMeasurementResult(ItemTypes.TotalPulseCount, Sensors.Digitizer, New ValueOfInteger(sum))
+                    measurementWrapper.SetMeasurementResult(ItemTypes.TotalPulseCount, Sensors.Digitizer, New ValueOfInteger(totalPulseCount))
                 End If
             End If
         End If

@@ -109,10 +109,10 @@ Public Class WifiYukonClientDecorator
     End Sub
 
     Private Function AreAnyDevicesFound() As Boolean
-        Dim dsr As New YukonDeviceScanner(_dnsServiceResolver)
+        Dim deviceScanner As New YukonDeviceScanner(_dnsServiceResolver)
         ' Blocks the calling thread until the scan completes. A scan exception is rethrown here
         ' and caught in Start.
-        Dim devices = dsr.ScanAsync().GetAwaiter().GetResult()
+        Dim devices = deviceScanner.ScanAsync().GetAwaiter().GetResult()
         Return (devices.Count > 0)
     End Function
     'this function is used to check if the short ping is working, check debug log
