@@ -65,28 +65,28 @@ Namespace Klondike
             ' ordered as in the standard list.
             Dim _connectedTriggerSensors As List(Of ValueBase) = MergeSensors(_configuredSensors, KlondikeSettingsFactory.StandardTriggerSensorValues)
 
-            Dim _myList As List(Of KlondikeSetting) = New List(Of KlondikeSetting)()
+            Dim _convertedSettings As List(Of KlondikeSetting) = New List(Of KlondikeSetting)()
 
             For Each _setting As KlondikeSetting In KlondikeSettingsFactory.StandardSettings
                 If _setting.Identifier Is ItemTypes.TriggerSensor AndAlso IsSettingPresent(_settingsMeasurementItems, ItemTypes.TriggerSensor) Then
                     ' The selection is looked up in the full standard trigger list, not the merged
                     ' one, and is Nothing when the meter's value is not in it.
                     Dim _selectedTriggerValue As ValueBase = GetSelectedValue(_settingsMeasurementItems, KlondikeSettingsFactory.StandardTriggerSensorValues, _setting.Identifier)
-                    _myList.Add(New KlondikeSetting(_setting.Identifier, _connectedTriggerSensors, _selectedTriggerValue))
+                    _convertedSettings.Add(New KlondikeSetting(_setting.Identifier, _connectedTriggerSensors, _selectedTriggerValue))
                 ElseIf _setting.Identifier Is ItemTypes.TriggerLevel AndAlso IsSettingPresent(_settingsMeasurementItems, ItemTypes.TriggerLevel) Then
                     Dim _selectedTriggerLevel As ValueBase = GetSelectedValue(_settingsMeasurementItems, KlondikeSettingsFactory.StandardTriggerLevelValues, _setting.Identifier)
-                    _myList.Add(New KlondikeSetting(_setting.Identifier, KlondikeSettingsFactory.StandardTriggerLevelValues.Values.ToList(), _selectedTriggerLevel))
+                    _convertedSettings.Add(New KlondikeSetting(_setting.Identifier, KlondikeSettingsFactory.StandardTriggerLevelValues.Values.ToList(), _selectedTriggerLevel))
                 ElseIf _setting.Identifier Is ItemTypes.EndOfExposureDelay AndAlso IsSettingPresent(_settingsMeasurementItems, ItemTypes.EndOfExposureDelay) Then
                     Dim _selectedEndOfExposureDelay As ValueBase = GetSelectedValue(_settingsMeasurementItems, EndOfExposureDelaySettings, _setting.Identifier)
-                    _myList.Add(New KlondikeSetting(_setting.Identifier, EndOfExposureDelaySettings.Values.ToList(), _selectedEndOfExposureDelay))
+                    _convertedSettings.Add(New KlondikeSetting(_setting.Identifier, EndOfExposureDelaySettings.Values.ToList(), _selectedEndOfExposureDelay))
                 ElseIf _setting.Identifier Is ItemTypes.IsWaveModeEnabled AndAlso IsSettingPresent(_settingsMeasurementItems, ItemTypes.IsWaveModeEnabled) Then
                     Dim _selectedICWaveModeEnabled As ValueBase = GetSelectedValue(_settingsMeasurementItems, KlondikeSettingsFactory.StandardICWaveModeEnabledValues, _setting.Identifier)
-                    _myList.Add(New KlondikeSetting(_setting.Identifier, KlondikeSettingsFactory.StandardICWaveModeEnabledValues.Values.ToList(), _selectedICWaveModeEnabled))
+                    _convertedSettings.Add(New KlondikeSetting(_setting.Identifier, KlondikeSettingsFactory.StandardICWaveModeEnabledValues.Values.ToList(), _selectedICWaveModeEnabled))
                 ElseIf _setting.Identifier Is ItemTypes.PrePulseDetectionEnabled AndAlso _configuredSensors.Contains(_supportedSensors(Sensors.Multi)) Then
                     ' Only the presence of the setting is read: present selects the True entry and
                     ' absent selects the False entry.
                     Dim _selectedPrePulsePositive As ValueBase = KlondikeSettingsFactory.StandardAGMSPrePulseDetectionEnabledValues(IsSettingPresent(_settingsMeasurementItems, ItemTypes.PrePulseDetectionEnabled))
-                    _myList.Add(New KlondikeSetting(_setting.Identifier, KlondikeSettingsFactory.StandardAGMSPrePulseDetectionEnabledValues.Values.ToList(), _selectedPrePulsePositive))
+                    _convertedSettings.Add(New KlondikeSetting(_setting.Identifier, KlondikeSettingsFactory.StandardAGMSPrePulseDetectionEnabledValues.Values.ToList(), _selectedPrePulsePositive))
                 End If
             Next
 
@@ -95,10 +95,10 @@ Namespace Klondike
                 Dim _measurementProfileFilePathValue As ValueBase = _measurementProfileFilePathItem.Result
 
                 ' The current path is the only option offered.
-                _myList.Add(New KlondikeSetting(_measurementProfileFilePathItem.IdentifierTriple.ItemType, New List(Of ValueBase)({_measurementProfileFilePathValue}), _measurementProfileFilePathValue))
+                _convertedSettings.Add(New KlondikeSetting(_measurementProfileFilePathItem.IdentifierTriple.ItemType, New List(Of ValueBase)({_measurementProfileFilePathValue}), _measurementProfileFilePathValue))
             End If
 
-            Return _myList
+            Return _convertedSettings
         End Function
 
         ''' <summary>
