@@ -42,9 +42,9 @@ Namespace Digitizer.PostProcessing
 
             Dim realTimePulseCount = Me._sensorStates.Pulses
 
-            Dim ass = Me.RunAccumulationAlgorithm(integrationStartSampleShift, integrationStopSampleShift)
-            Dim integratedSampleCount = ass.Item1
-            Dim accumulationResults = ass.Item2
+            Dim accumulation = Me.RunAccumulationAlgorithm(integrationStartSampleShift, integrationStopSampleShift)
+            Dim integratedSampleCount = accumulation.Item1
+            Dim accumulationResults = accumulation.Item2
 
             ' A non-positive sample count means nothing was integrated. Stopping here also keeps
             ' integratedDuration above zero for the rate divisions below.
