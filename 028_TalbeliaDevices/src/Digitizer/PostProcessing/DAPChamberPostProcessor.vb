@@ -23,7 +23,7 @@ Namespace Digitizer.PostProcessing
     End Sub
 
     Friend Sub AddResult(ByVal realtimeResults As Double(), ByVal integrationResults As SensorIntegrationResults, pulseResults As PulseResults)
-      If _rawConfig.IsSensorRelevant(Sensor.DAPChamber) Then 'Radium 60-427
+      If _rawConfig.IsSensorRelevant(Sensor.DAPChamber) Then
         ' When the chamber is out of range, only the sensor error is recorded and no DAP, rate or
         ' wave results are written.
         If _sensorStates.IsIonChamberOutOfRange() Then

@@ -21,7 +21,7 @@ Namespace Digitizer.PostProcessing
 
 
         Friend Sub AddResult(integrationResults As SensorIntegrationResults, integrationEndResults As SensorIntegrationResults)
-            If RawConfiguration.IsSensorRelevant(Sensor.DAPCheckPlus) Then 'Radium 60-427
+            If RawConfiguration.IsSensorRelevant(Sensor.DAPCheckPlus) Then
                 If SensorStates.IsAuxOutOfRange() Then
                     HandleOutOfRange()
                     Exit Sub
