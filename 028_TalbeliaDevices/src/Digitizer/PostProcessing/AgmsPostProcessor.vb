@@ -288,16 +288,16 @@ Namespace Digitizer.PostProcessing
 
     Private Function IsFiltrationTooHigh(filtration As Double) As Boolean
       Dim filtrationmm As Double = GetFiltrationMillimeters(filtration)
-      Dim FiltrationOutOfRange = New KVStackCalibrationFiltrations(KvStackCalibration)
+      Dim filtrations = New KVStackCalibrationFiltrations(KvStackCalibration)
       ' Corrected filtration is in meters, so it is multiplied by 1000 and compared in mm Al.
       ' Equal to the maximum counts as too high.
-      Return filtrationmm >= FiltrationOutOfRange.MaxmmAl
+      Return filtrationmm >= filtrations.MaxmmAl
     End Function
 
     Private Function IsFiltrationTooLow(filtration As Double) As Boolean
       Dim filtrationmm As Double = GetFiltrationMillimeters(filtration)
-      Dim FiltrationOutOfRange = New KVStackCalibrationFiltrations(KvStackCalibration)
-      Return filtrationmm <= FiltrationOutOfRange.MinmmAl
+      Dim filtrations = New KVStackCalibrationFiltrations(KvStackCalibration)
+      Return filtrationmm <= filtrations.MinmmAl
     End Function
 
     Private Function GetFiltrationMillimeters(filtration As Double) As Double
