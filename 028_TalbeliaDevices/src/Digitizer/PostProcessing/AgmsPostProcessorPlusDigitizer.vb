@@ -392,13 +392,13 @@ Namespace Digitizer.PostProcessing
         ''' Both bounds are inclusive: an average kV equal to MinkV or MaxkV counts as out of range.
         ''' </summary>
         Private Function IsAveragekVOutOfRange(averagekV As Double) As Boolean
-            Dim filterMinAverageKvMakesModel As Boolean = averagekV <=
+            Dim isAverageBelowMinimum As Boolean = averagekV <=
                          KvStackCalibration.MinkV
 
-            Dim filterMaxAverageKvMakesModel As Boolean = averagekV >=
+            Dim isAverageAboveMaximum As Boolean = averagekV >=
                 KvStackCalibration.MaxkV
 
-            Return filterMinAverageKvMakesModel Or filterMaxAverageKvMakesModel
+            Return isAverageBelowMinimum Or isAverageAboveMaximum
         End Function
 
 
