@@ -169,7 +169,7 @@ Public Class RealtimeMeasurementConverter
         ' Multiplying by 1000 turns 80 into 80000 V.
         Dim voltage As Double = _realtime(9) * 1000
         Dim filtration As Double = GetFiltration()
-        Dim hvlIngMm As Double = _realtime(11) / 1000.0
+        Dim hvlInMeters As Double = _realtime(11) / 1000.0
         Dim doseInGy As Double = _realtime(12) / 1000.0
         Dim doseInGyPerSecond As Double = _realtime(13) / 1000.0
 
@@ -181,11 +181,11 @@ Public Class RealtimeMeasurementConverter
         ' The lock keeps the setter from swapping the correction part way through, so all four
         ' values come from one correction object.
         SyncLock Me
-            Dim corrector = New MultiSensorCorrector(_multiSensorCorrection, hvlIngMm)
+            Dim corrector = New MultiSensorCorrector(_multiSensorCorrection, hvlInMeters)
             currentKvAverage = corrector.CorrectVoltage(voltage)
             currentDose = corrector.CorrectDose(doseInGy)
             currentDoseRate = corrector.CorrectDose(doseInGyPerSecond)
-            currentHvl = corrector.CorrectHVL(hvlIngMm)
+            currentHvl = corrector.CorrectHVL(hvlInMeters)
         End SyncLock
         _wrapper.SetMeasurementResult(ItemTypes.Dose, _sensorTypeMulti, Gray, currentDose)
         _wrapper.SetMeasurementResult(ItemTypes.DoseRate, _sensorTypeMulti, GrayPerSecond, currentDoseRate)
