@@ -80,13 +80,13 @@ Public Class WaveVisualizationImprover
         If _measurement.MeasurementItemCollection.ItemTypes.Contains(ItemTypes.PostMainSignalInterval) Then Exit Sub
 
         'Use same algorithm as eLogMeter
-        Dim timeValueFactory As New SignalTimeEvaluator(_measurement)
+        Dim evaluator As New SignalTimeEvaluator(_measurement)
         ' The stop trigger time is where the post-main interval begins.
-        Dim mainSignalStartTime As Double = timeValueFactory.GetSignalStopTriggerTime
+        Dim mainSignalStopTime As Double = evaluator.GetSignalStopTriggerTime
 
         wrapper.SetTimeInterval(ItemTypes.PostMainSignalInterval,
                                 Sensors.Digitizer,
-                                New TimeIntervalData(mainSignalStartTime, Double.PositiveInfinity),
+                                New TimeIntervalData(mainSignalStopTime, Double.PositiveInfinity),
                                 4,
                                 StandardUnits.Second)
     End Sub
