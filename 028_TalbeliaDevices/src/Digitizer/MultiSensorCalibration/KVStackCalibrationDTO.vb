@@ -192,7 +192,7 @@ Public Class KVStackCalibrationDTO
 
     ' Set the default values for the header columns to prevent them from being 'null'
     <OnDeserialized>
-    Private Sub OnDeserializing(context As StreamingContext)
+    Private Sub OnDeserialized(context As StreamingContext)
         ' The OnDeserialized attribute, not the method name, makes this run once loading has
         ' finished. Leaving these as "" means that callers, Fingerprint and ToString never see
         ' Nothing here.
