@@ -609,9 +609,9 @@ Namespace CommonTypes
         End Function
 
         Private Shared Sub RemoveMeasurementItemType(measurement As SingleMeasurement, itemType As ItemType)
-            Dim waveModeItem = measurement.MeasurementItemCollection.Items(itemType).FirstOrDefault()
-            If Not waveModeItem Is Nothing Then
-                measurement.MeasurementItemCollection.Remove(waveModeItem)
+            Dim item = measurement.MeasurementItemCollection.Items(itemType).FirstOrDefault()
+            If Not item Is Nothing Then
+                measurement.MeasurementItemCollection.Remove(item)
             End If
         End Sub
 
@@ -632,17 +632,17 @@ Namespace CommonTypes
         End Sub
 
         Private Shared Sub SubstituteResultInMeasurement(measurement As SingleMeasurement, itemType As ItemType, oldResult As ValueBase, newResult As ValueBase)
-            Dim triggerSensorItem = measurement.MeasurementItemCollection.Items(itemType).FirstOrDefault
-            If Not triggerSensorItem Is Nothing Then
-                Dim itemResult As ValueBase = triggerSensorItem.Result
+            Dim oldItem = measurement.MeasurementItemCollection.Items(itemType).FirstOrDefault
+            If Not oldItem Is Nothing Then
+                Dim itemResult As ValueBase = oldItem.Result
                 ' Only the first item of the type is checked. It is replaced only if its value
                 ' equals oldResult. The identifier and the health are kept.
                 If Not itemResult Is Nothing AndAlso itemResult.IsEqual(oldResult) Then
-                    measurement.MeasurementItemCollection.Remove(triggerSensorItem)
-                    Dim newTriggerSensorItem = New MeasurementItem(newResult, triggerSensorItem.IdentifierTriple) With {
-                        .MeasurementItemHealth = triggerSensorItem.MeasurementItemHealth
+                    measurement.MeasurementItemCollection.Remove(oldItem)
+                    Dim newItem = New MeasurementItem(newResult, oldItem.IdentifierTriple) With {
+                        .MeasurementItemHealth = oldItem.MeasurementItemHealth
                         }
-                    measurement.MeasurementItemCollection.Add(newTriggerSensorItem)
+                    measurement.MeasurementItemCollection.Add(newItem)
                 End If
             End If
 
