@@ -49,52 +49,52 @@ Namespace Digitizer
     Public ReadOnly Property IsRelevant(input As DigitizerInput) As Boolean Implements IThresholdsAndScaleFactors.IsRelevant
       Get
         ' Row 0 doubles as the relevance flag. Zero or negative marks the input irrelevant.
-        Return _baseArray(0, input) > 0
+        Return _baseArray(ThresholdType.StopFraction, input) > 0
       End Get
     End Property
 
     Public Property RelativeStopThreshold(input As DigitizerInput) As Double Implements IThresholdsAndScaleFactors.RelativeStopThreshold
       Get
-        Return _baseArray(0, input)
+        Return _baseArray(ThresholdType.StopFraction, input)
       End Get
       Set(value As Double)
-        _baseArray(0, input) = value
+        _baseArray(ThresholdType.StopFraction, input) = value
       End Set
     End Property
 
     Public Property UpperZeroLimitOfBlockAverage(input As DigitizerInput) As Double Implements IThresholdsAndScaleFactors.UpperZeroLimitOfBlockAverage
       Get
-        Return _baseArray(1, input)
+        Return _baseArray(ThresholdType.UpperZero, input)
       End Get
       Set(value As Double)
-        _baseArray(1, input) = value
+        _baseArray(ThresholdType.UpperZero, input) = value
       End Set
     End Property
 
     Public Property LowerZeroLimitOfBlockAverage(input As DigitizerInput) As Double Implements IThresholdsAndScaleFactors.LowerZeroLimitOfBlockAverage
       Get
-        Return _baseArray(2, input)
+        Return _baseArray(ThresholdType.LowerZero, input)
       End Get
       Set(value As Double)
-        _baseArray(2, input) = value
+        _baseArray(ThresholdType.LowerZero, input) = value
       End Set
     End Property
 
     Public Property StartThreshold(input As DigitizerInput) As Double Implements IThresholdsAndScaleFactors.StartThreshold
       Get
-        Return _baseArray(3, input)
+        Return _baseArray(ThresholdType.StartThres, input)
       End Get
       Set(value As Double)
-        _baseArray(3, input) = value
+        _baseArray(ThresholdType.StartThres, input) = value
       End Set
     End Property
 
     Public Property StopThreshold(input As DigitizerInput) As Double Implements IThresholdsAndScaleFactors.StopThreshold
       Get
-        Return _baseArray(4, input)
+        Return _baseArray(ThresholdType.StopThres, input)
       End Get
       Set(value As Double)
-        _baseArray(4, input) = value
+        _baseArray(ThresholdType.StopThres, input) = value
       End Set
     End Property
 
@@ -102,22 +102,22 @@ Namespace Digitizer
       Get
         ' The sign selects the mode. A negative value means Absolute, and zero or positive means
         ' Relative.
-        Return ConvertValueToTriggerThreshold(_baseArray(3, input))
+        Return ConvertValueToTriggerThreshold(_baseArray(ThresholdType.StartThres, input))
       End Get
     End Property
 
     Public ReadOnly Property StopThresholdMode(input As DigitizerInput) As TriggerThreshold Implements IThresholdsAndScaleFactors.StopThresholdMode
       Get
-        Return ConvertValueToTriggerThreshold(_baseArray(4, input))
+        Return ConvertValueToTriggerThreshold(_baseArray(ThresholdType.StopThres, input))
       End Get
     End Property
 
     Public Property ScaleFactor(input As DigitizerInput) As Double Implements IThresholdsAndScaleFactors.ScaleFactor
       Get
-        Return _baseArray(5, input)
+        Return _baseArray(ThresholdType.ScaleFactor, input)
       End Get
       Set(value As Double)
-        _baseArray(5, input) = value
+        _baseArray(ThresholdType.ScaleFactor, input) = value
       End Set
     End Property
 
@@ -172,8 +172,7 @@ Namespace Digitizer
     End Sub
 
     ''' <summary>
-    ''' These are the row numbers of _baseArray. The properties use the same literal indexes, so
-    ''' both must change together.
+    ''' These are the row numbers of _baseArray, by which the properties index it.
     ''' </summary>
     Private Enum ThresholdType
       StopFraction = 0
