@@ -413,10 +413,10 @@ Namespace Digitizer.PostProcessing
     Protected Overrides Function CalculateAgmsTotalDose() As Double
       Dim totalDoseInMilligray As Double
       ' A nonzero realtime output at index 12 takes precedence over the integrated dose.
-      If RealtimeOutputs(12) = 0 Then
+      If RealtimeOutputs(RealTimePostProcessorResults.AGMSDose) = 0 Then
         totalDoseInMilligray = _kvResults.Dose / 1000.0
       Else
-        totalDoseInMilligray = RealtimeOutputs(12) / 1000.0
+        totalDoseInMilligray = RealtimeOutputs(RealTimePostProcessorResults.AGMSDose) / 1000.0
       End If
       Return Corrector.CorrectDose(totalDoseInMilligray)
     End Function

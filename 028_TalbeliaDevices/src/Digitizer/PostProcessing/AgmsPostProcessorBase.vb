@@ -71,7 +71,7 @@ Namespace Digitizer.PostProcessing
         Protected Overridable Function CalculateAgmsTotalDose() As Double
             ' RealtimeOutputs index 12 holds the multisensor total dose, scaled down by 1000. For
             ' example, 2500 becomes 2.5 before correction.
-            Dim agmsTotalDose As Double = RealtimeOutputs(12) / 1000
+            Dim agmsTotalDose As Double = RealtimeOutputs(RealTimePostProcessorResults.AGMSDose) / 1000
             Return Corrector.CorrectDose(agmsTotalDose)
         End Function
 
