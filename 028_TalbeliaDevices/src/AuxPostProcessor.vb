@@ -94,7 +94,7 @@ Public Class AuxPostProcessor
 
     Private Sub ConvertIlluminance()
         ' Slot 2 of the realtime outputs is passed on without scaling.
-        Dim aux As Double = RealtimeOutputs(2)
+        Dim aux As Double = RealtimeOutputs(AuxRate)
 
         MeasurementWrapper.SetIlluminanceResult(aux)
         ' The other light item is removed so that only one kind of light result stays present.
@@ -103,7 +103,7 @@ Public Class AuxPostProcessor
 
 
     Private Sub ConvertLuminance()
-        Dim aux As Double = RealtimeOutputs(2)
+        Dim aux As Double = RealtimeOutputs(AuxRate)
 
         MeasurementWrapper.SetLuminanceResult(aux)
         MeasurementWrapper.RemoveIfPresent(ItemTypes.IlluminanceRate)
