@@ -10,11 +10,11 @@ Public Class MeasurementFullWaveResultTranslator
     End Sub
 
     ''' <summary>
-    ''' The constant 5 is passed to every ValueOfWave this translator creates, so changing it
+    ''' SignificantDigits.Five is passed to every ValueOfWave this translator creates, so changing it
     ''' affects all full-wave results.
     ''' </summary>
     Protected Overrides Function CreateValueOfWave(ByVal waveData As WaveData, ByVal unit As AtomUnit) As ValueOfWave
-        Return New ValueOfWave(waveData, 5, unit)
+        Return New ValueOfWave(waveData, SignificantDigits.Five, unit)
     End Function
 
 

@@ -15,7 +15,7 @@ Public Class MeasurementPreviewWaveResultTranslator
     ''' </summary>
     Protected Overrides Function CreateValueOfWave(waveData As WaveData, unit As AtomUnit) As ValueOfWave
         Dim valueOfWave As New ValueOfWave(waveData,
-                                           5,
+                                           SignificantDigits.Five,
                                            unit) With {.AlteredWave = New NuggetPreviewWave(waveData)}
         Return valueOfWave
     End Function

@@ -144,7 +144,7 @@ Public MustInherit Class MeasurementWaveResultTranslatorBase
         Dim preTimeType As New TypeAndUnit(ItemTypes.PrePulseTimeInterval, StandardUnits.Second)
         Dim preTimeItemAndSensor As New Tuple(Of TypeAndUnit, SensorType)(preTimeType, Sensors.Digitizer)
         Dim preTimeData As New TimeIntervalData(0, prePulseSignalDuration)
-        Dim preTimeValue As New ValueOfTimeInterval(preTimeData, 4, StandardUnits.Second)
+        Dim preTimeValue As New ValueOfTimeInterval(preTimeData, SignificantDigits.Four, StandardUnits.Second)
         SetMeasurementItem(preTimeItemAndSensor, preTimeValue)
 
         Dim startAt As Double = 0
@@ -160,7 +160,7 @@ Public MustInherit Class MeasurementWaveResultTranslatorBase
         Dim preType As New TypeAndUnit(ItemTypes.PreMainSignalInterval, StandardUnits.Second)
         Dim preItemAndSensor As New Tuple(Of TypeAndUnit, SensorType)(preType, Sensors.Digitizer)
         Dim preData As New TimeIntervalData(Double.NegativeInfinity, startAt)
-        Dim preValue As New ValueOfTimeInterval(preData, 4, StandardUnits.Second)
+        Dim preValue As New ValueOfTimeInterval(preData, SignificantDigits.Four, StandardUnits.Second)
         SetMeasurementItem(preItemAndSensor, preValue)
 
         Dim postType As New TypeAndUnit(ItemTypes.PostMainSignalInterval, StandardUnits.Second)
@@ -168,7 +168,7 @@ Public MustInherit Class MeasurementWaveResultTranslatorBase
         ' Example: startAt 0.05 s and a main duration of 0.25 s make the post interval begin at
         ' 0.3 s.
         Dim postData As New TimeIntervalData(startAt + mainSignalDuration, Double.PositiveInfinity)
-        Dim postValue As New ValueOfTimeInterval(postData, 4, StandardUnits.Second)
+        Dim postValue As New ValueOfTimeInterval(postData, SignificantDigits.Four, StandardUnits.Second)
         SetMeasurementItem(postItemAndSensor, postValue)
     End Sub
 
