@@ -16,14 +16,14 @@ Public NotInheritable Class KVStackCalibrationConverter
   <Obsolete("Only used in tests")>
   Public Shared Function Convert(source As IKVStackCalibration) As KVStackCalibration
     Dim dest = New KVStackCalibration()
-    Merge(CType(dest, IKVStackCalibration), source)
+    Merge(dest, source)
     Return dest
   End Function
 
   <Obsolete("Only used in tests")>
   Public Shared Function ConvertToDTO(source As IKVStackCalibration) As KVStackCalibrationDTO
     Dim dest = New KVStackCalibrationDTO()
-    Merge(CType(dest, IKVStackCalibration), source)
+    Merge(dest, source)
     Return dest
   End Function
 
