@@ -14,9 +14,6 @@ Public Class MeasurementPreviewWaveResultTranslator
     ''' altered wave.
     ''' </summary>
     Protected Overrides Function CreateValueOfWave(waveData As WaveData, unit As AtomUnit) As ValueOfWave
-        Dim valueOfWave As New ValueOfWave(waveData,
-                                           SignificantDigits.Five,
-                                           unit) With {.AlteredWave = New NuggetPreviewWave(waveData)}
-        Return valueOfWave
+        Return New ValueOfWave(waveData, SignificantDigits.Five, unit) With {.AlteredWave = New NuggetPreviewWave(waveData)}
     End Function
 End Class

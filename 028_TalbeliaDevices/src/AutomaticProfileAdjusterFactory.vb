@@ -10,7 +10,6 @@ Public NotInheritable Class AutomaticProfileAdjusterFactory
         Dim characteristicEvaluator As New MeasurementCharacteristicEvaluator(ItemTypes.Modality, Modality.Mammo.ToString(), ItemTypes.TotalDuration)
         ' Profiles are mapped for the AccuGold device type only.
         Dim toProfileMapper As New MeasurementPropertiesToProfileMapper(DeviceTypes.AccuGoldDevice)
-        Dim autoProfiler As New AutomaticProfileAdjuster(autoProfile, toProfileMapper, characteristicEvaluator)
-        Return autoProfiler
+        Return New AutomaticProfileAdjuster(autoProfile, toProfileMapper, characteristicEvaluator)
     End Function
 End Class

@@ -148,9 +148,8 @@ Public Class PrePulseDetector
         Dim iterativeBackGain As Double = 5.0 'used to iterateback filter
         ' This is a single-pole recursive smoother, y += (x - y) / 5. For example, from 0 with
         ' input 1 it goes 0.2, then 0.36, then 0.488.
-        Dim currentSampleValue As Double = _currentSampleValue +
+        Return _currentSampleValue +
             (_parameters.Wave(sampleIndex + _parameters.StartTriggerIndex) - _currentSampleValue) / iterativeBackGain
-        Return currentSampleValue
     End Function
 
     Private Sub ResetPeakSearch()

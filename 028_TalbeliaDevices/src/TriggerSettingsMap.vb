@@ -36,8 +36,7 @@ Public Class TriggerSettingsMap
     End Sub
 
     Private Function CreateKey(triggerSource As TriggerSource, triggerLevel As TriggerLevel) As Tuple(Of TriggerSource, TriggerLevel)
-        Dim key As New Tuple(Of TriggerSource, TriggerLevel)(triggerSource, triggerLevel)
-        Return key
+        Return New Tuple(Of TriggerSource, TriggerLevel)(triggerSource, triggerLevel)
     End Function
 
 End Class

@@ -269,9 +269,8 @@ Namespace CommonTypes
                 GetTriggerWaveItemType(triggerSensor), triggerSensor, measurement)
             Dim backgroundThresholdUnit As AtomUnit = GetBackgroundThresholdUnit(triggerSensor)
             Dim backgroundThresholdValue As ValueOfDouble = New ValueOfDouble(backgroundThresholdAmplitude, 4, backgroundThresholdUnit)
-            Dim backgroundThresholdItem As MeasurementItem = New MeasurementItem(backgroundThresholdValue, backgroundThresholdId)
 
-            Return backgroundThresholdItem
+            Return New MeasurementItem(backgroundThresholdValue, backgroundThresholdId)
         End Function
 
         Private Shared Function GetBackgroundThresholdFromWave(triggerWaveItemType As ItemType, sensor As SensorType, measurement As SingleMeasurement) As Double

@@ -15,8 +15,7 @@ Public NotInheritable Class AutomaticProfileAdjusterFactory
         ' The combo modality is passed as its enum name.
         Dim characteristicEvaluator As New MeasurementCharacteristicEvaluator(ItemTypes.Modality, ItemTypes.TotalDuration, ItemTypes.IsComboModeEnabled, Modality.FlashlightAndFluoroscopy.ToString)
         Dim mapper = New T
-        Dim adjuster = New AutomaticProfileAdjuster(autoProfile, mapper, characteristicEvaluator)
-        Return adjuster
+        Return New AutomaticProfileAdjuster(autoProfile, mapper, characteristicEvaluator)
     End Function
 End Class
 End Namespace

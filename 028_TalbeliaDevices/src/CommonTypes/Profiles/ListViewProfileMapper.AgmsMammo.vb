@@ -285,9 +285,7 @@ Partial Public Class ListViewProfileMapper : Inherits ProfileMapper
         data.ColumnCount = 3
         data.RowCount = 2
 
-        Dim RtnVal As New ViewingProfile(data)
-
-        Return RtnVal
+        Return New ViewingProfile(data)
     End Function
 
 #End Region '/Profile Diagnostic

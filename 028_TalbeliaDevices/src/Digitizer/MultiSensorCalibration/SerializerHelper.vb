@@ -74,8 +74,7 @@ Public NotInheritable Class SerializerHelper
     Public Shared Function FromXml(Of T)(xmlElement As XNode) As T
         Using xr As XmlReader = xmlElement.CreateReader
             Dim ds As New DataContractSerializer(GetType(T))
-            Dim xmlobject As T = CType(ds.ReadObject(xr), T)
-            Return xmlobject
+            Return CType(ds.ReadObject(xr), T)
         End Using
     End Function
 

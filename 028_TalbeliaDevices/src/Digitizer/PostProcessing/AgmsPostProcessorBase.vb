@@ -83,8 +83,7 @@ Namespace Digitizer.PostProcessing
             If IsPulsed Then
                 ' This branch is only reached when PulseCount is above 1, so the division never
                 ' hits zero. For example, a total of 0.6 over 3 pulses gives 0.2.
-                Dim agmsDosePerPulse As Double = (CalculateAgmsTotalDose() / PulseCount)
-                Return agmsDosePerPulse
+                Return CalculateAgmsTotalDose() / PulseCount
             End If
             ' A single pulse or no pulse gives 0, not the total dose.
             Return 0
