@@ -77,7 +77,7 @@ Public Class KlondikeSequence
     ''' The constructor ends with Reset, so the first cycle starts with a settings read pending.
     ''' </summary>
     Public Sub New(getStateSequence As ICanBeExecutedWithResult(Of IdTupleDictionary),
-                   getLastCachedMeasurementSequence As ICanBeExecutedWithResult(Of IdTupleDictionary),
+                   getCachedMeasurementSequence As ICanBeExecutedWithResult(Of IdTupleDictionary),
                    getSettingsSequence As ICanBeExecutedWithResult(Of KlondikeSettingsChangedEventArgs),
                    setSettingsSequence As ICanBeExecutedWithParameter(Of KlondikeDataDictionary),
                    skipZeroStabilizingSequence As ICanBeExecuted,
@@ -91,7 +91,7 @@ Public Class KlondikeSequence
                    waitTimeForReconnectAfterException As Integer,
                    threadSleeper As ICanSleep)
         _getStateSequence = getStateSequence
-        _getCachedMeasurementSequence = getLastCachedMeasurementSequence
+        _getCachedMeasurementSequence = getCachedMeasurementSequence
         _getSettingsSequence = getSettingsSequence
         _setSettingsSequence = setSettingsSequence
         _skipZeroStabilizingSequence = skipZeroStabilizingSequence
