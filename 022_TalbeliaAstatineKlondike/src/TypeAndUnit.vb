@@ -108,9 +108,6 @@ Public Class TypeAndUnit
         If obj Is Nothing Then
             Return False
         End If
-        If obj Is Nothing Then
-            Return False
-        End If
         If ReferenceEquals(Me, obj) Then
             Return True
         End If
