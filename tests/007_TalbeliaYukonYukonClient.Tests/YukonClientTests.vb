@@ -86,6 +86,39 @@ Public Class YukonClientTests
         Assert.Empty(sequence.Execute(7))
     End Sub
 
+    ''' <summary>
+    ''' A cache of one measurement, whose waves fail to arrive.
+    ''' </summary>
+    Private Class OneCachedMeasurement
+        Implements YukonProtocol.Contracts.IGetTheFirstMeasurement, YukonProtocol.Contracts.IDeleteAMeasurement,
+            ICanBeExecutedWithParameterAndResult(Of Long, YukonProtocol.Contracts.IdTupleDictionary)
+
+        Public Deleted As Boolean
+
+        Public Function GetFirst() As YukonProtocol.Contracts.IdTupleDictionary Implements YukonProtocol.Contracts.IGetTheFirstMeasurement.Execute
+            Return New YukonProtocol.Contracts.IdTupleDictionary From {{"Results", New YukonProtocol.Contracts.IdTupleDictionary From {{"DgId", 7}}}}
+        End Function
+
+        Public Sub Delete(measurementId As Long) Implements YukonProtocol.Contracts.IDeleteAMeasurement.Execute
+            Deleted = True
+        End Sub
+
+        Public Function GetWaves(measurementId As Long) As YukonProtocol.Contracts.IdTupleDictionary Implements ICanBeExecutedWithParameterAndResult(Of Long, YukonProtocol.Contracts.IdTupleDictionary).Execute
+            Throw New IO.IOException("The connection broke")
+        End Function
+    End Class
+
+    <Fact>
+    Public Sub ACachedMeasurementWhoseWavesFailToArriveStaysCached()
+        Dim cache As New OneCachedMeasurement
+        Dim sequence As New Sequences.GetFirstCachedMeasurementSequence(New Dictionary(Of Type, YukonProtocol.Contracts.IExecuteACommand) From {
+            {GetType(YukonProtocol.Contracts.IGetTheFirstMeasurement), cache}, {GetType(YukonProtocol.Contracts.IDeleteAMeasurement), cache}}, cache)
+
+        Assert.Throws(Of IO.IOException)(Function() sequence.Execute())
+
+        Assert.False(cache.Deleted)
+    End Sub
+
     Private Shared Function Crc(text As String) As String
         ' As the program's YukonFileTransferAdapter computes it.
         Return Hex(Crc32.HashToUInt32(Encoding.UTF8.GetBytes(text))).PadLeft(8, "0"c)

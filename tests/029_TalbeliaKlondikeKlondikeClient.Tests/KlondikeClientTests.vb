@@ -88,6 +88,25 @@ Public Class KlondikeClientTests
                      _states.Select(Function(s) s.GetType()).Distinct().Take(4))
     End Sub
 
+    <Fact>
+    Public Sub ACachedMeasurementWhoseWavesFailToArriveStaysCached()
+        _transport.Answer("GET /cache/measurements/first", "200 OK {""Results"":{""DgId"":7,""Dose"":2.5}}")
+        _transport.Answer("DELETE /cache/measurements/7", "200 OK")
+        _transport.Answer("GET /cache/waves/7", "500 Failure {""ErrorCode"":500}")
+        Dim commands = New CommandsFactory().GetCommands(_transport)
+
+        Dim sequence As New Sequences.GetFirstCachedMeasurementSequence(commands, New Sequences.GetPreviewWaveSequence(commands))
+        Assert.ThrowsAny(Of Exception)(Function() sequence.Execute())
+
+        Assert.DoesNotContain("DELETE /cache/measurements/7", _transport.Sent)
+
+        ' A measurement whose full waves are not found (USB) is still deleted.
+        _transport.Answer("GET /cache/waves/7?SamplesToSend=All", "404 Not Found {""ErrorCode"":404}")
+        Dim fullWaves As New Sequences.GetFirstCachedMeasurementSequence(commands, New Sequences.GetWaveSequence(commands))
+        Assert.Throws(Of Exceptions.WaveNotFoundException)(Function() fullWaves.Execute())
+        Assert.Contains("DELETE /cache/measurements/7", _transport.Sent)
+    End Sub
+
     <Theory>
     <InlineData("{""DigitizerState"":""Error"",""DigitizerErrorId"":""NoSensorDetectedError""}", GetType(DigitizerErrorNoSensorsConnected))>
     <InlineData("{""SysSleepState"":""SleepImminent""}", GetType(SleepImminentState))>

@@ -4,8 +4,8 @@ Imports Talbelia.Yukon.YukonProtocol.Contracts
 Namespace Sequences
 
     ''' <summary>
-    ''' Reads the first cached measurement, removes it from the cache, then adds its wave entries to
-    ''' the same dictionary.
+    ''' Reads the first cached measurement and its waves, removes it from the cache, then adds its
+    ''' wave entries to the same dictionary.
     ''' </summary>
     Public Class GetFirstCachedMeasurementSequence : Implements ICanBeExecutedWithResult(Of IdTupleDictionary)
 
@@ -31,11 +31,12 @@ Namespace Sequences
             ' cached.
             Dim measurementId = CLng(resultDictionary(NuggetRawIdToken))
 
+            ' Waves are fetched before the delete, using only the measurement id. A failing fetch
+            ' leaves the measurement cached, to be read again.
+            Dim waveResults = _getCachedWaveSequence.Execute(measurementId)
+
             'Always call 'DELNAG' to remove the measurement from the measurement cache after reading the first measurement
             TryCast(_commands(GetType(IDeleteAMeasurement)), IDeleteAMeasurement).Execute(measurementId)
-
-            ' Waves are fetched after the delete, using only the measurement id.
-            Dim waveResults = _getCachedWaveSequence.Execute(measurementId)
             MergeResults(resultDictionary, waveResults)
 
             Return resultDictionary

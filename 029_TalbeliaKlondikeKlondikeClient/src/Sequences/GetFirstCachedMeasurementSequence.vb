@@ -1,4 +1,5 @@
 Imports Talbelia.Klondike.KlondikeClient.Contracts
+Imports Talbelia.Klondike.KlondikeClient.Contracts.Exceptions
 Imports Talbelia.Klondike.KlondikeProtocol.Contracts
 
 Namespace Sequences
@@ -20,10 +21,16 @@ Public Class GetFirstCachedMeasurementSequence
         ' The reply must contain "Results", and that must hold "DgId" convertible to Long.
         Dim results = CType(TryCast(_commands(GetType(IGetTheFirstMeasurement)), IGetTheFirstMeasurement).Execute()(ResultsToken), IdTupleDictionary)
         Dim nuggetRawId = CType(results(NuggetRawIdToken), Long)
-        ' The measurement is deleted before its waves are fetched. A failing fetch therefore
-        ' leaves it already removed.
+        ' The measurement is deleted only after its waves are fetched. A failing fetch therefore
+        ' leaves it cached, to be read again; one whose waves are not found is still deleted.
+        Dim waveResults As IdTupleDictionary
+        Try
+            waveResults = _getCachedWaveSequence.Execute(nuggetRawId)
+        Catch ex As WaveNotFoundException
+            TryCast(_commands(GetType(IDeleteAMeasurement)), IDeleteAMeasurement).Execute(nuggetRawId)
+            Throw
+        End Try
         TryCast(_commands(GetType(IDeleteAMeasurement)), IDeleteAMeasurement).Execute(nuggetRawId)
-        Dim waveResults = _getCachedWaveSequence.Execute(nuggetRawId)
         MergeResults(results, waveResults)
         Return results
     End Function
