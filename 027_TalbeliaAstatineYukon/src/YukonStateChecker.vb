@@ -88,6 +88,7 @@ Public NotInheritable Class YukonStateChecker
             .Add(YukonState.ErrorT3IsEnteringSleepMode)
             .Add(YukonState.ErrorT3IsPoweringDown)
             .Add(YukonState.ErrorT3IsSwitchedOff)
+            .Add(YukonState.ErrorWifiConnectingFailed)
             .Add(YukonState.ErrorDigitizerGeneral)
             .Add(YukonState.ErrorDigitizerNotConnected)
             .Add(YukonState.ErrorDigitizerReadingCalibrationsFailed)

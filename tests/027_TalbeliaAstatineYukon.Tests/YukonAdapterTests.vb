@@ -191,6 +191,11 @@ Public Class YukonAdapterTests
     End Sub
 
     <Fact>
+    Public Sub AFailedWifiConnectionIsAnErrorState()
+        Assert.True(YukonStateChecker.IsErrorState(YukonStateMap.Default(GetType(WifiConnectionErrorState))))
+    End Sub
+
+    <Fact>
     Public Sub TheDnsResolverFindsTheStandInAdvertisedOnThisMachine()
         Using mdns As New Makaretu.Dns.MulticastService(Function(x) Net.NetworkInformation.NetworkInterface.GetAllNetworkInterfaces().
                                                             Where(Function(n) n.NetworkInterfaceType = Net.NetworkInformation.NetworkInterfaceType.Loopback)) With {.UseIpv6 = False},
