@@ -12,11 +12,11 @@ Namespace Actions.DataGridActions
         Protected Overrides Sub ExecuteAction()
             If Target Is Nothing Then Return
 
-            ' The row must be laid out and scrolled into view first. A virtualized row that is off
+            ' The row must be scrolled into view and laid out first. A virtualized row that is off
             ' screen has no container, so the lookup below would return Nothing and no cells would
             ' be selected.
-            Target.UpdateLayout()
             Target.ScrollIntoView(Message.Content)
+            Target.UpdateLayout()
             ' The old selection is cleared, so only this row's cells remain selected.
             Target.SelectedCells.Clear()
 
