@@ -201,16 +201,21 @@ Public Class Excel
   Private Shared Function BuildNumericWorksheetName(workbook As Microsoft.Office.Interop.Excel.Workbook, name As String) As String
     Dim newWorksheetName As String = name
     Dim numerator = 1
+    Dim conflict = True
     ' Renew name until no conflict is discovered.
-    For Each ele In workbook.Worksheets
-      Dim sheet As Microsoft.Office.Interop.Excel.Worksheet = ele
+    While conflict
+      conflict = False
+      For Each ele In workbook.Worksheets
+        Dim sheet As Microsoft.Office.Interop.Excel.Worksheet = ele
 
-      ' Same name, increase numerator and build another name.
-      If sheet.Name.Contains(newWorksheetName) Then
-        numerator += 1
-        newWorksheetName = String.Format("{0} ({1})", newWorksheetName, numerator)
-      End If
-    Next
+        ' Same name (Excel ignores case), increase numerator and build another name.
+        If String.Equals(sheet.Name, newWorksheetName, StringComparison.OrdinalIgnoreCase) Then
+          numerator += 1
+          newWorksheetName = String.Format("{0} ({1})", name, numerator)
+          conflict = True
+        End If
+      Next
+    End While
     Return newWorksheetName
   End Function
 

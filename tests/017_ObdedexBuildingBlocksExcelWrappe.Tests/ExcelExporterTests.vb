@@ -55,6 +55,17 @@ Public Class ExcelExporterTests
         Assert.Equal({"=SUM(A1:A9)", "@home", "a=b"}, {Cell(sheet, "A1"), Cell(sheet, "B1"), Cell(sheet, "C1")})
     End Sub
 
+    <Fact>
+    Public Sub AddedSheetsTakeTheNextFreeNumberOfTheirExactName()
+        Dim wrapper As New Excel(_factory)
+        For Each name In {"AG Measurement 12", "AG Measurement 1", "AG Measurement 1", "AG Measurement 1"}
+            wrapper.AddEmptyWorksheet(name)
+        Next
+
+        Dim names = _factory.App.ActiveWorkbook.Worksheets.Cast(Of XL.Worksheet).Select(Function(s) s.Name)
+        Assert.Equal({"Sheet1", "AG Measurement 12", "AG Measurement 1", "AG Measurement 1 (2)", "AG Measurement 1 (3)"}, names)
+    End Sub
+
     Private Shared Function Measurement(waveCells As CellCollection) As MeasurementCells
         Return New MeasurementCells(Table(New Object() {"Measurement 3", "2026-12-14"}),
                                     Table(New Object() {"Profile", "Dose"}, New Object() {"CT", "1.0"}),
