@@ -122,7 +122,7 @@ Public NotInheritable Class ItemTypeUnitAndValueDefinitionDictionary
         Add(ItemTypes.CurrentRoi1, New ValueOfDouble(5, UnitDefinitions.AmpereSecond), UnitDefinitions.AmpereSecond)
         Add(ItemTypes.CurrentRoi2, New ValueOfDouble(5, UnitDefinitions.AmpereSecond), UnitDefinitions.AmpereSecond)
         Add(ItemTypes.CurrentRoi3, New ValueOfDouble(5, UnitDefinitions.AmpereSecond), UnitDefinitions.AmpereSecond)
-        Add(ItemTypes.CurrentWave, New ValueOfDouble(5, StandardUnits.Ampere), StandardUnits.Ampere)
+        Add(ItemTypes.CurrentWave, New ValueOfWave(5, StandardUnits.Ampere), StandardUnits.Ampere)
         Add(ItemTypes.DeltaSigmaSignalBad, New ValueOfBoolean(), StandardUnits.Empty)
         Add(ItemTypes.DeltaSigmaSignalWorse, New ValueOfBoolean(), StandardUnits.Empty)
         Add(ItemTypes.Description, New ValueOfString(), StandardUnits.Empty)
@@ -144,8 +144,8 @@ Public NotInheritable Class ItemTypeUnitAndValueDefinitionDictionary
         Add(ItemTypes.DoseAreaProductRateRoi1, New ValueOfDouble(4, UnitDefinitions.GraySquareMeterPerSecond), UnitDefinitions.GraySquareMeterPerSecond)
         Add(ItemTypes.DoseAreaProductRateRoi2, New ValueOfDouble(4, UnitDefinitions.GraySquareMeterPerSecond), UnitDefinitions.GraySquareMeterPerSecond)
         Add(ItemTypes.DoseAreaProductRateRoi3, New ValueOfDouble(4, UnitDefinitions.GraySquareMeterPerSecond), UnitDefinitions.GraySquareMeterPerSecond)
-        ' The DoseAreaProductRateWave, DoseLengthProductRateWave, DoseRateWave and KVWave
-        ' entries use ValueOfWave rather than ValueOfDouble, with the same first argument and
+        ' The CurrentWave, DoseAreaProductRateWave, DoseLengthProductRateWave, DoseRateWave and
+        ' KVWave entries use ValueOfWave rather than ValueOfDouble, with the same first argument and
         ' unit as their single-value counterparts.
         Add(ItemTypes.DoseAreaProductRateWave, New ValueOfWave(4, UnitDefinitions.GraySquareMeterPerSecond), UnitDefinitions.GraySquareMeterPerSecond)
         Add(ItemTypes.DoseAreaProductRoi1, New ValueOfDouble(4, UnitDefinitions.GraySquareMeter), UnitDefinitions.GraySquareMeter)

@@ -54,6 +54,8 @@ Public Class DefinitionsTests
         Assert.Same(UnitDefinitions.GraySquareMeterPerSecond, dap.Item2)
         Assert.Equal("Gy·m²/s", dap.Item2.Symbol)
         Assert.Same(dap.Item2, DirectCast(dap.Item1, IHaveAUnit).Unit)
+        ' The current wave is a wave, as the dose rate and kV waves are.
+        Assert.IsType(Of ValueOfWave)(table(ItemTypes.CurrentWave).Item1)
     End Sub
 
     <Fact>
