@@ -54,6 +54,7 @@ Public Class KVStackCalibrationConverter
         dest.SensorSerial = source.SensorSerial
         dest.DigitizerSerial = source.DigitizerSerial
         dest.EnableShowCalibration = source.EnableShowCalibration
+        dest.IsHidden = source.IsHidden
 
         dest.Guid = source.Guid
         dest.IsDefault = source.IsDefault

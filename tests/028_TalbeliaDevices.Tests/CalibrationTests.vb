@@ -46,6 +46,15 @@ Public Class CalibrationTests
         Assert.Same(mammo, New StandardCalibrationPicker(New List(Of MultisensorCalibrationAndCorrection) From {corrected, mammo}).PickDefault())
     End Sub
 
+    <Fact>
+    Public Sub ConvertedCalibrationStaysHidden()
+        Dim hidden = KvStack("Diagnostic", Modality.Diagnostic, AnodeFilterMaterial.W, AnodeFilterMaterial.Al)
+        hidden.IsHidden = True
+
+        Assert.True(KVStackCalibrationConverter.ConvertToDTO(hidden).IsHidden)
+        Assert.True(KVStackCalibrationConverter.Convert(hidden).IsHidden)
+    End Sub
+
     Private Shared Function KvStack(name As String, modality As Modality, anode As AnodeFilterMaterial, filter As AnodeFilterMaterial) As IKVStackCalibration
         Dim result = KVStackCalibrationFactory.CreateStandard()
         result.Name = name

@@ -119,6 +119,7 @@ Public NotInheritable Class KVStackCalibrationConverter
     dest.SensorSerial = source.SensorSerial
     dest.DigitizerSerial = source.DigitizerSerial
     dest.EnableShowCalibration = source.EnableShowCalibration
+    dest.IsHidden = source.IsHidden
     dest.Guid = source.Guid
     dest.IsDefault = source.IsDefault
     dest.SensorGeneration = source.SensorGeneration
