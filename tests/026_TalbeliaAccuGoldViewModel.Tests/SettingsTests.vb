@@ -128,6 +128,24 @@ Public Class SettingsTests
     End Sub
 
     <Fact>
+    Public Sub TheOptionalSettingsShowTheNoCalibrationAreaWhenTheDeviceGoesOffline()
+        Dim messenger As New Messenger()
+        Dim menu As New KlondikeOptionalSettingsViewModel(messenger, New FileSystem())
+        Dim infos As New MeasurementItemCollection()
+        infos.Add(New MeasurementItem(New ValueOfBoolean(True), New MeasurementItemIdentifierTriple(ItemTypes.SensorIsPresent, Sensors.Multi, DeviceTypes.AccuGoldUsbDevice)))
+        messenger.Send(New DeviceConnectionStateChangedMessage(ViewModels.Device.ConnectionStatus.Online))
+        messenger.Send(New YukonDeviceInfoChangedMessage(New YukonDeviceInfos(infos)))
+        Assert.True(menu.IsCalibrationSettingVisible)
+        ' What a bound view shows: the value read again when PropertyChanged names it.
+        Dim noCalibrationShown = menu.IsNoCalibrationVisible
+        AddHandler menu.PropertyChanged, Sub(s, e) If e.PropertyName = NameOf(menu.IsNoCalibrationVisible) Then noCalibrationShown = menu.IsNoCalibrationVisible
+
+        messenger.Send(New DeviceConnectionStateChangedMessage(ViewModels.Device.ConnectionStatus.Offline))
+        Assert.True(noCalibrationShown)
+        GC.KeepAlive(menu)
+    End Sub
+
+    <Fact>
     Public Sub AProfileChosenInThePresetsLibraryCanBeApplied()
         Dim messenger As New Messenger()
         Dim favorites As New ProfileFavoritesAdapter(New SettingsWrapper(New NativeSettings()))

@@ -220,7 +220,7 @@ Namespace ViewModels.Device.Settings
             ' After a reconnect, calibration stays hidden until device info reports the multi
             ' sensor again.
             If _currentConnectionState = ConnectionStatus.Offline Then _isMultiSensorPresent = False
-            RaisePropertyChanged(NameOf(IsCalibrationSettingVisible))
+            UpdateVisibility()
         End Sub
         ''' <summary>
         ''' Compares provided settings with the last updated setting, so unnecessary messages won't appear.
