@@ -109,6 +109,23 @@ Public Class SettingsTests
     End Sub
 
     <Fact>
+    Public Sub ADamagedSettingsSetIndexDoesNotEndTheStart()
+        Dim directory = Path.Combine(Path.GetTempPath(), "AccuGoldSettingsSets_" & Guid.NewGuid().ToString("N"))
+        Try
+            IO.Directory.CreateDirectory(directory)
+            File.WriteAllText(Path.Combine(directory, "MeasuringSettingsIndex.json"), "{""MeasuringSettings"":[{""Id"":""1"",""Title"":""Mammography""}]}")
+            Dim messenger As New Messenger()
+            Dim adapter As New MeasuringSettingsAdapter(messenger, New MeasuringSettingsIndex(directory, New FileSystem()))
+            ' An exception leaving the async handler goes to the synchronization context: the
+            ' program's dispatcher ends the program, xunit's fails this test.
+            messenger.Send(New MainViewModelLoadedMessage())
+            GC.KeepAlive(adapter)
+        Finally
+            If IO.Directory.Exists(directory) Then IO.Directory.Delete(directory, True)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub TheOptionalSettingsOpenFromTheDeviceBarSendOnlyAChangeAndClose()
         Dim messenger As New Messenger()
         Dim sent As UpdateOptionalDeviceSettingsAndStartMeasuringMessage = Nothing

@@ -14,6 +14,7 @@ Namespace Helpers
 		Private ReadOnly _messenger As IMessenger
 		Private ReadOnly _measuringSettingsIndex As IMeasuringSettingsIndex
 		Private ReadOnly _yukonSettingsConverter As YukonSettingsConverter
+		Private Shared ReadOnly _log As New Obdedex.LogWrapper.Logger(GetType(MeasuringSettingsAdapter).FullName)
 
 		Public Sub New(messenger As IMessenger, measuringSettingsIndex As IMeasuringSettingsIndex)
 			Me._messenger = messenger
@@ -70,9 +71,14 @@ Namespace Helpers
 		End Sub
 
 		Private Async Sub OnMainViewModelLoaded(message As MainViewModelLoadedMessage)
-			' The index must be initialized before the first GetAll.
-			Await Me._measuringSettingsIndex.Initialize()
-			Await UpdateMeasuringSettingsSets()
+			' The index must be initialized before the first GetAll. A failure is logged and no list
+			' is published, since an exception leaving this handler would end the program.
+			Try
+				Await Me._measuringSettingsIndex.Initialize()
+				Await UpdateMeasuringSettingsSets()
+			Catch ex As Exception
+				_log.Error("Could not load the measuring settings sets", ex)
+			End Try
 		End Sub
 
 		Private Async Sub OnAddMeasuringSettingsSet(message As AddMeasuringSettingsSetMessage)
