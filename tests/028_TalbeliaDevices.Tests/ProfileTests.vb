@@ -34,6 +34,31 @@ Public Class ProfileTests
         Next
     End Sub
 
+    ''' <summary>
+    ''' Every reading of the automatic profiles, but the index and the Empty places, comes from a
+    ''' measured sensor, the digitizer or none, and is one that its sensor reports.
+    ''' </summary>
+    <Theory>
+    <InlineData(MeasurementCharacteristic.NonFluoroNonMammo, "Multi DLPChamber")>
+    <InlineData(MeasurementCharacteristic.NonFluoroNonMammo, "Multi DLPChamber mA DoseDiode")>
+    <InlineData(MeasurementCharacteristic.NonFluoroNonMammo, "Multi DAPChamber mA DoseDiode")>
+    <InlineData(MeasurementCharacteristic.NonFluoroNonMammo, "Multi DLPChamber mA Dynalyzer")>
+    <InlineData(MeasurementCharacteristic.NonFluoroNonMammo, "Multi DAPChamber mA Dynalyzer")>
+    <InlineData(MeasurementCharacteristic.FluoroNonMammo, "Multi DAPChamber")>
+    <InlineData(MeasurementCharacteristic.FluoroNonMammo, "Multi mA DAPCheckPlus")>
+    Public Sub ProfilesShowReadingsOfTheMeasuredSensors(mode As MeasurementCharacteristic, names As String)
+        Dim measured = names.Split(" "c).Select(Function(n) CType(GetType(Sensors).GetProperty(n).GetValue(Nothing), SensorType)).ToArray()
+        Dim allowed = measured.Concat({Sensors.Digitizer, Sensors.Null}).ToList()
+
+        For Each mapper As MeasurementPropertiesToProfileMapper In {CType(New ListViewProfileMapper(), MeasurementPropertiesToProfileMapper), New MeasureViewProfileMapper()}
+            For Each t In mapper.GetProfile(mode, measured).Items.Where(Function(i) Not i.ItemType.Equals(ItemTypes.Empty) AndAlso Not i.SensorType.Equals(StandardSensorTypes.EmptySensor))
+                Dim reading = $"{mapper.GetType().Name}: {t.ItemType} from {t.SensorType}"
+                Assert.True(allowed.Contains(t.SensorType), reading)
+                Assert.True(SensorItemTypeDefinitions.SensorItemTypes.ItemIDictionary(t.SensorType).Contains(t.ItemType), reading)
+            Next
+        Next
+    End Sub
+
     <Fact>
     Public Sub ListAutoProfileHoldsTheBasicDigitizerItems()
         Dim items = ProfileDefinitionGenerator.CreateListAutoProfile().Items

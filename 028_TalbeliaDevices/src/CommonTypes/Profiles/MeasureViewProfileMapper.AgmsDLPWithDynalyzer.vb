@@ -208,9 +208,9 @@ Namespace CommonTypes.Profiles
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.TotalPulseCount, Sensors.Digitizer, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.Current, Sensors.mA, DeviceType))
                 .Add(New MeasurementItemIdentifierTriple(ItemTypes.CurrentRate, Sensors.mA, DeviceType))
-                ' Dose per mAs comes from Sensors.IonChamber here, not from Sensors.Multi like the
-                ' other dose reading in this layout.
-                .Add(New MeasurementItemIdentifierTriple(ItemTypes.DosePermAs, Sensors.IonChamber, DeviceType))
+                ' Dose per mAs comes from Sensors.Multi, like the other dose reading in this layout:
+                ' no ion chamber is attached.
+                .Add(New MeasurementItemIdentifierTriple(ItemTypes.DosePermAs, Sensors.Multi, DeviceType))
             End With
             ' 3 x 4 = 12 slots for the twelve items above.
             data.ColumnCount = 3

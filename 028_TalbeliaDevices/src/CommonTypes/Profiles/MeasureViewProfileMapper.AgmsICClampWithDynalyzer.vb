@@ -150,7 +150,8 @@ Namespace CommonTypes.Profiles
 
         ''' <summary>
         ''' Same list and grid as the ion chamber standard layout, except that dose-area product and
-        ''' its rate from the DAP chamber take the place of ion chamber dose and dose rate.
+        ''' its rate from the DAP chamber take the place of ion chamber dose and dose rate, and dose
+        ''' per mAs comes from the Multi sensor.
         ''' </summary>
         Protected Overrides Function ProfileForAgmsDapClampAndDynalyzer() As ViewingProfile
 
@@ -174,7 +175,7 @@ Namespace CommonTypes.Profiles
                 Call .Add(New MeasurementItemIdentifierTriple(ItemTypes.Current, Sensors.mA, DeviceType))
                 Call .Add(New MeasurementItemIdentifierTriple(ItemTypes.CurrentRate, Sensors.mA, DeviceType))
 
-                Call .Add(New MeasurementItemIdentifierTriple(ItemTypes.DosePermAs, Sensors.IonChamber, DeviceType))
+                Call .Add(New MeasurementItemIdentifierTriple(ItemTypes.DosePermAs, Sensors.Multi, DeviceType))
 
             End With
 
