@@ -221,6 +221,9 @@ Public Class RealtimeMeasurementConverter
         _wrapper.RemoveIfPresent(ItemTypes.HVL, _sensorTypeMulti)
         _wrapper.RemoveIfPresent(ItemTypes.Dose, _sensorTypeMulti)
         _wrapper.RemoveIfPresent(ItemTypes.DoseRate, _sensorTypeMulti)
+        _wrapper.RemoveIfPresent(ItemTypes.KVPPV, _sensorTypeMulti)
+        _wrapper.RemoveIfPresent(ItemTypes.KiloVoltPeak, _sensorTypeMulti)
+        _wrapper.RemoveIfPresent(ItemTypes.KVFftAveragekV, _sensorTypeMulti)
     End Sub
 
     Private Sub ConvertPulseCount()

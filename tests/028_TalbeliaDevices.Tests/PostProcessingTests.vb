@@ -94,4 +94,32 @@ Public Class PostProcessingTests
         Assert.Contains(measurement.MeasurementItemCollection.Items(ItemTypes.ErrorMessage), Function(i) CStr(i.Result.Data).Length > 0)
     End Sub
 
+    ''' <summary>
+    ''' The digitizer's realtime converter sets the multi sensor's kV items; once that sensor is no
+    ''' longer relevant, either realtime converter drops them all.
+    ''' </summary>
+    <Fact>
+    Public Sub RealtimeConversionDropsTheKvItemsOfAMultiSensorNoLongerRelevant()
+        Dim config = Configuration("IC-STD")
+        config.kVCalibration = Digitizer.MultiSensorCalibration.KVStackCalibrationFactory.CreateStandard()
+        Dim realtime(14) As Double
+        realtime(9) = 80
+        Dim digitizerConverter As New RealtimeValuesToMeasurementConverter(config)
+        Dim loopConverter As New RealtimeMeasurementConverter(config, New Obdedex.MeasurementFramework.Device.EmptyMeasurementDevice())
+        Dim measurements = {New SingleMeasurement(), New SingleMeasurement()}
+        For Each measurement In measurements
+            digitizerConverter.Convert(RealtimeValuesRaw.CopyFromArray(realtime), 0, 0, New AglsReadingsCache(), measurement)
+        Next
+        Assert.NotEmpty(measurements(1).MeasurementItemCollection.Items(ItemTypes.KVPPV, Sensors.Multi))
+
+        config.Thresholds.RelativeStopThreshold(DigitizerInput.MultiSensor) = 0
+        digitizerConverter.Convert(RealtimeValuesRaw.CopyFromArray(realtime), 0, 0, New AglsReadingsCache(), measurements(0))
+        loopConverter.Convert(realtime, 0, measurements(1))
+        loopConverter.WaitOnConversion()
+
+        For Each kvItem In {ItemTypes.KVPPV, ItemTypes.KiloVoltPeak, ItemTypes.KVFftAveragekV}
+            Assert.All(measurements, Sub(m) Assert.Empty(m.MeasurementItemCollection.Items(kvItem, Sensors.Multi)))
+        Next
+    End Sub
+
 End Class

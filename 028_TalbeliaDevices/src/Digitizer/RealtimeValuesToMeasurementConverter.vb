@@ -239,6 +239,9 @@ Public Class RealtimeValuesToMeasurementConverter
       _wrapper.RemoveIfPresent(ItemTypes.HVL, _sensorTypeMulti)
       _wrapper.RemoveIfPresent(ItemTypes.Dose, _sensorTypeMulti)
       _wrapper.RemoveIfPresent(ItemTypes.DoseRate, _sensorTypeMulti)
+      _wrapper.RemoveIfPresent(ItemTypes.KVPPV, _sensorTypeMulti)
+      _wrapper.RemoveIfPresent(ItemTypes.KiloVoltPeak, _sensorTypeMulti)
+      _wrapper.RemoveIfPresent(ItemTypes.KVFftAveragekV, _sensorTypeMulti)
     End If
   End Sub
 
