@@ -121,7 +121,7 @@ Public Class LightMeasurementLoop
         If RawConfiguration.IsSensorRelevant(Sensor.LuminanceMeter) Then
             _measurementWrapper.SetMeasurementResult(ItemTypes.LuminanceRate, Sensors.Light, UnitDefinitions.CandelaPerSquareMeter, lastValidResult)
         Else
-            _measurementWrapper.SetMeasurementResult(ItemTypes.IlluminanceRate, Sensors.Light, UnitDefinitions.CandelaPerSquareMeter, lastValidResult)
+            _measurementWrapper.SetMeasurementResult(ItemTypes.IlluminanceRate, Sensors.Light, Obdedex.MeasurementFramework.Units.StandardUnits.Lux, lastValidResult)
         End If
     End Sub
 
