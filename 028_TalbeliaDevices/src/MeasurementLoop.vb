@@ -467,11 +467,9 @@ Public Class MeasurementLoop
 
 
         ' If measurement error occurs let the measurement post processor handle this situation.
-        If readBlockResult <> 0 And readBlockResult > -10 Then
-            ' Nonzero codes above -10 end the block loop and are thrown or handled after
-            ' StopRead in HandleMeasurementErrors. Codes of -10 and below do not stop the
-            ' loop. Because _blockErrorCode keeps only the latest block's result, a later
-            ' successful block overwrites them with 0.
+        If readBlockResult <> 0 Then
+            ' Every nonzero code, timeouts (-10) and lost sync (-11) included, ends the block
+            ' loop and is thrown or handled after StopRead in HandleMeasurementErrors.
             _signalLoopErrorOccurred = True
             Exit Sub
         End If
