@@ -98,7 +98,7 @@ Public Class SpreadsheetExportDialogViewModel
         _cancelCommand = New RelayCommand(
             Sub()
                 SpreadSheetModel = New Excel()
-                SpreadSheetModel.Action = ExportAction.Cancel
+                SpreadSheetModel.Action = Settings.ExportAction.Cancel
                 Messenger.Default.Send(New Messages.CloseDialogMessage())
             End Sub)
 
@@ -281,7 +281,7 @@ Public Class SpreadsheetExportDialogViewModel
 
         Dim config = New Excel()
         config.FormatOrientation = ExportFormatOrientation.ColumnOriented
-        config.Action = ExportAction.Export
+        config.Action = Settings.ExportAction.Export
         config.UnitFormat = ExportUnitFormat.ExportAndDeviceUnit
 
         config.IncludeIndex = True
@@ -297,7 +297,7 @@ Public Class SpreadsheetExportDialogViewModel
             ' If the file dialog is dismissed, Action becomes Cancel, but the rest of the
             ' configuration is still filled in.
             If CType(_selectedTarget.Modus, CustomFile).FilePath = String.Empty Then
-                config.Action = ExportAction.Cancel
+                config.Action = Settings.ExportAction.Cancel
             End If
         End If
 
